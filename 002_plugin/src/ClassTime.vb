@@ -1,0 +1,44 @@
+Public Class ClassTime
+    Public objFun As FormNumber
+    Public code As String
+    Public timeInterval As Integer
+    Public isFixedTime As Boolean = False
+    Private timeObj As New System.Windows.Forms.Timer
+    Private isStop As Boolean = False
+    Public Sub SetTime(t As Integer)
+        timeInterval = t
+        If timeInterval > 0 Then
+            timeObj.Interval = timeInterval
+        Else
+            timeObj.Interval = 0
+        End If
+    End Sub
+    Public Sub RunTime()
+        isStop = False
+        ' The handler is added on every call.
+        AddHandler timeObj.Tick, AddressOf TimeTick
+        timeObj.Enabled = True
+    End Sub
+    Public Sub StopTime()
+        timeObj.Enabled = False
+        isStop = True
+    End Sub
+    Public Sub TimeTick(ByVal sender As System.Windows.Forms.Timer, ByVal e As System.EventArgs)
+        ' Ignores a tick already pending when StopTime ran.
+        If isStop Then
+            timeObj.Enabled = False
+            Exit Sub
+        End If
+        ' The timer is paused while code runs, so the next interval counts from the end of the
+        ' run. If StopTime is called during the run, the timer stays off.
+        If isFixedTime = False Then
+            timeObj.Enabled = False
+            objFun.RunCode(code, False)
+            If isStop = False Then
+                timeObj.Enabled = True
+            End If
+        Else
+            objFun.RunCode(code, False)
+        End If
+    End Sub
+End Class

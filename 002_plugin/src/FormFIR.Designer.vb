@@ -1,0 +1,54 @@
+Partial Class FormFIR
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents NumericUpDown_LimitHigh As System.Windows.Forms.NumericUpDown
+    Friend WithEvents NumericUpDown_LimitLow As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents NumericUpDown_LimitF As System.Windows.Forms.NumericUpDown
+    Friend WithEvents NumericUpDown_SampleF As System.Windows.Forms.NumericUpDown
+    Friend WithEvents ComboBox_FilterType As System.Windows.Forms.ComboBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents DrawCurve1 As TalteVio.DrawCurve
+    Friend WithEvents Button_save As System.Windows.Forms.Button
+    Friend WithEvents NumericUpDown_FilterNum As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage_Window As System.Windows.Forms.TabPage
+    Friend WithEvents Label_window_a1 As System.Windows.Forms.Label
+    Friend WithEvents ComboBox_WindowType As System.Windows.Forms.ComboBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents TabPage_Solve As System.Windows.Forms.TabPage
+    Friend WithEvents TextBox_window_a3 As System.Windows.Forms.TextBox
+    Friend WithEvents Label_window_a3 As System.Windows.Forms.Label
+    Friend WithEvents TextBox_window_a2 As System.Windows.Forms.TextBox
+    Friend WithEvents Label_window_a2 As System.Windows.Forms.Label
+    Friend WithEvents TextBox_window_a1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label_window_a4 As System.Windows.Forms.Label
+    Friend WithEvents TextBox_window_a4 As System.Windows.Forms.TextBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents ComboBox_Var As System.Windows.Forms.ComboBox
+    Friend WithEvents TextBox_window_a6 As System.Windows.Forms.TextBox
+    Friend WithEvents Label_window_a6 As System.Windows.Forms.Label
+    Friend WithEvents TextBox_window_a5 As System.Windows.Forms.TextBox
+    Friend WithEvents Label_window_a5 As System.Windows.Forms.Label
+    Friend WithEvents Label_window_a8 As System.Windows.Forms.Label
+    Friend WithEvents TextBox_window_a8 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox_window_a7 As System.Windows.Forms.TextBox
+    Friend WithEvents Label_window_a7 As System.Windows.Forms.Label
+    Friend WithEvents CheckBox_norm As System.Windows.Forms.CheckBox
+    Friend WithEvents TextBox_NormMul As System.Windows.Forms.TextBox
+    Friend WithEvents RichTextBox_note As System.Windows.Forms.RichTextBox
+    Friend WithEvents ComboBox_dst As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboBox_src As System.Windows.Forms.ComboBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Button_windowFun As System.Windows.Forms.Button
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents TextBox_PlotInter As System.Windows.Forms.TextBox
+    Friend WithEvents ComboBox_LineType As System.Windows.Forms.ComboBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+End Class

@@ -1,0 +1,49 @@
+Partial Class FormPS
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents PictureBox_PS As System.Windows.Forms.PictureBox
+    Friend WithEvents GroupBox_Color As System.Windows.Forms.GroupBox
+    Friend WithEvents CheckBox_Color As System.Windows.Forms.CheckBox
+    Friend WithEvents Button_Color As System.Windows.Forms.Button
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents 拾取ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 选区ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 取消ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents 矩形ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 多边形ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 填充ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents 上一帧ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 下一帧ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem6 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GroupBox_DrawLayer As System.Windows.Forms.GroupBox
+    Friend WithEvents ListView_Layer As System.Windows.Forms.ListView
+    Friend WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader3 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents 文件ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 新建ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 打开ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 另存ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CheckBox_T As System.Windows.Forms.CheckBox
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Label_Layer As System.Windows.Forms.Label
+    Friend WithEvents ContextMenuStrip2 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents 隐藏ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 上移ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 下移ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 移除ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 重命名ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents 追加ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents 追加ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem8 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 文本ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 直线ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,60 @@
+Partial Class FormPlotData
+    Inherits System.Windows.Forms.Form
+
+
+    Friend WithEvents Panel_Image As System.Windows.Forms.Panel
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents NumericUpDown_x1 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents NumericUpDown_y1 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents TextBox_x1 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox_y1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents NumericUpDown_x2 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents NumericUpDown_y2 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents TextBox_x2 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox_y2 As System.Windows.Forms.TextBox
+    Friend WithEvents PictureBox_obj As System.Windows.Forms.PictureBox
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ListView_data As System.Windows.Forms.ListView
+    Friend WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents NumericUpDown_x3 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents NumericUpDown_y3 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents ColumnHeader3 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents NumericUpDown_x_Int As System.Windows.Forms.NumericUpDown
+    Friend WithEvents NumericUpDown_y_int As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Button_x As System.Windows.Forms.Button
+    Friend WithEvents Button_y As System.Windows.Forms.Button
+    Friend WithEvents ContextMenuStrip2 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents 上移ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 移除ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 清空ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents 绘制曲线ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 获取数据ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 像素值ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 参照值ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents 鼠标取点ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 启用ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 取点ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem13 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents Label_Color As System.Windows.Forms.Label
+    Friend WithEvents ToolStripMenuItem15 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 绘制ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents 颜色ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class
