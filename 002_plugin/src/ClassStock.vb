@@ -15,7 +15,7 @@ Public Class ClassStock
         handle_ = h
     End Sub
 
-    Public Sub New(ByVal type As StockType_E, ByVal code As Integer)
+    Public Sub New(ByVal type As ModuleFun4.StockType_E, ByVal code As Integer)
         handle_ = stock_getStock(type, CType(code, UInt32))
     End Sub
 
@@ -91,7 +91,7 @@ Public Class ClassStock
     ''' <summary>
     ''' 获取股票类型
     ''' </summary>
-    Public Function StockType() As StockType_E
+    Public Function StockType() As ModuleFun4.StockType_E
         Return stock_getStockType(handle_)
     End Function
 

@@ -14,7 +14,7 @@ Public Class ClassSymVar
     ''' </summary>
     Const CONST_Error As Double = 0.000000000001
     Public type As Byte
-    Public x() As plugin.ClassSymVar
+    Public x() As ClassSymVar
     Public d As Double
     Public v, express, expressoNOd As String
 
@@ -78,7 +78,7 @@ Public Class ClassSymVar
         j -= 1
         ReDim Me.x(j)
         For i = 0 To j
-            Me.x(i) = New plugin.ClassSymVar
+            Me.x(i) = New ClassSymVar
             Me.x(i).ReadData(FR)
         Next
     End Sub
@@ -109,7 +109,7 @@ Public Class ClassSymVar
     ''' itself. DiffType relies on this to get the argument squared: Square(-1) on asin(u) gives
     ''' -u^2.
     ''' </summary>
-    Function Square(ByVal k As Double) As plugin.ClassSymVar
+    Function Square(ByVal k As Double) As ClassSymVar
         Dim y As New ClassSymVar
         If Me.type = 0 Then
             y.type = 0
@@ -118,7 +118,7 @@ Public Class ClassSymVar
         End If
         ReDim y.x(1)
         If Me.type = 1 Then
-            y.x(0) = New plugin.ClassSymVar
+            y.x(0) = New ClassSymVar
             y.x(0).d = Me.d
             y.x(0).type = 1
             y.x(0).v = Me.v
@@ -165,7 +165,7 @@ Public Class ClassSymVar
         Return False
     End Function
     'scrive un 1
-    Function One() As plugin.ClassSymVar
+    Function One() As ClassSymVar
 
         Dim y As New ClassSymVar
         y.type = 0
@@ -177,7 +177,7 @@ Public Class ClassSymVar
         Return y
     End Function
     'scrive un 0
-    Function Zero() As plugin.ClassSymVar
+    Function Zero() As ClassSymVar
         Dim y As New ClassSymVar
         y.type = 0
         y.d = 0
@@ -196,7 +196,7 @@ Public Class ClassSymVar
     ''' <summary>
     ''' Deep copy of the subtree. v is copied only for variables, and number nodes get no children.
     ''' </summary>
-    Function Copy() As plugin.ClassSymVar
+    Function Copy() As ClassSymVar
         Dim qe As New ClassSymVar
         Dim i As Integer
         Dim j As Integer
@@ -284,10 +284,10 @@ Public Class ClassSymVar
     ''' Substitutes expression b for variable a, with the coefficients multiplied: 3*a with b = 2*c
     ''' becomes 6*c.
     ''' </summary>
-    Function ReplaceVar(ByRef a As String, ByRef b As plugin.ClassSymVar) As Boolean
+    Function ReplaceVar(ByRef a As String, ByRef b As ClassSymVar) As Boolean
         Dim v As Boolean
         Dim i As Integer
-        Dim l As plugin.ClassSymVar
+        Dim l As ClassSymVar
         Select Case type
             Case 0
                 Return False
@@ -340,12 +340,12 @@ Public Class ClassSymVar
         Dim k As Integer
         Dim td As Double
         Dim h As Integer
-        Dim vx() As plugin.ClassSymVar
+        Dim vx() As ClassSymVar
         Dim c As String
         Dim FF As Boolean
         Dim a As Integer
         Dim p As Integer
-        Dim ce As plugin.ClassSymVar
+        Dim ce As ClassSymVar
 
         j = Me.x.Length - 1
         i = 0
@@ -391,7 +391,7 @@ Public Class ClassSymVar
         ' of their own, or are used alone when there is only one. NormDiv then does the
         ' cancelling.
         If i Then
-            Dim v As plugin.ClassSymVar = Nothing
+            Dim v As ClassSymVar = Nothing
             If i > 1 Then
                 i -= 1
                 v = New ClassSymVar
@@ -696,7 +696,7 @@ Public Class ClassSymVar
                             Me.d *= Me.x(i).d
                             Me.x(i).d = 1
                             Me.x(i).ToExpress()
-                            Dim den As plugin.ClassSymVar
+                            Dim den As ClassSymVar
                             If Me.x(i).type = 5 Then
                                 den = Me.x(i).x(0)
                             Else
@@ -996,11 +996,11 @@ Public Class ClassSymVar
             Dim j As Integer
             Dim c As Integer
             Dim Z As Integer
-            Dim f() As plugin.ClassSymVar
-            Dim va() As plugin.ClassSymVar
-            Dim vb() As plugin.ClassSymVar
-            Dim x As plugin.ClassSymVar
-            Dim x2 As plugin.ClassSymVar = Nothing
+            Dim f() As ClassSymVar
+            Dim va() As ClassSymVar
+            Dim vb() As ClassSymVar
+            Dim x As ClassSymVar
+            Dim x2 As ClassSymVar = Nothing
             Dim E As Boolean
 
             ' (a+b)/c is split into a/c + b/c, and each part is normalized on its own.
@@ -1008,7 +1008,7 @@ Public Class ClassSymVar
                 k = Me.x(0).x.Length - 1
                 ReDim f(k)
                 For i = 0 To k
-                    f(i) = New plugin.ClassSymVar
+                    f(i) = New ClassSymVar
                     f(i).type = 4
                     f(i).d = 1
                     ReDim f(i).x(1)
@@ -1058,7 +1058,7 @@ Public Class ClassSymVar
                         ' numerator factor is not a power) minus the denominator exponent. a/a^3
                         ' gives 1 - 3 = -2.
                         If x.type <> 5 Then GoTo ADD_denominatore
-                        x2 = New plugin.ClassSymVar
+                        x2 = New ClassSymVar
                         x2.d = 1
                         x2.type = 2
                         ReDim x2.x(1)
@@ -1123,12 +1123,12 @@ ADD_denominatore:
                         ' same text cancels outright, as in a/a. Against a numerator power, the
                         ' exponent drops by 1: a^n/a gives a^(n-1).
                         If va(c).type <> 5 Then GoTo Rimuovi
-                        x2 = New plugin.ClassSymVar
+                        x2 = New ClassSymVar
                         x2.d = 1
                         x2.type = 2
                         ReDim x2.x(1)
                         x2.x(0) = va(c).x(1)
-                        x2.x(1) = New plugin.ClassSymVar
+                        x2.x(1) = New ClassSymVar
                         x2.x(1).type = 0
                         x2.x(1).d = -1
                         x2.x(1).ToExpress()
@@ -1412,7 +1412,7 @@ AVANTI:
         ' normalized here.
         If Me.x(0).type = 3 Then
             Dim i As Integer
-            Dim x1() As plugin.ClassSymVar
+            Dim x1() As ClassSymVar
             Dim j As Integer
             j = Me.x(0).x.Length - 1
             ReDim x1(j)
@@ -1449,7 +1449,7 @@ AVANTI:
                 j = 1
             End If
         Next
-        Dim a As plugin.ClassSymVar
+        Dim a As ClassSymVar
         If j = 1 Then
             ReDim Preserve Me.x(k + h)
             p = k
@@ -1586,7 +1586,7 @@ AVANTI:
                 End If
             Next
             If h > i Then
-                Dim VE As plugin.ClassSymVar
+                Dim VE As ClassSymVar
                 VE = Me.x(h)
                 Me.x(h) = Me.x(i)
                 Me.x(i) = VE
@@ -1923,11 +1923,11 @@ Fine:
     ''' Derivative with respect to the variable named dx. Each result carries this node's
     ''' coefficient d.
     ''' </summary>
-    Function Diff(ByRef dx As String) As plugin.ClassSymVar
+    Function Diff(ByRef dx As String) As ClassSymVar
         Dim i As Integer
         Dim j As Integer
         Dim k As Integer
-        Dim u As plugin.ClassSymVar = Nothing
+        Dim u As ClassSymVar = Nothing
         Select Case Me.type
             Case 0
                 Return Me.Zero
@@ -1942,7 +1942,7 @@ Fine:
                 Return Me.Zero
             Case 2
                 'y1+y2 = dy1/dx + dy2/dx
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.d = Me.d
                 u.type = 2
                 j = Me.x.Length - 1
@@ -1969,9 +1969,9 @@ Fine:
                 Return u
             Case 3
                 'y1*y2 = dy1/dx*y2 + y1*dy2/dx
-                Dim F1 As plugin.ClassSymVar
-                Dim F2 As plugin.ClassSymVar
-                u = New plugin.ClassSymVar
+                Dim F1 As ClassSymVar
+                Dim F2 As ClassSymVar
+                u = New ClassSymVar
                 j = Me.x.Length - 1
                 ReDim u.x(j)
                 u.d = Me.d
@@ -1982,7 +1982,7 @@ Fine:
                 For i = 0 To j
                     F1 = Me.x(i).Diff(dx)
                     If Not (F1.IsZero) Then
-                        F2 = New plugin.ClassSymVar
+                        F2 = New ClassSymVar
                         F2.d = 1
                         F2.type = 3
                         ReDim F2.x(j)
@@ -2082,12 +2082,12 @@ Fine:
                     Return F3
                 End If
             Case 5
-                Dim F1 As plugin.ClassSymVar
-                Dim F2 As plugin.ClassSymVar
-                Dim F0 As plugin.ClassSymVar
-                Dim F3 As plugin.ClassSymVar
-                Dim dyl1 As plugin.ClassSymVar = Nothing
-                Dim dyl2 As plugin.ClassSymVar = Nothing
+                Dim F1 As ClassSymVar
+                Dim F2 As ClassSymVar
+                Dim F0 As ClassSymVar
+                Dim F3 As ClassSymVar
+                Dim dyl1 As ClassSymVar = Nothing
+                Dim dyl2 As ClassSymVar = Nothing
                 ' dy1/dx^y2 = dy1/dx*y2*y1^(y2-1)+dy2/dx*y1^(y2)*ln(y1)
                 F2 = Me.x(1).Diff(dx)
                 F1 = Me.x(0).Diff(dx)
@@ -2171,26 +2171,26 @@ Fine:
     ''' Chain rule. z is the argument's derivative and u the outer derivative at the same argument.
     ''' The result is z*u*d. Cases that return early build a quotient with z and d already included.
     ''' </summary>
-    Function DiffType(ByRef dx As String) As plugin.ClassSymVar
-        Dim u As plugin.ClassSymVar = Nothing
-        Dim z As plugin.ClassSymVar = Me.x(0).Diff(dx)
+    Function DiffType(ByRef dx As String) As ClassSymVar
+        Dim u As ClassSymVar = Nothing
+        Dim z As ClassSymVar = Me.x(0).Diff(dx)
         ' A constant argument has a zero derivative, and so does the whole function.
         If z.IsZero Then
             'sin(0)=0
             Return z
         End If
-        Dim p As plugin.ClassSymVar
-        Dim l As plugin.ClassSymVar
+        Dim p As ClassSymVar
+        Dim l As ClassSymVar
         Select Case Me.type
             Case 10 'abs
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.type = 20
                 u.d = 1
                 u.x(0) = Me.x(0).Copy
                 u.Norm()
             Case 11 'acos
                 'dy/dx=-(1-x^2)^-(1/2)
-                p = New plugin.ClassSymVar
+                p = New ClassSymVar
                 p.type = 2
                 p.d = 1
                 ReDim p.x(1)
@@ -2198,13 +2198,13 @@ Fine:
                 ' Square on a function node squares its argument, so p is 1 - u^2 for asin(u).
                 p.x(1) = Me.Square(-1)
                 p.Norm()
-                l = New plugin.ClassSymVar
+                l = New ClassSymVar
                 l.d = 1
                 l.type = 23
                 l.x(0) = p
                 l.Norm()
 
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.d = -Me.d
                 u.type = 4
                 ReDim u.x(1)
@@ -2214,7 +2214,7 @@ Fine:
                 Return u
             Case 12 'asin
                 'dy/dx=(1-x^2)^-(1/2)
-                p = New plugin.ClassSymVar
+                p = New ClassSymVar
                 p.type = 2
                 p.d = 1
                 ReDim p.x(1)
@@ -2222,13 +2222,13 @@ Fine:
                 p.x(1) = Me.Square(-1)
                 p.Norm()
 
-                l = New plugin.ClassSymVar
+                l = New ClassSymVar
                 l.d = 1
                 l.type = 23
                 l.x(0) = p
                 l.Norm()
 
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.d = Me.d
                 u.type = 4
                 ReDim u.x(1)
@@ -2237,14 +2237,14 @@ Fine:
                 u.Norm()
                 Return u
             Case 13 'atan
-                p = New plugin.ClassSymVar
+                p = New ClassSymVar
                 p.type = 2
                 p.d = 1
                 ReDim p.x(1)
                 p.x(0) = Me.One
                 p.x(1) = Me.Square(1)
                 p.Norm()
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.d = Me.d
                 u.type = 4
                 ReDim u.x(1)
@@ -2253,25 +2253,25 @@ Fine:
                 u.Norm()
                 Return u
             Case 14 'cos
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.type = 21
                 u.d = -1
                 u.x(0) = Me.x(0).Copy
                 u.Norm()
             Case 15 'cosh
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.type = 22
                 u.d = 1
                 u.x(0) = Me.x(0).Copy
                 u.Norm()
             Case 16 'exp
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.type = 16
                 u.d = 1
                 u.x(0) = Me.x(0).Copy
                 u.Norm()
             Case 17 'log
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.type = 4
                 u.d = Me.d
                 ReDim u.x(1)
@@ -2280,7 +2280,7 @@ Fine:
                 u.Norm()
                 Return u
             Case 18 'log10
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.type = 4
                 u.d = Me.d * 0.434294481903252
                 ReDim u.x(1)
@@ -2291,19 +2291,19 @@ Fine:
             Case 20 'sign
                 Return Me.Zero
             Case 21 'sin
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.d = 1
                 u.type = 14
                 u.x(0) = Me.x(0).Copy
                 u.Norm()
             Case 22 'sinh
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.d = 1
                 u.type = 15
                 u.x(0) = Me.x(0).Copy
                 u.Norm()
             Case 23 'sqrt
-                l = New plugin.ClassSymVar
+                l = New ClassSymVar
                 ' (sqrt u)' = u'/(2*sqrt u). The 0.5 and d go on the quotient, and the copied sqrt
                 ' gets coefficient 1.
                 l.d = Me.d * 0.5
@@ -2316,7 +2316,7 @@ Fine:
                 l.Norm()
                 Return l
             Case 24 'tan  1+tan(x)^2
-                l = New plugin.ClassSymVar
+                l = New ClassSymVar
                 l.type = 5
                 l.d = 1
                 ReDim l.x(1)
@@ -2327,7 +2327,7 @@ Fine:
                 l.x(1).d = 2
                 l.x(1).ToExpress()
                 l.Norm()
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.type = 2
                 u.d = 1
                 ReDim u.x(1)
@@ -2335,7 +2335,7 @@ Fine:
                 u.x(1) = l
                 u.Norm()
             Case 25 'tanh  1-tanh(x)^2
-                l = New plugin.ClassSymVar
+                l = New ClassSymVar
                 l.type = 5
                 l.d = -1
                 ReDim l.x(1)
@@ -2347,7 +2347,7 @@ Fine:
                 l.x(1).ToExpress()
                 l.Norm()
 
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.type = 2
                 u.d = 1
                 ReDim u.x(1)
@@ -2355,7 +2355,7 @@ Fine:
                 u.x(1) = l
                 u.Norm()
             Case 26 'cot  -(1+cot(x)^2)
-                p = New plugin.ClassSymVar
+                p = New ClassSymVar
                 p.type = 5
                 p.d = 1
                 ReDim p.x(1)
@@ -2367,7 +2367,7 @@ Fine:
                 p.x(1).ToExpress()
                 p.Norm()
 
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.type = 2
                 u.d = -1
                 ReDim u.x(1)
@@ -2375,7 +2375,7 @@ Fine:
                 u.x(1) = p
                 u.Norm()
             Case 28 'acot  -1/(x^2 + 1)
-                p = New plugin.ClassSymVar
+                p = New ClassSymVar
                 p.type = 2
                 p.d = -1
                 ReDim p.x(1)
@@ -2383,7 +2383,7 @@ Fine:
                 p.x(1) = Me.Square(1)
                 p.Norm()
 
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.d = Me.d
                 u.type = 4
                 ReDim u.x(1)
@@ -2392,7 +2392,7 @@ Fine:
                 u.Norm()
                 Return u
             Case 29, 34 'atanh&acoth 1/(1 - x^2)
-                p = New plugin.ClassSymVar
+                p = New ClassSymVar
                 p.type = 2
                 p.d = 1
                 ReDim p.x(1)
@@ -2400,7 +2400,7 @@ Fine:
                 p.x(1) = Me.Square(-1)
                 p.Norm()
 
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.d = Me.d
                 u.type = 4
                 ReDim u.x(1)
@@ -2410,16 +2410,16 @@ Fine:
                 Return u
             Case 30 'csc
                 'd/dx csc(x) = -cot(x)/sin(x)
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.type = 4
                 u.d = -1
                 ReDim u.x(1)
-                u.x(0) = New plugin.ClassSymVar
+                u.x(0) = New ClassSymVar
                 u.x(0).x(0) = Me.x(0).Copy
                 u.x(0).d = 1
                 u.x(0).type = 26
                 u.x(0).Norm()
-                u.x(1) = New plugin.ClassSymVar
+                u.x(1) = New ClassSymVar
                 u.x(1).x(0) = Me.x(0).Copy
                 u.x(1).d = 1
                 u.x(1).type = 21
@@ -2427,16 +2427,16 @@ Fine:
                 u.Norm()
             Case 31 'sec
                 'd/dx sec(x) = tan(x)/cos(x)
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.type = 4
                 u.d = 1
                 ReDim u.x(1)
-                u.x(0) = New plugin.ClassSymVar
+                u.x(0) = New ClassSymVar
                 u.x(0).x(0) = Me.x(0).Copy
                 u.x(0).d = 1
                 u.x(0).type = 24
                 u.x(0).Norm()
-                u.x(1) = New plugin.ClassSymVar
+                u.x(1) = New ClassSymVar
                 u.x(1).x(0) = Me.x(0).Copy
                 u.x(1).d = 1
                 u.x(1).type = 14
@@ -2444,7 +2444,7 @@ Fine:
                 u.Norm()
             Case 32 'asinh
                 '1/sqrt(1+x^2)
-                p = New plugin.ClassSymVar
+                p = New ClassSymVar
                 p.type = 2
                 p.d = 1
                 ReDim p.x(1)
@@ -2452,12 +2452,12 @@ Fine:
                 p.x(1) = Me.Square(1)
                 p.Norm()
 
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.d = Me.d
                 u.type = 4
                 ReDim u.x(1)
                 u.x(0) = z
-                u.x(1) = New plugin.ClassSymVar
+                u.x(1) = New ClassSymVar
                 u.x(1).d = 1
                 u.x(1).type = 23
                 u.x(1).x(0) = p
@@ -2467,10 +2467,10 @@ Fine:
                 Return u
             Case 33 'acosh
                 '1/(sqrt(x+1)*sqrt(x-1))
-                p = New plugin.ClassSymVar
+                p = New ClassSymVar
                 p.type = 23
                 p.d = 1
-                p.x(0) = New plugin.ClassSymVar
+                p.x(0) = New ClassSymVar
                 p.x(0).type = 2
                 p.x(0).d = 1
                 ReDim p.x(0).x(1)
@@ -2480,10 +2480,10 @@ Fine:
                 p.x(0).x(1) = Me.x(0).Copy
                 p.Norm()
 
-                l = New plugin.ClassSymVar
+                l = New ClassSymVar
                 l.type = 23
                 l.d = 1
-                l.x(0) = New plugin.ClassSymVar
+                l.x(0) = New ClassSymVar
                 l.x(0).type = 2
                 l.x(0).d = 1
                 ReDim l.x(0).x(1)
@@ -2493,7 +2493,7 @@ Fine:
                 l.x(0).x(1) = Me.x(0).Copy
                 l.Norm()
 
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.d = 1
                 u.type = 3
                 ReDim u.x(1)
@@ -2502,7 +2502,7 @@ Fine:
                 u.Norm()
 
                 p = u
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.d = Me.d
                 ReDim u.x(1)
                 u.x(1) = p
@@ -2511,12 +2511,12 @@ Fine:
                 u.Norm()
                 Return u
             Case 35 'asec  1/(x^2*sqrt(1 - x^(-2)))
-                p = New plugin.ClassSymVar
+                p = New ClassSymVar
                 p.d = 1
                 p.type = 2
                 ReDim p.x(1)
                 p.x(0) = Me.One
-                Dim p1 As New plugin.ClassSymVar
+                Dim p1 As New ClassSymVar
                 p1.d = -1
                 p1.type = 4
                 ReDim p1.x(1)
@@ -2527,13 +2527,13 @@ Fine:
                 p.Norm()
 
 
-                l = New plugin.ClassSymVar
+                l = New ClassSymVar
                 l.d = 1
                 l.type = 23
                 l.x(0) = p
                 l.Norm()
 
-                p = New plugin.ClassSymVar
+                p = New ClassSymVar
                 p.d = 1
                 p.type = 3
                 ReDim p.x(1)
@@ -2541,7 +2541,7 @@ Fine:
                 p.x(1) = l
                 p.Norm()
 
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.d = Me.d
                 u.type = 4
                 ReDim u.x(1)
@@ -2550,12 +2550,12 @@ Fine:
                 u.Norm()
                 Return u
             Case 36 'acsc   -1/(x^2*sqrt(1 - x^(-2)))
-                p = New plugin.ClassSymVar
+                p = New ClassSymVar
                 p.d = 1
                 p.type = 2
                 ReDim p.x(1)
                 p.x(0) = Me.One
-                Dim p15 As New plugin.ClassSymVar
+                Dim p15 As New ClassSymVar
                 p15.d = -1
                 p15.type = 4
                 ReDim p15.x(1)
@@ -2566,13 +2566,13 @@ Fine:
                 p.Norm()
 
 
-                l = New plugin.ClassSymVar
+                l = New ClassSymVar
                 l.d = 1
                 l.type = 23
                 l.x(0) = p
                 l.Norm()
 
-                p = New plugin.ClassSymVar
+                p = New ClassSymVar
                 p.d = 1
                 p.type = 3
                 ReDim p.x(1)
@@ -2580,7 +2580,7 @@ Fine:
                 p.x(1) = l
                 p.Norm()
 
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.d = -Me.d
                 u.type = 4
                 ReDim u.x(1)
@@ -2590,14 +2590,14 @@ Fine:
                 Return u
             Case 51 'erf
                 'erf'=2/sqrt(pi)*exp(-x^2)
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 u.type = 16
                 u.d = 1.12837916709551
                 u.x(0) = Me.x(0).Square(-1)
                 u.Norm()
             Case 52 'gamma
                 'digamma(x)*gamma(x)
-                u = New plugin.ClassSymVar
+                u = New ClassSymVar
                 ' The second copy has its type changed to 53, so the result is
                 ' gamma(u)*digamma(u).
                 u.type = 3
@@ -2624,7 +2624,7 @@ Fine:
             z.ToExpress()
             Return z
         End If
-        p = New plugin.ClassSymVar
+        p = New ClassSymVar
         p.type = 3
         p.d = Me.d
         ReDim p.x(1)
@@ -2722,7 +2722,7 @@ Fine:
     ''' Right operand text: compound nodes and negative numbers are put in parentheses, so a/(b+c)
     ''' and a^(-2) read correctly.
     ''' </summary>
-    Private Function getVarStr(ByRef p As plugin.ClassSymVar) As String
+    Private Function getVarStr(ByRef p As ClassSymVar) As String
         If p.type = 5 Then
             Return p.expressType5Tostr
         ElseIf p.type = 2 Or p.type = 3 Or p.type = 4 Or p.type = 6 Then
@@ -2836,7 +2836,7 @@ Fine:
         Me.getExpress()
     End Sub
 
-    Private Function getSimpleLatex(ByRef v As plugin.ClassSymVar) As String
+    Private Function getSimpleLatex(ByRef v As ClassSymVar) As String
         Dim p As String
         p = v.ToLaTeX
         If p.StartsWith("-") Then

@@ -1,10 +1,6 @@
 Partial Public Class FormGAnlinfit
     Inherits System.Windows.Forms.Form
 
-    '定义DLL函数
-    Public Declare Function LoadLibrary Lib "kernel32" Alias "LoadLibraryA" (ByRef PathName As String) As IntPtr
-    Public Declare Function FreeLibrary Lib "kernel32" (ByVal h As IntPtr) As Boolean
-    Public Declare Function GetProcAddress Lib "kernel32" (ByVal h As IntPtr, ByRef MethodName As String) As IntPtr
 
 
 #Region "动态编译"

@@ -22,7 +22,7 @@ Partial Public Class FormGAnlinfit
         Dim s1 As String
         Dim s2 As String
         Dim xr As Regex
-        Index = plugin.FormNumber.GetMathIndex(ComboBox_x.Text)
+        Index = FormNumber.GetMathIndex(ComboBox_x.Text)
         If Index = -1 Then
             If IsCall = False Then MessageBox.Show("已知变量数据无法识别", "出错")
             Return 0

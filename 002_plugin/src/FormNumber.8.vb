@@ -28,7 +28,7 @@ Partial Public Class FormNumber
             Case "get"
                 n = GetMatrix(arry1, Math1(i_Math).m, 0, 0, ret)
             Case "rank"
-                ret(0, 0) = plugin.ModuleFun2.matrixRank(arry1(0, 0), arry1.GetLength(0), CInt(arry1.Length / arry1.GetLength(0)))
+                ret(0, 0) = ModuleFun2.matrixRank(arry1(0, 0), arry1.GetLength(0), CInt(arry1.Length / arry1.GetLength(0)))
                 n = 1
             Case "llt"
                 n = Math1(i_Math).m

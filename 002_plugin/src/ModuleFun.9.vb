@@ -368,7 +368,7 @@ Partial Public Module ModuleFun
         optType.Init(0, temp_temp, yWidth, 1, 1024, 128, 16, 64, 6, 20200716,
                      0.0000000000000001, 0.0000000000000001, 6.0, -6.0, 0.0, False, False, False, 0.95, 0.99, 6.8,
                      1.0, Nothing,
-                     AddressOf plugin.ModuleFun.RationalMul_Fun, AddressOf plugin.ModuleFun.RationalMul_Diff,
+                     AddressOf ModuleFun.RationalMul_Fun, AddressOf ModuleFun.RationalMul_Diff,
                      Nothing, Nothing, Nothing)
         optType.Solve()
         ReDim Var(yWidth - 1)

@@ -2,7 +2,7 @@
 ''' Every member here is a native entry point in MathLib.dll called with StdCall. A signature change
 ''' must match the export exactly, or the native side reads the wrong arguments.
 ''' </summary>
-Module ModuleFun4
+Public Module ModuleFun4
 #Region "Data Structure"
 #Disable Warning IDE1006 ' 命名样式
     ''' <summary>

@@ -1,0 +1,5 @@
+''' <summary>
+''' One node of the expression tree that ClassSymInit builds.
+''' </summary>
+Public Class ClassSymValue
+End Class

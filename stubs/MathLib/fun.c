@@ -1,0 +1,2 @@
+/* Stand-in for the maker's native MathLib.dll: the functions that ModuleFun.vb declares. */
+#include "mathlib.h"
