@@ -797,6 +797,46 @@ Partial Public Class CalNet
         Return newNet
     End Function
     ''' <summary>
+    ''' Fills this empty net with copies of the given layers and vars, each with its own arrays.
+    ''' Links are rebuilt by id as ReadData does, so the copy shares no layer or var with the
+    ''' source.
+    ''' </summary>
+    Public Sub CloneFrom(ByRef mapNet As Dictionary(Of Integer, Object), ByRef mapVar As Dictionary(Of Integer, ClassLGNet_Var), ByRef outputLayer As Object, ByVal isInit As Boolean, ByRef vecRunNet As ArrayList, ByRef optVar As ArrayList)
+        For Each kv As KeyValuePair(Of Integer, ClassLGNet_Var) In mapVar
+            Me.mapVar_.Add(kv.Key, kv.Value.Clone())
+        Next
+        For Each kv As KeyValuePair(Of Integer, Object) In mapNet
+            Me.mapNet_.Add(kv.Key, kv.Value.Clone())
+        Next
+        For Each kv As KeyValuePair(Of Integer, Object) In mapNet
+            Dim src As Object = kv.Value
+            Dim dst As Object = Me.mapNet_(kv.Key)
+            If src.netType_ = 1 Then
+                For Each x As Object In src.input_
+                    dst.input_.Add(Me.mapNet_(x.id_))
+                Next
+            Else
+                If src.input_ IsNot Nothing Then dst.input_ = Me.mapNet_(src.input_.id_)
+                If TypeOf src.var_ Is ClassLGNet_Var Then
+                    dst.var_ = Me.mapVar_(src.var_.id_)
+                ElseIf src.var_ IsNot Nothing Then
+                    For Each v As ClassLGNet_Var In src.var_
+                        dst.var_.Add(Me.mapVar_(v.id_))
+                    Next
+                End If
+            End If
+        Next
+        If Me.mapNet_.ContainsKey(0) Then Me.inputLayer_ = Me.mapNet_(0)
+        If outputLayer IsNot Nothing Then Me.outputLayer_ = Me.mapNet_(outputLayer.id_)
+        Me.isInit_ = isInit
+        For Each x As Object In vecRunNet
+            Me.vecRunNet_.Add(Me.mapNet_(x.id_))
+        Next
+        For Each v As ClassLGNet_Var In optVar
+            Me.optVar_.Add(Me.mapVar_(v.id_))
+        Next
+    End Sub
+    ''' <summary>
     ''' -1 means no input layer exists yet.
     ''' </summary>
     Public Function GetInputSize() As Integer

@@ -305,8 +305,8 @@ Public Class ClassLGNet_MulVar
         Next
 
     End Sub
-    Public Function Clone() As ClassLGNet
-        Dim res As ClassLGNet = New ClassLGNet
+    Public Function Clone() As ClassLGNet_MulVar
+        Dim res As ClassLGNet_MulVar = New ClassLGNet_MulVar
         res.id_ = id_
         res.name_ = name_
         res.netType_ = netType_
@@ -429,3 +429,18 @@ Public Class ClassLGNet_Mul
         Diff_.Invoke(Me)
     End Sub
 End Class
+
+Friend Module ModuleLGNet
+    ''' <summary>
+    ''' Gives b the size of a and copies every value, so a clone holds its own arrays.
+    ''' </summary>
+    Public Sub Copy1DATo1DB(ByRef a() As Double, ByRef b() As Double)
+        ReDim b(a.Length - 1)
+        Array.Copy(a, b, a.Length)
+    End Sub
+
+    Public Sub Copy2DATo2DB(ByRef a(,) As Double, ByRef b(,) As Double)
+        ReDim b(a.GetLength(0) - 1, a.GetLength(1) - 1)
+        Array.Copy(a, b, a.Length)
+    End Sub
+End Module

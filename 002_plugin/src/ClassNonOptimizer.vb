@@ -56,7 +56,7 @@ Partial Public Class ClassNonOptimizer
     Private iter_ As Integer
     Private isRun_ As Boolean = False
     Private costTime_ As Long = Environment.TickCount
-    Private objFun_ As FormNumber = Nothing
+    Private objForm_ As FormNumber = Nothing
 
     Public Function GetErrorCode() As String
         Return errcode_
@@ -830,6 +830,96 @@ Partial Public Class ClassNonOptimizer
 
         Return ""
     End Function
+
+    ''' <summary>
+    ''' Hands the settings to solver t and makes worker temp of n seeds over it, seeded by the batch
+    ''' start i. The delegates given to Init come first, else the functions of the compiled code;
+    ''' where neither is set the solver keeps its own default.
+    ''' </summary>
+    Private Sub InitMethod(ByRef t As Object, ByRef temp As ClassNonOptimizer_Nbird, ByVal n As Integer, ByVal i As Integer)
+        Dim s As ClassNonlinearOptimizer = t
+        s.InitVarSize(varCount_)
+        s.SetErrorCount(errorCount_)
+        s.SetData(data_)
+        s.SetVarMax(varMax_)
+        s.SetVarMin(varMin_)
+        s.SetVarType(varType_)
+        s.SetIterCount(iterLoop_)
+        s.SetStopError(stopError_)
+        s.SetEfficError(efficError_)
+        s.SetCloneOther(cloneOther_)
+        s.SetOther(CloneOther(), CloneOther())
+        s.SetAutoDiff(autoDiff_)
+        If TypeOf t Is ClassNonOptimizer_Adma Then CType(t, ClassNonOptimizer_Adma).SetParameter(alpha_, beta1_, beta2_)
+
+        If ptr_errorFun_ IsNot Nothing Then s.SetFun(ptr_errorFun_) Else s.SetFun(AddressOf Fun_t)
+        If ptr_errorJacobiFun_ IsNot Nothing Then
+            s.SetDiff(ptr_errorJacobiFun_)
+        ElseIf errorJacobiFun_ IsNot Nothing Then
+            s.SetDiff(AddressOf Diff_t)
+        End If
+        If ptr_updateVarFun_ IsNot Nothing Then
+            s.SetUpdateDxFun(ptr_updateVarFun_)
+        ElseIf updateVarFun_ IsNot Nothing Then
+            s.SetUpdateDxFun(AddressOf UpdateDx_t)
+        End If
+        If ptr_normVarFun_ IsNot Nothing Then
+            s.SetNormVarFun(ptr_normVarFun_)
+        ElseIf normVarFun_ IsNot Nothing Then
+            s.SetNormVarFun(AddressOf NormVar_t)
+        End If
+        If ptr_targetFun_ IsNot Nothing Then
+            s.SetTarget(ptr_targetFun_)
+        ElseIf targetFun_ IsNot Nothing Then
+            s.SetTarget(AddressOf Target_t)
+        End If
+        t.Init()
+
+        temp.Init(t, varCount_, n, randSeed_ + i, stopError_, AddressOf UpdateGlobelError, cloneOther_, Me)
+    End Sub
+
+    ''' <summary>
+    ''' Runs up to sumLoop_ rounds of all workers. It stops early when the best error reaches
+    ''' stopError_, after repeatLoop_ rounds in a row without a gain, on StopFun, or when a worker
+    ''' reports an error (then GetErrorCode holds it). RunEnd, when defined, and the varName save
+    ''' follow a run without error.
+    ''' </summary>
+    Public Sub Solve()
+        isRun_ = True
+        isStop_ = 0
+        errcode_ = ""
+        costTime_ = Environment.TickCount
+        bestError_ = Double.MaxValue
+        For k As Integer = 0 To varCount_ - 1
+            bestVar_(k) = varInit_(k)
+        Next
+        Dim noGain As Integer = 0
+        iter_ = 0
+        Do While iter_ < sumLoop_ And isStop_ <> -1
+            iter_ += 1
+            Dim lastError As Double = bestError_
+            SolveCall()
+            For Each m As ClassNonOptimizer_Nbird In work_
+                If m.RunIsError() Then errcode_ = m.GetErrorCode() : Exit Do
+            Next
+            UpdateBest()
+            If bestError_ <= stopError_ Then Exit Do
+            If bestError_ < lastError Then noGain = 0 Else noGain += 1
+            If noGain >= repeatLoop_ Then Exit Do
+        Loop
+        costTime_ = Environment.TickCount - costTime_
+        If errcode_ = "" Then
+            If runEndFun_ IsNot Nothing AndAlso work_.Count > 0 Then
+                Try
+                    CType(work_(0), ClassNonOptimizer_Nbird).GetMethod().RunEnd(runEndFun_, bestVar_, bestError_, iter_, costTime_, bestOther_)
+                Catch ex As Exception
+                    errcode_ = "RunEnd函数有误"
+                End Try
+            End If
+            SaveVar()
+        End If
+        isRun_ = False
+    End Sub
 
     Private Sub SolveCall()
         Dim t As ClassNonOptimizer_Nbird

@@ -8,21 +8,21 @@ Partial Public Class FormFIR
     Private Sub InitPage()
         ' These keep references to the tab pages, so they stay reachable after TabPages.Clear
         ' below removes them from the control.
-        Me.mapFilter2_.Add(FilterType_E.Max, Me.TabPage_MaxFilter)
-        Me.mapFilter2_.Add(FilterType_E.Min, Me.TabPage_MinFilter)
-        Me.mapFilter2_.Add(FilterType_E.Mean, Me.TabPage_MeanFilter)
-        Me.mapFilter2_.Add(FilterType_E.Median, Me.TabPage_Median)
-        Me.mapFilter2_.Add(FilterType_E.SquaredMean, Me.TabPage_SquaredMean)
-        Me.mapFilter2_.Add(FilterType_E.Squared, Me.TabPage_SquaredFilter)
-        Me.mapFilter2_.Add(FilterType_E.Sqrt, Me.TabPage_SqrtFilter)
-        Me.mapFilter2_.Add(FilterType_E.LimitAmp, Me.TabPage_limitAmp)
-        Me.mapFilter2_.Add(FilterType_E.CutAmp, Me.TabPage_CutAmp)
-        Me.mapFilter2_.Add(FilterType_E.NLMS, Me.TabPage_NLMS)
-        Me.mapFilter2_.Add(FilterType_E.EKF, Me.TabPage_EKF)
-        Me.mapFilter2_.Add(FilterType_E.SG, Me.TabPage_SavitzkyGolayFilter)
-        Me.mapFilter2_.Add(FilterType_E.Whittaker, Me.TabPage_WhittakerFilter)
-        Me.mapFilter2_.Add(FilterType_E.RadialFun, Me.TabPage_RadialFun)
-        Me.mapFilter2_.Add(FilterType_E.Conv, Me.TabPage_ConvFilter)
+        Me.mapFilter2_.Add(FilterType_E.MaxFilter_E, Me.TabPage_MaxFilter)
+        Me.mapFilter2_.Add(FilterType_E.MinFilter_E, Me.TabPage_MinFilter)
+        Me.mapFilter2_.Add(FilterType_E.MeanFilter_E, Me.TabPage_MeanFilter)
+        Me.mapFilter2_.Add(FilterType_E.MedianFilter_E, Me.TabPage_Median)
+        Me.mapFilter2_.Add(FilterType_E.MeanSquaredFilter_E, Me.TabPage_SquaredMean)
+        Me.mapFilter2_.Add(FilterType_E.SquaredFilter_E, Me.TabPage_SquaredFilter)
+        Me.mapFilter2_.Add(FilterType_E.SqrtFilter_E, Me.TabPage_SqrtFilter)
+        Me.mapFilter2_.Add(FilterType_E.LimitAmp_E, Me.TabPage_limitAmp)
+        Me.mapFilter2_.Add(FilterType_E.CutAmp_E, Me.TabPage_CutAmp)
+        Me.mapFilter2_.Add(FilterType_E.NLMSFilter_E, Me.TabPage_NLMS)
+        Me.mapFilter2_.Add(FilterType_E.EKFFilter_E, Me.TabPage_EKF)
+        Me.mapFilter2_.Add(FilterType_E.SavitzkyGolayFilter_E, Me.TabPage_SavitzkyGolayFilter)
+        Me.mapFilter2_.Add(FilterType_E.WhittakerFilter_E, Me.TabPage_WhittakerFilter)
+        Me.mapFilter2_.Add(FilterType_E.RadialFunFilter_E, Me.TabPage_RadialFun)
+        Me.mapFilter2_.Add(FilterType_E.ConvFilter_E, Me.TabPage_ConvFilter)
 
         ' Items are mapped by their exact display text. Text that matches none of the cases gets
         ' no entry, so renaming an item silently drops its filter.
@@ -30,35 +30,35 @@ Partial Public Class FormFIR
         For i1_ As Integer = 0 To val_
             Dim str1_ As String = CType(Me.ComboBox_Filter2.Items.Item(i1_), String)
             If str1_ = "开方滤波" Then
-                Me.mapFilter_.Add(i1_, FilterType_E.Sqrt)
+                Me.mapFilter_.Add(i1_, FilterType_E.SqrtFilter_E)
             ElseIf str1_ = "平方滤波" Then
-                Me.mapFilter_.Add(i1_, FilterType_E.Squared)
+                Me.mapFilter_.Add(i1_, FilterType_E.SquaredFilter_E)
             ElseIf str1_ = "最大值滤波" Then
-                Me.mapFilter_.Add(i1_, FilterType_E.Max)
+                Me.mapFilter_.Add(i1_, FilterType_E.MaxFilter_E)
             ElseIf str1_ = "最小值滤波" Then
-                Me.mapFilter_.Add(i1_, FilterType_E.Min)
+                Me.mapFilter_.Add(i1_, FilterType_E.MinFilter_E)
             ElseIf str1_ = "均值滤波" Then
-                Me.mapFilter_.Add(i1_, FilterType_E.Mean)
+                Me.mapFilter_.Add(i1_, FilterType_E.MeanFilter_E)
             ElseIf str1_ = "中值滤波" Then
-                Me.mapFilter_.Add(i1_, FilterType_E.Median)
+                Me.mapFilter_.Add(i1_, FilterType_E.MedianFilter_E)
             ElseIf str1_ = "平方均值滤波" Then
-                Me.mapFilter_.Add(i1_, FilterType_E.SquaredMean)
+                Me.mapFilter_.Add(i1_, FilterType_E.MeanSquaredFilter_E)
             ElseIf str1_ = "限幅值滤波" Then
-                Me.mapFilter_.Add(i1_, FilterType_E.LimitAmp)
+                Me.mapFilter_.Add(i1_, FilterType_E.LimitAmp_E)
             ElseIf str1_ = "幅值截断滤波" Then
-                Me.mapFilter_.Add(i1_, FilterType_E.CutAmp)
+                Me.mapFilter_.Add(i1_, FilterType_E.CutAmp_E)
             ElseIf str1_ = "NLMS" Then
-                Me.mapFilter_.Add(i1_, FilterType_E.NLMS)
+                Me.mapFilter_.Add(i1_, FilterType_E.NLMSFilter_E)
             ElseIf str1_ = "卡尔曼滤波" Then
-                Me.mapFilter_.Add(i1_, FilterType_E.EKF)
+                Me.mapFilter_.Add(i1_, FilterType_E.EKFFilter_E)
             ElseIf str1_ = "SG滤波" Then
-                Me.mapFilter_.Add(i1_, FilterType_E.SG)
+                Me.mapFilter_.Add(i1_, FilterType_E.SavitzkyGolayFilter_E)
             ElseIf str1_ = "Whittaker滤波" Then
-                Me.mapFilter_.Add(i1_, FilterType_E.Whittaker)
+                Me.mapFilter_.Add(i1_, FilterType_E.WhittakerFilter_E)
             ElseIf str1_ = "径向基函数滤波" Then
-                Me.mapFilter_.Add(i1_, FilterType_E.RadialFun)
+                Me.mapFilter_.Add(i1_, FilterType_E.RadialFunFilter_E)
             ElseIf str1_ = "卷积滤波" Then
-                Me.mapFilter_.Add(i1_, FilterType_E.Conv)
+                Me.mapFilter_.Add(i1_, FilterType_E.ConvFilter_E)
             End If
         Next
 
@@ -171,8 +171,8 @@ Partial Public Class FormFIR
         dict_.Add(6, "0.06")
         dict_.Add(7, "0.02")
         dict_.Add(8, "0.04")
-        Me.mapWinParam_.Add(FirWindowFunType_E.Hanning, dict_)
-        Me.mapWinParam_.Add(FirWindowFunType_E.Nuttall, dict_)
+        Me.mapWinParam_.Add(FirWindowFunType_E.Hanning_E, dict_)
+        Me.mapWinParam_.Add(FirWindowFunType_E.Nuttall_E, dict_)
     End Sub
 
     ''' <summary>
@@ -182,20 +182,20 @@ Partial Public Class FormFIR
     Private Sub ComboBox_FilterType_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ComboBox_FilterType.SelectedIndexChanged
         Me.vFIR_.SetFilterType(Me.ComboBox_FilterType.SelectedIndex)
         Select Case Me.ComboBox_FilterType.SelectedIndex
-            Case FirFilterType_E.LowPass
+            Case FirFilterType_E.LowPass_E
                 Me.NumericUpDown_LimitHigh.Enabled = False
                 Me.NumericUpDown_LimitLow.Enabled = False
 
                 Me.NumericUpDown_LimitF.Enabled = True
-            Case FirFilterType_E.HighPass
+            Case FirFilterType_E.HighPass_E
                 Me.NumericUpDown_LimitHigh.Enabled = False
                 Me.NumericUpDown_LimitLow.Enabled = False
                 Me.NumericUpDown_LimitF.Enabled = True
-            Case FirFilterType_E.BandPass
+            Case FirFilterType_E.BandPass_E
                 Me.NumericUpDown_LimitHigh.Enabled = True
                 Me.NumericUpDown_LimitLow.Enabled = True
                 Me.NumericUpDown_LimitF.Enabled = False
-            Case FirFilterType_E.BandSTOP
+            Case FirFilterType_E.BandStop_E
                 Me.NumericUpDown_LimitHigh.Enabled = True
                 Me.NumericUpDown_LimitLow.Enabled = True
                 Me.NumericUpDown_LimitF.Enabled = False

@@ -260,7 +260,7 @@ Partial Public Class FormFIR
             If StartDraw() = False Then Exit Sub
             ' Combo index 0 maps to enum value 1. With no selection the index is -1, which gives
             ' 0.
-            filterByRadialFun(vLine1_.y(0), vLine2_.y(0), vLine2_.y.Length, NumericUpDown_RadialFun_halfWSize.Value, a, CType(ComboBox_RadialFun_type.SelectedIndex + 1, MathSwordDefine.dllRadialFunType_t))
+            filterByRadialFun(vLine1_.y(0), vLine2_.y(0), vLine2_.y.Length, NumericUpDown_RadialFun_halfWSize.Value, a, CByte(ComboBox_RadialFun_type.SelectedIndex + 1))
             EndDraw()
         End If
     End Sub

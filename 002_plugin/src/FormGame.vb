@@ -209,6 +209,111 @@ Public Class FormGame
 #End Region
 
 
+    ''' <summary>
+    ''' Fills Value(1..9, 1..9) with a full grid, row by row, GetValue taking a random free digit
+    ''' for each cell. A row that meets a cell with no free digit is tried again; after 100 failed
+    ''' tries the grid starts over. Then NumericUpDown_n random cells are shown as fixed digits and
+    ''' the others are left empty to fill.
+    ''' </summary>
+    Private Sub CreatData()
+        Dim r As New Random
+        Dim ok(9) As Boolean
+        Dim i As Integer = 1, j, t As Integer
+        Do While i <= 9
+            For t = 1 To 100
+                For j = 1 To 9 : Value(i, j) = 0 : Next
+                For j = 1 To 9
+                    GetValue(ok, i, j, r.Next(1, 10), ((i - 1) \ 3) * 3, ((j - 1) \ 3) * 3)
+                    If Value(i, j) = 0 Then Exit For
+                Next
+                If j > 9 Then Exit For
+            Next
+            If t > 100 Then
+                Array.Clear(Value, 0, Value.Length) : i = 1
+            Else
+                i += 1
+            End If
+        Loop
+
+        Dim cells As New List(Of Integer)(Enumerable.Range(0, 81))
+        IsOK = True
+        For Each c As Integer In cells
+            TextBox(c \ 9, c Mod 9).Text = ""
+            TextBox(c \ 9, c Mod 9).ReadOnly = False
+            TextBox(c \ 9, c Mod 9).ForeColor = Color.Black
+        Next
+        For t = 1 To CInt(NumericUpDown_n.Value)
+            Dim c As Integer = cells(r.Next(cells.Count))
+            cells.Remove(c)
+            TextBox(c \ 9, c Mod 9).Text = Value(c \ 9 + 1, c Mod 9 + 1).ToString
+            TextBox(c \ 9, c Mod 9).ReadOnly = True
+        Next
+        IsOK = False
+    End Sub
+
+    ''' <summary>
+    ''' True when digit d may stand at row i, column j (1-based) of Value.
+    ''' </summary>
+    Private Function CanPlace(ByVal i As Integer, ByVal j As Integer, ByVal d As Integer) As Boolean
+        Dim bi As Integer = ((i - 1) \ 3) * 3, bj As Integer = ((j - 1) \ 3) * 3
+        For k As Integer = 1 To 9
+            If (k <> j And Value(i, k) = d) Or (k <> i And Value(k, j) = d) Then Return False
+            Dim bi2 As Integer = bi + (k - 1) \ 3 + 1, bj2 As Integer = bj + (k - 1) Mod 3 + 1
+            If (bi2 <> i Or bj2 <> j) And Value(bi2, bj2) = d Then Return False
+        Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Backtracking over the cells from position p (0 to 80, row by row) on.
+    ''' </summary>
+    Private Function SolveValue(ByVal p As Integer) As Boolean
+        If p = 81 Then Return True
+        Dim i As Integer = p \ 9 + 1, j As Integer = p Mod 9 + 1
+        If Value(i, j) <> 0 Then Return SolveValue(p + 1)
+        For d As Integer = 1 To 9
+            If CanPlace(i, j, d) Then
+                Value(i, j) = d
+                If SolveValue(p + 1) Then Return True
+            End If
+        Next
+        Value(i, j) = 0
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' Solves from the digits now in the grid and writes the missing ones in red.
+    ''' </summary>
+    Private Sub Button_Solve_Click(sender As Object, e As EventArgs) Handles Button_Solve.Click
+        For i = 0 To 8
+            For j = 0 To 8
+                If TextBox(i, j).Text = "" Then Value(i + 1, j + 1) = 0 Else Value(i + 1, j + 1) = CInt(TextBox(i, j).Text)
+            Next
+        Next
+        For i = 1 To 9
+            For j = 1 To 9
+                If Value(i, j) <> 0 AndAlso Not CanPlace(i, j, Value(i, j)) Then
+                    MessageBox.Show("第" + i.ToString + "行" + j.ToString + "列的数字【" + Value(i, j).ToString + "】与其他数字冲突,无法求解")
+                    Exit Sub
+                End If
+            Next
+        Next
+        If Not SolveValue(0) Then
+            MessageBox.Show("该数独无解")
+            Exit Sub
+        End If
+        IsOK = True
+        For i = 0 To 8
+            For j = 0 To 8
+                If TextBox(i, j).Text = "" Then
+                    TextBox(i, j).ForeColor = Color.Red
+                    TextBox(i, j).Text = Value(i + 1, j + 1).ToString
+                End If
+            Next
+        Next
+        IsOK = False
+    End Sub
+
     Private Sub Button_New_Click(sender As Object, e As EventArgs) Handles Button_New.Click
         ' Application.DoEvents can deliver another click while a puzzle is being built, and this
         ' flag drops it. StartTime is taken after generation, so the solve time does not include

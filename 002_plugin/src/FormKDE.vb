@@ -82,16 +82,16 @@ Public Class FormKDE
         ' (Epanechnikov), triangular.
         If ComboBox_fun.SelectedIndex = 0 Then
             vObj_ = New ClassKDE()
-            vObj_.Init(ModuleFun4.KDEType_E.Gaussian)
+            vObj_.Init(ModuleFun4.KDEType_E.Gauss_E)
         ElseIf ComboBox_fun.SelectedIndex = 1 Then
             vObj_ = New ClassKDE()
-            vObj_.Init(ModuleFun4.KDEType_E.Cosine)
+            vObj_.Init(ModuleFun4.KDEType_E.Cosine_E)
         ElseIf ComboBox_fun.SelectedIndex = 2 Then
             vObj_ = New ClassKDE()
-            vObj_.Init(ModuleFun4.KDEType_E.Epanechnikov)
+            vObj_.Init(ModuleFun4.KDEType_E.Epanechnikov_E)
         ElseIf ComboBox_fun.SelectedIndex = 3 Then
             vObj_ = New ClassKDE()
-            vObj_.Init(ModuleFun4.KDEType_E.Triangular)
+            vObj_.Init(ModuleFun4.KDEType_E.Triangle_E)
         End If
 
     End Sub

@@ -391,28 +391,28 @@ Public Class FormPDFFun
 
         Dim solver As List(Of RandSolverType_E) = New List(Of RandSolverType_E)
         If CheckBox_LG.Checked Then
-            solver.Add(RandSolverType_E.LG)
+            solver.Add(RandSolverType_E.LG_E)
         End If
         If CheckBox_SWO.Checked Then
-            solver.Add(RandSolverType_E.SWO)
+            solver.Add(RandSolverType_E.SWO1_E)
         End If
         If CheckBox_SWO2.Checked Then
-            solver.Add(RandSolverType_E.SWO2)
+            solver.Add(RandSolverType_E.SWO2_E)
         End If
         If CheckBox_LG2.Checked Then
-            solver.Add(RandSolverType_E.LG2)
+            solver.Add(RandSolverType_E.LG2_E)
         End If
         If CheckBox_SC_Fast.Checked Then
-            solver.Add(RandSolverType_E.SC_Fast)
+            solver.Add(RandSolverType_E.SC2_E)
         End If
         If CheckBox_SC_Slow.Checked Then
-            solver.Add(RandSolverType_E.SC_Slow)
+            solver.Add(RandSolverType_E.SC_E)
         End If
         If CheckBox_GTO.Checked Then
-            solver.Add(RandSolverType_E.GTO)
+            solver.Add(RandSolverType_E.GTO_E)
         End If
         If CheckBox_Run.Checked Then
-            solver.Add(RandSolverType_E.Run)
+            solver.Add(RandSolverType_E.RUN_E)
         End If
 
         If solver.Count = 0 Then

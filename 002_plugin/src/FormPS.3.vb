@@ -377,7 +377,7 @@ Partial Public Class FormPS
         ' The bounds of the rotated rectangle size the new canvas: 100 × 50 rotated by 90 degrees
         ' gives about 52 × 102.
         path.AddRectangle(New RectangleF(0, 0, w + 2, h + 2))
-        Dim m As New Matrix()
+        Dim m As New Drawing2D.Matrix()
         m.Rotate(angle)
         Dim rect As RectangleF = path.GetBounds(m)
         w = CInt(rect.Width) : h = CInt(rect.Height)

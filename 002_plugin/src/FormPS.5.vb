@@ -725,3 +725,74 @@ Partial Public Class FormPS
         End If
     End Sub
 End Class
+
+''' <summary>
+''' The text tool of FormPS: the text typed here is previewed at (x, y) on the picture of objf_
+''' as it changes, and written onto the selected layer with 确定. Font, colour and angle start
+''' from the values FormPS last used, and DrawText keeps the ones chosen here.
+''' </summary>
+Public Class FormPSText
+    Inherits System.Windows.Forms.Form
+
+    Public x As Integer
+    Public y As Integer
+    Public objfont As Font
+    Public Br As SolidBrush
+    Public angle As Single
+    Public objf_ As FormPS
+
+    Private WithEvents TextBox_Text As New TextBox With {.Multiline = True, .Left = 8, .Top = 8, .Width = 300, .Height = 80}
+    Private WithEvents Button_Font As New Button With {.Text = "字体", .Left = 8, .Top = 96, .Width = 70}
+    Private WithEvents Button_Color As New Button With {.Text = "颜色", .Left = 84, .Top = 96, .Width = 70}
+    Private Label_Angle As New Label With {.Text = "角度", .Left = 160, .Top = 100, .Width = 40}
+    Private WithEvents NumericUpDown_Angle As New NumericUpDown With {.Left = 200, .Top = 96, .Width = 108, .Minimum = -360, .Maximum = 360}
+    Private WithEvents Button_OK As New Button With {.Text = "确定", .Left = 154, .Top = 130, .Width = 75}
+    Private WithEvents Button_Cancel As New Button With {.Text = "取消", .Left = 233, .Top = 130, .Width = 75}
+
+    Public Sub New()
+        Me.Text = "文本"
+        Me.FormBorderStyle = FormBorderStyle.FixedToolWindow
+        Me.ClientSize = New Size(316, 162)
+        Me.Controls.AddRange(New Control() {TextBox_Text, Button_Font, Button_Color, Label_Angle, NumericUpDown_Angle, Button_OK, Button_Cancel})
+        Me.AcceptButton = Button_OK
+        Me.CancelButton = Button_Cancel
+    End Sub
+
+    Private Sub FormPSText_Load(sender As Object, e As EventArgs) Handles Me.Load
+        NumericUpDown_Angle.Value = CDec(angle)
+    End Sub
+
+    Private Sub Preview()
+        objf_.DrawText(TextBox_Text.Text, objfont, Br, x, y, angle, False)
+    End Sub
+
+    Private Sub TextBox_Text_TextChanged(sender As Object, e As EventArgs) Handles TextBox_Text.TextChanged
+        Preview()
+    End Sub
+
+    Private Sub NumericUpDown_Angle_ValueChanged(sender As Object, e As EventArgs) Handles NumericUpDown_Angle.ValueChanged
+        angle = CSng(NumericUpDown_Angle.Value)
+        Preview()
+    End Sub
+
+    Private Sub Button_Font_Click(sender As Object, e As EventArgs) Handles Button_Font.Click
+        Dim fd As New FontDialog With {.Font = objfont}
+        If fd.ShowDialog() = DialogResult.OK Then objfont = fd.Font : Preview()
+    End Sub
+
+    Private Sub Button_Color_Click(sender As Object, e As EventArgs) Handles Button_Color.Click
+        Dim cd As New ColorDialog With {.Color = Br.Color}
+        If cd.ShowDialog() = DialogResult.OK Then Br = New SolidBrush(cd.Color) : Preview()
+    End Sub
+
+    Private Sub Button_OK_Click(sender As Object, e As EventArgs) Handles Button_OK.Click
+        If TextBox_Text.Text <> "" Then objf_.DrawText(TextBox_Text.Text, objfont, Br, x, y, angle, True)
+        Close()
+    End Sub
+
+    Private Sub Button_Cancel_Click(sender As Object, e As EventArgs) Handles Button_Cancel.Click
+        ' An empty preview puts the picture back as it was before the text.
+        objf_.DrawText("", objfont, Br, x, y, angle, False)
+        Close()
+    End Sub
+End Class

@@ -1443,7 +1443,7 @@ Public Class FormPlot
         Plot()
     End Sub
 
-    Private Sub PictureBox_Plot_MouseMove(sender As Object, e As MouseEventArgs)
+    Private Sub PictureBox_Plot_MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox_Plot.MouseMove
         ' Ctrl plus a left drag moves the window by the distance the cursor has travelled since
         ' the press.
         If MouseLeftDown And CtrlDown Then
@@ -1867,7 +1867,7 @@ Public Class FormPlot
         确定ToolStripMenuItem.Enabled = False
     End Sub
 
-    Private Sub PictureBox_Plot_Click(sender As Object, e As EventArgs)
+    Private Sub PictureBox_Plot_Click(sender As Object, e As EventArgs) Handles PictureBox_Plot.Click
         ' The first click sets corner 1; the second sets corner 2 and enables 查看. Later clicks are
         ' ignored until 重置.
         If Point2.X = -1 Then
@@ -1999,7 +1999,7 @@ Public Class FormPlot
         End If
     End Sub
 
-    Private Sub RichTextBox_MouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub RichTextBox_MouseDown(sender As Object, e As MouseEventArgs) Handles PictureBox_Plot.MouseDown
         ' A press in the SizeAll edge zone picks the resize direction. CursorPoint tracks the drag
         ' and OldPoint keeps its start.
         If sender.Cursor = Cursors.SizeAll Then
@@ -2037,7 +2037,7 @@ Public Class FormPlot
     Private CursorPoint, OldPoint, PMove As Point
     Private OldCursor As Cursor
 
-    Private Sub RichTextBox_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub RichTextBox_MouseUp(sender As Object, e As MouseEventArgs) Handles PictureBox_Plot.MouseUp
         If sender.Cursor = Cursors.SizeNS Or sender.Cursor = Cursors.SizeWE Then
             If OldPoint <> CursorPoint Then
                 Plot()
@@ -2056,7 +2056,7 @@ Public Class FormPlot
         End If
     End Sub
 
-    Private Sub PictureBox_Plot_MouseLeave(sender As Object, e As EventArgs)
+    Private Sub PictureBox_Plot_MouseLeave(sender As Object, e As EventArgs) Handles PictureBox_Plot.MouseLeave
         Me.Cursor = Cursors.Default
         IsInPic = False
     End Sub
@@ -2147,7 +2147,7 @@ Public Class FormPlot
         End If
     End Sub
 
-    Private Sub PictureBox_Plot_MouseEnter(sender As Object, e As EventArgs)
+    Private Sub PictureBox_Plot_MouseEnter(sender As Object, e As EventArgs) Handles PictureBox_Plot.MouseEnter
         IsInPic = True
     End Sub
 

@@ -52,6 +52,15 @@ Partial Public Class FormPlotData
     ''' here.
     ''' </summary>
     Dim MouseShow As UInteger = 0 '0:无 1:位置 2:坐标 3:标值
+    ''' <summary>
+    ''' Names for the MouseShow modes: Arrow the position cross, Rect the search rectangle,
+    ''' Eyedropper the colour pick.
+    ''' </summary>
+    Private Enum MouseShowEnum As UInteger
+        Arrow = 1
+        Rect = 2
+        Eyedropper = 3
+    End Enum
     Dim PenDraw As New Pen(Brushes.DarkRed, 2) '曲线画笔
     Dim MoveInteral As Integer = -1 '哪个标定点在移动 -1代表没有！
     Dim Color_x, Color_y, Color_x2, Color_y2 As Integer

@@ -376,6 +376,41 @@ Public Enum LayerFunType_E As Byte
     RBF3_E = 222
     MaxOutMul_E = 230
 
+    ' The layer categories NetGetFunType gives: newFun_E for the functions with one parameter per
+    ' node (as W_sub_x_squared_E), none_E for those that reduce to one node (max, sum), none2_E for
+    ' those that keep the width and take a 1 x 2 parameter (layernorm, as x_div_a_E), and the
+    ' pooling category.
+    newFun_E = 2
+    none_E = 5
+    none2_E = 16
+    node_max_pooling_E = 10
+    ' The five normalisation layers NetCreateNormLayer accepts, by their NetGetFunType2 codes.
+    sum_norm_E = SquaredNorm_E
+    avg_norm_E = ZscoreNorm_E
+    max_norm_E = LayerNorm_E
+    min_min_E = LineNorm_E
+    max_norm2_E = SqrtNorm_E
+    ' The names the netFunBy... commands pass to math_netFunByOneVar/TwoVar.
+    NetFunSQNL_E = SQNL_E
+    NetFunELU_E = ELU_E
+    NetFunISRLU_E = ISRLU_E
+    NetFunSwish_E = Swish_E
+    NetFunPReLU_E = PReLu_E
+    NetFunSLine_E = SLine_E
+    NetFunAntisymmetric_E = AntiSym_E
+    NetFunSigmod_E = Sigmod_E
+    NetFunGELU_E = GELU_E
+    NetFunReLU_E = ReLU_E
+    NetFunSELU_E = SELU_E
+    NetFunMish_E = Mish_E
+    NetFunXExpXp1_E = XTanhExp_E
+    NetFunSoftMax_E = SoftMax_E
+    NetFunSoftPlus_E = SoftPlus_E
+    NetFunSoftSign_E = SoftSign_E
+    NetFunLine_E = LLine_E
+    NetFunLineNorm_E = LineNorm_E
+    NetFunSqrtNorm_E = SqrtNorm_E
+
     Nothing_E = &HFF
 End Enum
 

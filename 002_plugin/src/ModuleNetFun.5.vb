@@ -62,20 +62,19 @@ Partial Module ModuleNetFun
                 ' dy * y * x2 / x1 equals dy * x2 * x1^(x2-1). For example, x1=2 and x2=3 give y=8
                 ' and 8*3/2=12. A zero x1 makes this non-finite.
                 x1.dy_(0) += v * x2.y_(i) / x1.y_(0)
-                x2.dy_(i) += v * Math.Log(x2.y_(i))
+                x2.dy_(i) += v * Math.Log(x1.y_(0))
             Next
         ElseIf x2.y_.Length = 1 Then
-            Dim logv = Math.Log(x2.y_(0))
             For i = 0 To len
                 Dim v = net.dy_(i) * net.y_(i)
                 x1.dy_(i) += v * x2.y_(0) / x1.y_(i)
-                x2.dy_(0) += v * logv
+                x2.dy_(0) += v * Math.Log(x1.y_(i))
             Next
         Else
             For i = 0 To len
                 Dim v = net.dy_(i) * net.y_(i)
                 x1.dy_(i) += v * x2.y_(i) / x1.y_(i)
-                x2.dy_(i) += v * Math.Log(x2.y_(i))
+                x2.dy_(i) += v * Math.Log(x1.y_(i))
             Next
         End If
     End Sub

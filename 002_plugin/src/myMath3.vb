@@ -22,6 +22,10 @@ Public Module ModuleFun4
         ''' leave this one unchanged.
         ''' </summary>
         Epanechnikov_E = 100    '伊番科夫宁科核密度函数
+        RaisedCosine = 6    '升余弦核
+        Rectangular = 7     '矩形(均匀)核
+        Gaussian = Gauss_E
+        Epanechnikov = Epanechnikov_E
     End Enum
 
     ''' <summary>

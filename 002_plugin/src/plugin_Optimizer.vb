@@ -436,9 +436,9 @@ Public Class ClassNonOptimizer_Newton
     Public Sub Solve()
         Dim linecal As Func(Of Double, Double) = Function(z)
                                                      AmulBtoC_g(Me.dvar_, z, Me.dvar2_)
-                                                     Me.updateDxFun_(Me.var1_, Me.dvar2_, Me.varMax_, Me.varMin_, Me.varIsInt_, Me.rand_, Me.var2_)
+                                                     Me.updateDxFun_(Me.var1_, Me.dvar2_, Me.varMax_, Me.varMin_, Me.varType_, Me.rand_, Me.var2_)
                                                      NormVar(Me.var2_)
-                                                     Me.normFun_(Me.var2_, Me.other_)
+                                                     Me.normFun_(Me.var2_, Me.data_, Me.other_)
                                                      Return Me.CalFun(Me.var2_)
                                                  End Function
 
