@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 ''' <summary>
 ''' Node of an expression tree. type selects the kind: 0 number, 1 variable named v, 2 sum, 3
 ''' product, 4 quotient x(0)/x(1), 5 power x(0)^x(1), 6 remainder x(0)%x(1), and 10 and up
@@ -17,6 +17,39 @@ Public Class ClassSymVar
     Public x() As ClassSymVar
     Public d As Double
     Public v, express, expressoNOd As String
+
+    ''' <summary>
+    ''' Names of the type codes that ClassSymInit builds (the codes of ToExpress).
+    ''' </summary>
+    Public Enum Types As Byte
+        tdiv = 4
+        tPower = 5
+        tAbs = 10
+        tArcCos = 11
+        tArcSin = 12
+        tArcTan = 13
+        tCos = 14
+        tCosh = 15
+        tExp = 16
+        tLn = 17
+        tLog10 = 18
+        tRound = 19
+        tSign = 20
+        tSin = 21
+        tSinh = 22
+        tTan = 24
+        tTanh = 25
+        tcot = 26
+        tacot = 28
+        tacoth = 29
+        tArcSinh = 32
+        tArcCosh = 33
+        tArctanh = 34
+        tcoth = 41
+        tErf = 51
+        tGamma = 52
+        tdGamma = 53
+    End Enum
 
     ''' <summary>
     ''' One empty slot is always allocated. Function nodes set x(0) straight after New without a
