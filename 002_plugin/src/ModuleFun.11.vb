@@ -118,6 +118,9 @@ Partial Public Module ModuleFun
         HypergeometricU_E = 174
         WhittakerM_E = 180
         WhittakerW_E = 181
+        Hamilton_E = 182
+        Hankel_E = 183
+        Hess_E = 184
     End Enum
 
     Public Delegate Function EnumWindowProc(hWnd As IntPtr, lParam As IntPtr) As Boolean

@@ -395,6 +395,10 @@ Public Module ModuleFun2
         HermitePoly_E
         StepFun_E
         WrightOmega_E
+        GeoConvexHull_E
+        GeoLineLength_E
+        GoToFile_E
+        MaxIndexInRow_E
         '随机数
         RandNorm_E = 200
         RandCauchy_E
