@@ -236,7 +236,7 @@ Partial Public Class FormNumber
                         '定义自变量
                         z1.Real = ValueData(0, i, 0) : z1.Imag = ValueData(0, i, 1) : z2.Real = ValueData(1, i, 0) : z2.Imag = ValueData(1, i, 1) : z3.Real = ValueData(2, i, 0) : z3.Imag = ValueData(2, i, 1)
                         '计算
-                        z0 = z0.PluralCoulombWaveF(z1, z2, z3)
+                        z0 = z0.PluralCoulombWaveF(z1, z2, z3, Nothing)
                         '记录数值
                         K(i, 0) = z0.Real : K(i, 1) = z0.Imag
                     Next

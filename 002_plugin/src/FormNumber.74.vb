@@ -189,20 +189,20 @@ Partial Public Class FormNumber
 
       Dim obj As New Regex("(?<=var:).+")
       Dim s_ As String = "v=filedata(""" & obj.Match(strA).Value & """)"
-      RunMyCode(s_, Nothing)
+      RunProgromCode(s_, Nothing)
 
       obj = New Regex("(?<=xyz:).+")
       s_ = "xyz=filedata(""" & obj.Match(strA).Value & """)"
-      RunMyCode(s_, Nothing)
+      RunProgromCode(s_, Nothing)
 
       ' Rows 1, 2 and 3 of v become the start point, upper bounds and lower bounds handed to the
       ' optimizer by name below.
       s_ = "a0=v(1,)"
-      RunMyCode(s_, Nothing)
+      RunProgromCode(s_, Nothing)
       s_ = "maxa=v(2,)"
-      RunMyCode(s_, Nothing)
+      RunProgromCode(s_, Nothing)
       s_ = "mina=v(3,)"
-      RunMyCode(s_, Nothing)
+      RunProgromCode(s_, Nothing)
 
       obj = New Regex("(?<=out:).+")
       ' Stored in a field because the result is written later, from the completion callback, not

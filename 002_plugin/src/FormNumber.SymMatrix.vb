@@ -6,18 +6,6 @@ Partial Public Class FormNumber
     ' variable holding a ClassSymMatrix; an expression (text or symbol) is read as a 1×1 one.
     ' Results are new object variables in Names(0).
 
-    ''' <summary>The symbolic matrix of s: an object variable, or an expression parsed by ClassSymMatrix.Init.</summary>
-    Private Function GetSymMatrix2D(ByVal s As String, ByVal showErr As Boolean) As ClassSymMatrix
-        Dim i As Integer = GetObjIndex(s)
-        If i <> -1 AndAlso TypeOf ObjVar_(i).Value Is ClassSymMatrix Then Return CType(ObjVar_(i).Value, ClassSymMatrix)
-        Dim sm As New ClassSymMatrix
-        Dim f As String = ArgText(s)
-        Dim er As String = sm.Init(f)
-        If er = "" Then Return sm
-        If showErr Then DispContant(er, False)
-        Return Nothing
-    End Function
-
     Private Sub ShowSymMatrix(ByVal sm As ClassSymMatrix)
         If sm Is Nothing OrElse sm.ptr = IntPtr.Zero Then DispContant("符号矩阵运算出错", False) : Return
         sm.UpdateData()
