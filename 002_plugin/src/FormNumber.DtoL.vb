@@ -3,20 +3,6 @@
 ''' </summary>
 Partial Public Class FormNumber
 
-    ''' <summary>
-    ''' Special matrices built by Eye; the codes are the ones the eye/ones/lehmer/pascal/magic/zeros
-    ''' commands pass.
-    ''' </summary>
-    Public Enum SpecialMatrixType As Integer
-        Eye_E = 1
-        Ones_E = 2
-        Hadamard_E = 3
-        Lehmer_E = 4
-        Hilbert_E = 5
-        Pascal_E = 6
-        Magic_E = 7
-        Zeros_E = 8
-    End Enum
 
 #Region "Case_d: data"
     ''' <summary>
