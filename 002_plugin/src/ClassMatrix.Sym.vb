@@ -2,10 +2,6 @@
 ''' The special functions that ClassSymVar evaluates through Run_Function, on the MathLib functions.
 ''' </summary>
 Partial Public Class ClassMatrix
-    Public Function Tan(x As Double) As Double
-        Return math_tan(x)
-    End Function
-
     Public Function Erf(x As Double) As Double
         Return math_erf(x)
     End Function

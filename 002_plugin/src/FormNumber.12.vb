@@ -33,8 +33,8 @@ Partial Public Class FormNumber
                                     End Select
                                 Case "polyroot"
                                     Select Case n
-                                        Case 1 : Poly4Solve_(arry(0), "x", Names(0))
-                                        Case 2 : Poly4Solve_(arry(0), arry(1), Names(0))
+                                        Case 1 : PolyRoots(arry(0), "x", False, Names(0))
+                                        Case 2 : PolyRoots(arry(0), arry(1), False, Names(0))
                                         Case Else : DispContant("PolyRoot函数只接收1-2个参数.", False)
                                     End Select
                                 Case "polyroots"

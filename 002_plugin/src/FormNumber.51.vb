@@ -564,7 +564,7 @@ l1:
             End If
 
             obj1 = New Bitmap(b.Width, b.Height)
-            ImageToGray(b, 0.299, 0.587, 0.114, obj1)
+            ModuleFun.ImageToGray(b, 0.299, 0.587, 0.114, obj1)
             Flag1 = False
         End If
 

@@ -98,7 +98,7 @@ Partial Public Class FormNumber
         If isDraw Then
             ShowMatrix(1)
         Else
-            ShowMatrix()
+            ShowMatrix(0)
         End If
     End Sub
 

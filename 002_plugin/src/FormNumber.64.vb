@@ -345,7 +345,7 @@ Partial Public Class FormNumber
             '非变量
             ss(0) = a
         Else
-            ss = SymValue_(I).ArryValue.Item(0)
+            ss(0) = SymValue_(I).ArryValue.Item(0)
         End If
         If t <> "" Then
             t = getSymMatrix(t)

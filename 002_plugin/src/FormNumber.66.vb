@@ -724,6 +724,7 @@ Partial Public Class FormNumber
                 ret = -1
                 GoTo 30
             End If
+            kk0 = Math1(i2).K1 : kk1 = Math1(i3).K1
 
             ' An empty k0 means the identity matrix.
             If k0 = "" Then

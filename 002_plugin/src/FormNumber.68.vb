@@ -46,17 +46,17 @@ Partial Public Class FormNumber
                                                                    If x = "" Then Return i Else If Not Integer.TryParse(x, i) Then Return 100000000 Else If i < 1 Then Return 100000000 Else Return i
                                                                End Function
         src = GetStr(src, True)
-        If src = "" Then ShowMatrix() : Exit Sub
+        If src = "" Then ShowMatrix(0) : Exit Sub
         dst = GetStr(dst, False)
-        If dst = "" Then ShowMatrix() : Exit Sub
+        If dst = "" Then ShowMatrix(0) : Exit Sub
         Dim indexStart As Integer = GetIndexNum(strindex, 1)
         ' Anything above 10000000 counts as the sentinel, so a real page index above that is
         ' rejected as well.
-        If indexStart > 10000000 Then ShowMatrix() : Exit Sub
+        If indexStart > 10000000 Then ShowMatrix(0) : Exit Sub
         ' With no end index the range runs to page 100000.
         Dim indexend As Integer = GetIndexNum(endindex, 100000)
-        If indexend > 10000000 Then ShowMatrix() : Exit Sub
-        If ModuleFun.ExtractPDFInRange(src, dst, indexStart, indexend) Then ShowMatrix(1) Else ShowMatrix()
+        If indexend > 10000000 Then ShowMatrix(0) : Exit Sub
+        If ModuleFun.ExtractPDFInRange(src, dst, indexStart, indexend) Then ShowMatrix(1) Else ShowMatrix(0)
     End Sub
     Private Sub RemovePDF(src As String, dst As String, v As String)
         If Not My.Computer.FileSystem.FileExists(ApplicationDirectoryName + "plugin\itextsharp.dll") Then
@@ -85,9 +85,9 @@ Partial Public Class FormNumber
                                                                  End If
                                                              End Function
         src = GetPDFPath(src, True)
-        If src = "" Then ShowMatrix() : Exit Sub
+        If src = "" Then ShowMatrix(0) : Exit Sub
         dst = GetPDFPath(dst, False)
-        If dst = "" Then ShowMatrix() : Exit Sub
+        If dst = "" Then ShowMatrix(0) : Exit Sub
         ' A matrix variable supplies several page numbers, otherwise a single number is parsed
         ' into index(0).
         Dim index(0) As Double
@@ -96,10 +96,10 @@ Partial Public Class FormNumber
         If i <> -1 Then
             index = CopyArry2DTo1D(Math1(i).K1)
         Else
-            If Not Double.TryParse(v, index(0)) Then ShowMatrix() : Exit Sub
+            If Not Double.TryParse(v, index(0)) Then ShowMatrix(0) : Exit Sub
         End If
 
-        If ModuleFun.RemovePDF(src, dst, index) Then ShowMatrix(1) Else ShowMatrix()
+        If ModuleFun.RemovePDF(src, dst, index) Then ShowMatrix(1) Else ShowMatrix(0)
     End Sub
     Private Sub InsertPDF(src As String, dst As String, pdf As String, si As String)
         If Not My.Computer.FileSystem.FileExists(ApplicationDirectoryName + "plugin\itextsharp.dll") Then
@@ -127,22 +127,22 @@ Partial Public Class FormNumber
                                                                  End If
                                                              End Function
         src = GetPDFPath(src, True)
-        If src = "" Then ShowMatrix() : Exit Sub
+        If src = "" Then ShowMatrix(0) : Exit Sub
         ' dst is resolved with an open dialog like src; only the third path, pdf, gets a save
         ' dialog.
         dst = GetPDFPath(dst, True)
-        If dst = "" Then ShowMatrix() : Exit Sub
+        If dst = "" Then ShowMatrix(0) : Exit Sub
         pdf = GetPDFPath(pdf, False)
-        If pdf = "" Then ShowMatrix() : Exit Sub
+        If pdf = "" Then ShowMatrix(0) : Exit Sub
 
         ' With no position given the insertion index is 1. A given value must parse and be at
         ' least 1.
         Dim index As Integer = 1
         If si <> "" Then
             si = getSymMatrix(si)
-            If Not Integer.TryParse(si, index) Or index < 1 Then ShowMatrix() : Exit Sub
+            If Not Integer.TryParse(si, index) Or index < 1 Then ShowMatrix(0) : Exit Sub
         End If
-        If ModuleFun.InsertPDF(src, dst, pdf, index) Then ShowMatrix(1) Else ShowMatrix()
+        If ModuleFun.InsertPDF(src, dst, pdf, index) Then ShowMatrix(1) Else ShowMatrix(0)
     End Sub
 #End Region
 #End Region
@@ -245,7 +245,7 @@ Partial Public Class FormNumber
                 hostKey_.Add(keyvalue, New KeyValuePair(Of Keys, KeyValuePair(Of Integer, String))(key, New KeyValuePair(Of Integer, String)(keymod, code)))
                 ShowMatrix(1)
             Else
-                ShowMatrix()
+                ShowMatrix(0)
             End If
         End If
     End Sub
@@ -277,7 +277,7 @@ Partial Public Class FormNumber
                 hostKey_.Remove(keyvalue)
                 ShowMatrix(1)
             Else
-                ShowMatrix()
+                ShowMatrix(0)
             End If
         End If
     End Sub
@@ -306,7 +306,7 @@ Partial Public Class FormNumber
             End If
         End If
         reg = getSymMatrix(reg) : v = getSymMatrix(v)
-        If ModuleFun.FileReplaceName(sa, reg, v) Then ShowMatrix(1) Else ShowMatrix()
+        If ModuleFun.FileReplaceName(sa, reg, v) Then ShowMatrix(1) Else ShowMatrix(0)
     End Sub
 #Region "--------------------------------------810-------------------"
     Private Sub LinProgTSPbyGreedy(s As String, x As String, y As String, tp As Byte)

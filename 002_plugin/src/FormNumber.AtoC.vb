@@ -818,19 +818,5 @@ Partial Public Class FormNumber
     End Function
 #End Region
 
-    ''' <summary>
-    ''' First derivative of each column of y over the times t (one time per row of y), through the
-    ''' native calFirstOrderDiff.
-    ''' </summary>
-    Private Sub CalFirstOrderDiff(ByVal st As String, ByVal sy As String)
-        Dim t() As Double = Nothing, y(,) As Double = Nothing
-        If G2Vec(st, 1, t) = False OrElse G2Mat(sy, 2, y) = False Then Exit Sub
-        Dim m As Integer = y.GetLength(0), n As Integer = y.GetLength(1)
-        If t.Length <> m Then DispContant("第1个参数的元素个数应与第2个参数的行数一致", False) : Exit Sub
-        If m < 2 Then DispContant("数据至少需要2个点", False) : Exit Sub
-        Dim dy(m - 1, n - 1) As Double
-        ModuleFun2.calFirstOrderDiff(t(0), y(0, 0), dy(0, 0), m, n)
-        ShowMatrix(dy, 0)
-    End Sub
 
 End Class
