@@ -1,5 +1,1061 @@
+Imports System.Numerics
+Imports System.Text
+Imports System.Text.RegularExpressions
+
 ''' <summary>
 ''' 矩阵与数值运算: the helper object that FormNumber and the tool windows call as Run_Function.
 ''' </summary>
-Public Class ClassMatrix
+Partial Public Class ClassMatrix
+
+#Region "三角函数"
+    ''' <summary>2π, used by Plural.Sin/Cos/Tan to reduce large arguments in Decimal.</summary>
+    Public ReadOnly PI2 As Double = 2.0 * Math.PI
+
+    Public Function Sin(x As Double) As Double
+        Return Plural.Sin(x)
+    End Function
+
+    Public Function Cos(x As Double) As Double
+        Return Plural.Cos(x)
+    End Function
+
+    Public Function Tan(x As Double) As Double
+        Return Plural.Tan(x)
+    End Function
+
+    ''' <summary>
+    ''' sin (type 1), cos (2) or tan (3) of an argument too large for a Double reduction: the exact
+    ''' binary value of x is reduced modulo 2π in integer arithmetic with π carried to enough digits.
+    ''' </summary>
+    Public Function Sin_Cos_Tan_Call(value As Double, type As Integer) As Double
+        If Double.IsNaN(value) OrElse Double.IsInfinity(value) Then Return Double.NaN
+        Dim neg As Boolean = value < 0
+        Dim x As New BigInteger(Math.Abs(value)) ' exact: |value| >= 2^53 is an integer
+        Const D As Integer = 60                 ' fractional decimal digits kept after reduction
+        Dim digits As Integer = x.ToString.Length + D + 10
+        Dim scale As BigInteger = BigInteger.Pow(10, digits)
+        Dim twoPi As BigInteger = BigPi(digits) * 2
+        Dim r As BigInteger = BigInteger.Remainder(x * scale, twoPi)
+        ' r / scale is the reduced angle; keep 17 significant digits
+        Dim red As Double = CDbl(r / BigInteger.Pow(10, digits - D)) / Math.Pow(10, D)
+        If neg Then red = -red
+        Select Case type
+            Case 1 : Return Math.Sin(red)
+            Case 2 : Return Math.Cos(red)
+            Case Else : Return Math.Tan(red)
+        End Select
+    End Function
+
+    ''' <summary>π·10^digits (truncated) by Machin's formula in BigInteger fixed point.</summary>
+    Public Shared Function BigPi(digits As Integer) As BigInteger
+        Dim guard As Integer = 10
+        Dim unit As BigInteger = BigInteger.Pow(10, digits + guard)
+        Dim p As BigInteger = 16 * ArcTanInv(5, unit) - 4 * ArcTanInv(239, unit)
+        Return p / BigInteger.Pow(10, guard)
+    End Function
+
+    Private Shared Function ArcTanInv(n As Integer, unit As BigInteger) As BigInteger
+        Dim sum As BigInteger = BigInteger.Zero
+        Dim n2 As BigInteger = New BigInteger(n) * n
+        Dim term As BigInteger = unit / n
+        Dim k As Integer = 1
+        Dim sign As Integer = 1
+        While Not term.IsZero
+            If sign > 0 Then sum += term / k Else sum -= term / k
+            term /= n2
+            k += 2
+            sign = -sign
+        End While
+        Return sum
+    End Function
+#End Region
+
+#Region "进制转换"
+    ''' <summary>
+    ''' Converts a number between bases 2, 10 and 16, fractions included. Modes: 1 binary→decimal,
+    ''' 2 binary→hex, 3 decimal→binary, 4 decimal→hex, 5 hex→binary, 6 hex→decimal. n is the most
+    ''' digits written after the point. Bad input gives "".
+    ''' </summary>
+    Public Function Cov_2_10_16(value As String, n As Integer, mode As Integer) As String
+        If value Is Nothing Then Return ""
+        Dim s As String = value.Trim.ToLower.Replace(" ", "").Replace(",", "")
+        If s = "" Then Return ""
+        Dim fromB, toB As Integer
+        Select Case mode
+            Case 1 : fromB = 2 : toB = 10
+            Case 2 : fromB = 2 : toB = 16
+            Case 3 : fromB = 10 : toB = 2
+            Case 4 : fromB = 10 : toB = 16
+            Case 5 : fromB = 16 : toB = 2
+            Case 6 : fromB = 16 : toB = 10
+            Case Else : Return ""
+        End Select
+        If n < 0 Then n = 0
+        Dim neg As Boolean = False
+        If s.StartsWith("-") Then neg = True : s = s.Substring(1)
+        If s.StartsWith("+") Then s = s.Substring(1)
+        If fromB = 16 AndAlso s.StartsWith("0x") Then s = s.Substring(2)
+        If fromB = 2 AndAlso s.StartsWith("0b") Then s = s.Substring(2)
+        Dim parts() As String = s.Split("."c)
+        If parts.Length > 2 Then Return ""
+        Dim ip As String = parts(0), fp As String = If(parts.Length = 2, parts(1), "")
+        If ip = "" AndAlso fp = "" Then Return ""
+        ' value = num / den exactly
+        Dim num As BigInteger = BigInteger.Zero
+        For Each c As Char In ip & fp
+            Dim d As Integer = DigitValue(c)
+            If d < 0 OrElse d >= fromB Then Return ""
+            num = num * fromB + d
+        Next
+        Dim den As BigInteger = BigInteger.Pow(fromB, fp.Length)
+        Dim intPart As BigInteger = BigInteger.Divide(num, den)
+        Dim remd As BigInteger = num - intPart * den
+        Dim sb As New StringBuilder
+        If intPart.IsZero Then
+            sb.Append("0")
+        Else
+            Dim t As BigInteger = intPart
+            Dim ds As New List(Of Char)
+            While Not t.IsZero
+                ds.Add("0123456789ABCDEF"(CInt(BigInteger.Remainder(t, toB))))
+                t = BigInteger.Divide(t, toB)
+            End While
+            ds.Reverse()
+            sb.Append(ds.ToArray)
+        End If
+        If Not remd.IsZero AndAlso n > 0 Then
+            sb.Append(".")
+            Dim k As Integer = 0
+            While Not remd.IsZero AndAlso k < n
+                remd *= toB
+                Dim d As BigInteger = BigInteger.Divide(remd, den)
+                sb.Append("0123456789ABCDEF"(CInt(d)))
+                remd -= d * den
+                k += 1
+            End While
+        End If
+        Dim r As String = sb.ToString
+        If neg AndAlso r <> "0" Then r = "-" & r
+        Return r
+    End Function
+
+    Private Shared Function DigitValue(c As Char) As Integer
+        If c >= "0"c AndAlso c <= "9"c Then Return AscW(c) - AscW("0"c)
+        If c >= "a"c AndAlso c <= "f"c Then Return AscW(c) - AscW("a"c) + 10
+        If c >= "A"c AndAlso c <= "F"c Then Return AscW(c) - AscW("A"c) + 10
+        Return -1
+    End Function
+#End Region
+
+#Region "文件"
+    ''' <summary>
+    ''' Encoding of a text file: a BOM decides (UTF-8, UTF-16 LE/BE, UTF-32 LE); without one, bytes
+    ''' that decode as strict UTF-8 are UTF-8, anything else is GB18030 (the program's Chinese
+    ''' files), falling back to the system default.
+    ''' </summary>
+    Public Function GetFileEncoding(path As String) As Encoding
+        Dim b() As Byte
+        Try
+            b = IO.File.ReadAllBytes(path)
+        Catch ex As Exception
+            Return Encoding.Default
+        End Try
+        If b.Length >= 4 AndAlso b(0) = &HFF AndAlso b(1) = &HFE AndAlso b(2) = 0 AndAlso b(3) = 0 Then Return Encoding.UTF32
+        If b.Length >= 3 AndAlso b(0) = &HEF AndAlso b(1) = &HBB AndAlso b(2) = &HBF Then Return Encoding.UTF8
+        If b.Length >= 2 AndAlso b(0) = &HFF AndAlso b(1) = &HFE Then Return Encoding.Unicode
+        If b.Length >= 2 AndAlso b(0) = &HFE AndAlso b(1) = &HFF Then Return Encoding.BigEndianUnicode
+        Try
+            Dim strict As New UTF8Encoding(False, True)
+            strict.GetString(b)
+            Return Encoding.UTF8
+        Catch ex As Exception
+        End Try
+        Try
+            Return Encoding.GetEncoding("GB18030")
+        Catch ex As Exception
+            Return Encoding.Default
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' A new, not yet existing file name in the program's Calculator\TempFile folder (created on
+    ''' demand), falling back to the system temp folder.
+    ''' </summary>
+    Public Function GetTempFilePath() As String
+        Dim dir As String = ""
+        Try
+            dir = IO.Path.Combine(IO.Path.GetDirectoryName(Application.ExecutablePath), "Calculator", "TempFile")
+            IO.Directory.CreateDirectory(dir)
+        Catch ex As Exception
+            dir = IO.Path.GetTempPath()
+        End Try
+        Dim p As String
+        Do
+            p = IO.Path.Combine(dir, "sk" & Now.ToString("yyyyMMddHHmmssfff") & "_" & Guid.NewGuid.ToString("N").Substring(0, 8) & ".tmp")
+        Loop While IO.File.Exists(p)
+        Return p
+    End Function
+
+    ''' <summary>
+    ''' Writes the chosen variables in the text form that ReadMatrixVariable reads back:
+    ''' matrix{ name=[1 2
+    ''' 3 4] } symbol{ name=text } plural{ name=re+imi }. Each array holds indices into the form's
+    ''' symbol, matrix and complex-number stores; Nothing skips that store.
+    ''' </summary>
+    Public Function Txt_Write(FilePath As String, ArrySym() As Integer, ArryMath() As Integer, ArryPlural() As Integer) As Boolean
+        Dim f As FormNumber = My.Forms.FormNumber
+        Dim sb As New StringBuilder
+        If ArryMath IsNot Nothing AndAlso ArryMath.Length > 0 Then
+            sb.Append("matrix{").Append(vbCrLf)
+            For Each i As Integer In ArryMath
+                If i < 0 OrElse i >= f.Math1.Length OrElse f.Math1(i) Is Nothing Then Continue For
+                Dim k(,) As Double = f.Math1(i).K1
+                Dim r As Integer = k.GetLength(0), c As Integer = k.GetLength(1)
+                sb.Append(f.Math1(i).Name).Append("=[")
+                For a As Integer = 0 To r - 1
+                    If a > 0 Then sb.Append(vbCrLf)
+                    For b As Integer = 0 To c - 1
+                        If b > 0 Then sb.Append(" ")
+                        sb.Append(NumToText(k(a, b)))
+                    Next
+                Next
+                sb.Append("]").Append(vbCrLf)
+            Next
+            sb.Append("}").Append(vbCrLf)
+        End If
+        If ArrySym IsNot Nothing AndAlso ArrySym.Length > 0 Then
+            sb.Append("symbol{").Append(vbCrLf)
+            For Each i As Integer In ArrySym
+                If i < 0 OrElse i >= f.SymValue_.Count Then Continue For
+                Dim s As ClassSym = f.SymValue_(i)
+                For Each v As Object In s.ArryValue
+                    sb.Append(s.Name).Append("=").Append(CStr(v).Replace("}", ")").Replace(vbCrLf, " ").Replace(vbLf, " ")).Append(vbCrLf)
+                Next
+            Next
+            sb.Append("}").Append(vbCrLf)
+        End If
+        If ArryPlural IsNot Nothing AndAlso ArryPlural.Length > 0 Then
+            sb.Append("plural{").Append(vbCrLf)
+            For Each i As Integer In ArryPlural
+                If i < 0 OrElse i >= f.PluralRunData.Length OrElse f.PluralRunData(i) Is Nothing Then Continue For
+                Dim p As Plural = f.PluralRunData(i)
+                If p.Name = "i" OrElse p.Name = "e" OrElse p.Name = "pi" Then Continue For
+                sb.Append(p.Name).Append("=").Append(NumToText(p.Real))
+                If p.Imag >= 0 Then sb.Append("+")
+                sb.Append(NumToText(p.Imag)).Append("*i").Append(vbCrLf)
+            Next
+            sb.Append("}").Append(vbCrLf)
+        End If
+        Try
+            IO.File.WriteAllText(FilePath, sb.ToString, Encoding.UTF8)
+        Catch ex As Exception
+            Return False
+        End Try
+        Return True
+    End Function
+
+    Private Shared Function NumToText(v As Double) As String
+        If Double.IsPositiveInfinity(v) Then Return "inf"
+        If Double.IsNegativeInfinity(v) Then Return "-inf"
+        If Double.IsNaN(v) Then Return "nan"
+        Return v.ToString("R", Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>The program's own input box (ModuleFun.InputBoxStr).</summary>
+    Public Function InputBoxStr(ByRef Tip As String, ByRef Title As String, ByVal DefaultReturn As String, ByRef Fonts As Font) As String
+        Return ModuleFun.InputBoxStr(Tip, Title, DefaultReturn, Fonts)
+    End Function
+#End Region
+
+#Region "屏幕"
+    ''' <summary>A copy of the screen rectangle (x, y, w, h); a blank bitmap where no screen can be read.</summary>
+    Public Function ImageCaptureScreen(x As Integer, y As Integer, w As Integer, h As Integer) As Bitmap
+        If w < 1 Then w = 1
+        If h < 1 Then h = 1
+        Dim bmp As New Bitmap(w, h)
+        Try
+            Using g As Graphics = Graphics.FromImage(bmp)
+                g.CopyFromScreen(x, y, 0, 0, New Size(w, h))
+            End Using
+        Catch ex As Exception
+        End Try
+        Return bmp
+    End Function
+#End Region
+
+#Region "矩阵基本运算"
+    ''' <summary>ret = A·B. m is the inner dimension the caller expects (columns of A); False when the shapes do not fit.</summary>
+    Public Function Math_Matrix_Mul(ByVal A(,) As Double, ByVal B(,) As Double, ByVal m As Integer, ByRef ret(,) As Double) As Boolean
+        If A Is Nothing OrElse B Is Nothing Then Return False
+        Dim ra As Integer = A.GetLength(0), ca As Integer = A.GetLength(1)
+        Dim rb As Integer = B.GetLength(0), cb As Integer = B.GetLength(1)
+        If ca <> rb Then Return False
+        Dim r(ra - 1, cb - 1) As Double
+        For i As Integer = 0 To ra - 1
+            For k As Integer = 0 To ca - 1
+                Dim aik As Double = A(i, k)
+                If aik = 0 Then Continue For
+                For j As Integer = 0 To cb - 1
+                    r(i, j) += aik * B(k, j)
+                Next
+            Next
+        Next
+        ret = r
+        Return True
+    End Function
+
+    ''' <summary>ret = transpose of A.</summary>
+    Public Function Math_Matrix_T(ByVal A(,) As Double, ByRef ret(,) As Double) As Boolean
+        If A Is Nothing Then Return False
+        Dim r As Integer = A.GetLength(0), c As Integer = A.GetLength(1)
+        Dim t(c - 1, r - 1) As Double
+        For i As Integer = 0 To r - 1
+            For j As Integer = 0 To c - 1
+                t(j, i) = A(i, j)
+            Next
+        Next
+        ret = t
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Solves A·X = B (B may hold several columns) by Gaussian elimination with partial pivoting.
+    ''' A must be square; isOk tells whether it was solvable (not singular).
+    ''' </summary>
+    Public Function Math_Matrix_Div_Gauss(ByVal A(,) As Double, ByVal B(,) As Double, ByRef isOk As Boolean) As Double(,)
+        isOk = False
+        Dim n As Integer = A.GetLength(0)
+        If A.GetLength(1) <> n OrElse B.GetLength(0) <> n Then Return New Double(0, 0) {}
+        Dim nb As Integer = B.GetLength(1)
+        Dim a_(,) As Double = CType(A.Clone, Double(,))
+        Dim x(,) As Double = CType(B.Clone, Double(,))
+        Dim scale As Double = 0
+        For Each v As Double In A
+            scale = Math.Max(scale, Math.Abs(v))
+        Next
+        Dim tiny As Double = If(scale = 0, 0, scale * 1.0E-15)
+        For k As Integer = 0 To n - 1
+            Dim p As Integer = k
+            Dim best As Double = Math.Abs(a_(k, k))
+            For i As Integer = k + 1 To n - 1
+                If Math.Abs(a_(i, k)) > best Then best = Math.Abs(a_(i, k)) : p = i
+            Next
+            If best <= tiny OrElse best = 0 Then Return x
+            If p <> k Then
+                For j As Integer = 0 To n - 1
+                    Dim t As Double = a_(k, j) : a_(k, j) = a_(p, j) : a_(p, j) = t
+                Next
+                For j As Integer = 0 To nb - 1
+                    Dim t As Double = x(k, j) : x(k, j) = x(p, j) : x(p, j) = t
+                Next
+            End If
+            For i As Integer = k + 1 To n - 1
+                Dim f As Double = a_(i, k) / a_(k, k)
+                If f = 0 Then Continue For
+                For j As Integer = k To n - 1
+                    a_(i, j) -= f * a_(k, j)
+                Next
+                For j As Integer = 0 To nb - 1
+                    x(i, j) -= f * x(k, j)
+                Next
+            Next
+        Next
+        For j As Integer = 0 To nb - 1
+            For i As Integer = n - 1 To 0 Step -1
+                Dim s As Double = x(i, j)
+                For k As Integer = i + 1 To n - 1
+                    s -= a_(i, k) * x(k, j)
+                Next
+                x(i, j) = s / a_(i, i)
+            Next
+        Next
+        isOk = True
+        Return x
+    End Function
+
+    ''' <summary>
+    ''' Solves A·X = B for the (n+1)×(n+1) system of a nonlinear fit step. A and B stay unchanged
+    ''' (callers retry with more damping on False); Index receives the pivot order.
+    ''' </summary>
+    Public Function MathSove_nlinFit(ByRef A(,) As Double, ByRef B() As Double, ByVal n As Integer, ByRef X() As Double, ByRef Index() As Integer) As Boolean
+        Dim sz As Integer = n + 1
+        If A.GetLength(0) < sz OrElse A.GetLength(1) < sz OrElse B.Length < sz Then Return False
+        Dim a_(n, n) As Double, b_(n, 0) As Double
+        For i As Integer = 0 To n
+            For j As Integer = 0 To n
+                a_(i, j) = A(i, j)
+            Next
+            b_(i, 0) = B(i)
+        Next
+        Dim ok As Boolean
+        Dim r(,) As Double = Math_Matrix_Div_Gauss(a_, b_, ok)
+        If Not ok Then Return False
+        If X Is Nothing OrElse X.Length < sz Then ReDim X(n)
+        If Index Is Nothing OrElse Index.Length < sz Then ReDim Index(n)
+        For i As Integer = 0 To n
+            If Double.IsNaN(r(i, 0)) OrElse Double.IsInfinity(r(i, 0)) Then Return False
+            X(i) = r(i, 0)
+            Index(i) = i
+        Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Solves the symmetric system A·X = B by Cholesky (A = L·Lᵀ). A non-positive pivot (A not
+    ''' positive definite) falls back to Gaussian elimination; False if that fails too.
+    ''' </summary>
+    Public Function SolveByLLT(ByRef A(,) As Double, ByRef B() As Double, ByRef X() As Double) As Boolean
+        Dim n As Integer = B.Length
+        Dim L(n - 1, n - 1) As Double
+        Dim ok As Boolean = True
+        For j As Integer = 0 To n - 1
+            Dim s As Double = A(j, j)
+            For k As Integer = 0 To j - 1
+                s -= L(j, k) * L(j, k)
+            Next
+            If s <= 0 OrElse Double.IsNaN(s) Then ok = False : Exit For
+            L(j, j) = Math.Sqrt(s)
+            For i As Integer = j + 1 To n - 1
+                Dim t As Double = A(i, j)
+                For k As Integer = 0 To j - 1
+                    t -= L(i, k) * L(j, k)
+                Next
+                L(i, j) = t / L(j, j)
+            Next
+        Next
+        If X Is Nothing OrElse X.Length <> n Then ReDim X(n - 1)
+        If Not ok Then
+            Dim idx(0) As Integer
+            Return MathSove_nlinFit(A, B, n - 1, X, idx)
+        End If
+        Dim y(n - 1) As Double
+        For i As Integer = 0 To n - 1
+            Dim s As Double = B(i)
+            For k As Integer = 0 To i - 1
+                s -= L(i, k) * y(k)
+            Next
+            y(i) = s / L(i, i)
+        Next
+        For i As Integer = n - 1 To 0 Step -1
+            Dim s As Double = y(i)
+            For k As Integer = i + 1 To n - 1
+                s -= L(k, i) * X(k)
+            Next
+            X(i) = s / L(i, i)
+        Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' One Gauss-Newton step: forms A = JᵀJ and B = JᵀF from the Jacobian Jack ((m+1)×(k+1)) and
+    ''' the residuals JackF, then solves A·dx = B (the caller steps x0 - w·dx). IsMathSolve picks the
+    ''' solver: 1 Gaussian elimination with growing damping, 2 and others Cholesky (L receives the
+    ''' factor). Index is the pivot work array. False when no step could be found.
+    ''' </summary>
+    Public Function SolveX(ByRef Jack(,) As Double, ByRef JackF() As Double, ByRef A(,) As Double, ByRef L(,) As Double,
+                           ByRef B() As Double, ByRef Index() As Integer, ByRef dx() As Double, ByVal IsMathSolve As Integer,
+                           ByVal m As Integer, ByVal k As Integer) As Boolean
+        If A Is Nothing OrElse A.GetLength(0) <> k + 1 OrElse A.GetLength(1) <> k + 1 Then ReDim A(k, k)
+        If L Is Nothing OrElse L.GetLength(0) <> k + 1 OrElse L.GetLength(1) <> k + 1 Then ReDim L(k, k)
+        If B Is Nothing OrElse B.Length <> k + 1 Then ReDim B(k)
+        If dx Is Nothing OrElse dx.Length <> k + 1 Then ReDim dx(k)
+        For i As Integer = 0 To k
+            For j As Integer = i To k
+                Dim s As Double = 0
+                For r As Integer = 0 To m
+                    s += Jack(r, i) * Jack(r, j)
+                Next
+                A(i, j) = s : A(j, i) = s
+            Next
+            Dim t As Double = 0
+            For r As Integer = 0 To m
+                t += Jack(r, i) * JackF(r)
+            Next
+            B(i) = t
+        Next
+        If IsMathSolve = 1 Then
+            Dim lambda As Double = 0
+            For tries As Integer = 0 To 30
+                Dim G(,) As Double = CType(A.Clone, Double(,))
+                For i As Integer = 0 To k
+                    G(i, i) += lambda
+                Next
+                If MathSove_nlinFit(G, B, k, dx, Index) Then Return True
+                lambda = If(lambda = 0, 0.1, lambda * 8)
+            Next
+            Return False
+        End If
+        ' Cholesky with damping until A + λI is positive definite
+        Dim lam As Double = 0
+        For tries As Integer = 0 To 30
+            Dim ok As Boolean = True
+            For j As Integer = 0 To k
+                Dim s As Double = A(j, j) + lam
+                For q As Integer = 0 To j - 1
+                    s -= L(j, q) * L(j, q)
+                Next
+                If s <= 0 OrElse Double.IsNaN(s) Then ok = False : Exit For
+                L(j, j) = Math.Sqrt(s)
+                For i As Integer = j + 1 To k
+                    Dim t As Double = A(i, j)
+                    For q As Integer = 0 To j - 1
+                        t -= L(i, q) * L(j, q)
+                    Next
+                    L(i, j) = t / L(j, j)
+                Next
+            Next
+            If ok Then
+                Dim y(k) As Double
+                For i As Integer = 0 To k
+                    Dim s As Double = B(i)
+                    For q As Integer = 0 To i - 1
+                        s -= L(i, q) * y(q)
+                    Next
+                    y(i) = s / L(i, i)
+                Next
+                For i As Integer = k To 0 Step -1
+                    Dim s As Double = y(i)
+                    For q As Integer = i + 1 To k
+                        s -= L(q, i) * dx(q)
+                    Next
+                    dx(i) = s / L(i, i)
+                Next
+                Return True
+            End If
+            lam = If(lam = 0, 0.1, lam * 8)
+        Next
+        Return False
+    End Function
+#End Region
+
+#Region "伪逆与奇异值分解"
+    ''' <summary>
+    ''' Singular value decomposition A = U·diag(S)·Vᵀ by one-sided Jacobi rotations: U is m×k,
+    ''' S has k = min(m, n) values (descending), V is n×k.
+    ''' </summary>
+    Public Shared Sub SvdJacobi(ByVal A(,) As Double, ByRef U(,) As Double, ByRef S() As Double, ByRef V(,) As Double)
+        Dim m As Integer = A.GetLength(0), n As Integer = A.GetLength(1)
+        Dim trans As Boolean = m < n
+        Dim W(,) As Double
+        If trans Then
+            ReDim W(n - 1, m - 1)
+            For i As Integer = 0 To m - 1
+                For j As Integer = 0 To n - 1
+                    W(j, i) = A(i, j)
+                Next
+            Next
+            Dim t As Integer = m : m = n : n = t
+        Else
+            W = CType(A.Clone, Double(,))
+        End If
+        ' now m >= n; columns of W are rotated until orthogonal
+        Dim VV(n - 1, n - 1) As Double
+        For i As Integer = 0 To n - 1
+            VV(i, i) = 1
+        Next
+        For sweep As Integer = 1 To 60
+            Dim off As Double = 0
+            For p As Integer = 0 To n - 2
+                For q As Integer = p + 1 To n - 1
+                    Dim alpha As Double = 0, beta As Double = 0, gamma As Double = 0
+                    For i As Integer = 0 To m - 1
+                        alpha += W(i, p) * W(i, p)
+                        beta += W(i, q) * W(i, q)
+                        gamma += W(i, p) * W(i, q)
+                    Next
+                    If gamma = 0 OrElse Math.Abs(gamma) <= 1.0E-15 * Math.Sqrt(alpha * beta) Then Continue For
+                    off = Math.Max(off, Math.Abs(gamma) / Math.Sqrt(alpha * beta))
+                    Dim zeta As Double = (beta - alpha) / (2 * gamma)
+                    Dim t As Double = Math.Sign(zeta) / (Math.Abs(zeta) + Math.Sqrt(1 + zeta * zeta))
+                    If zeta = 0 Then t = 1
+                    Dim cs As Double = 1 / Math.Sqrt(1 + t * t), sn As Double = cs * t
+                    For i As Integer = 0 To m - 1
+                        Dim wp As Double = W(i, p), wq As Double = W(i, q)
+                        W(i, p) = cs * wp - sn * wq
+                        W(i, q) = sn * wp + cs * wq
+                    Next
+                    For i As Integer = 0 To n - 1
+                        Dim vp As Double = VV(i, p), vq As Double = VV(i, q)
+                        VV(i, p) = cs * vp - sn * vq
+                        VV(i, q) = sn * vp + cs * vq
+                    Next
+                Next
+            Next
+            If off < 1.0E-15 Then Exit For
+        Next
+        Dim sv(n - 1) As Double
+        For j As Integer = 0 To n - 1
+            Dim s2 As Double = 0
+            For i As Integer = 0 To m - 1
+                s2 += W(i, j) * W(i, j)
+            Next
+            sv(j) = Math.Sqrt(s2)
+        Next
+        Dim order() As Integer = Enumerable.Range(0, n).OrderByDescending(Function(j) sv(j)).ToArray
+        Dim UU(m - 1, n - 1) As Double, V2(n - 1, n - 1) As Double
+        ReDim S(n - 1)
+        For jj As Integer = 0 To n - 1
+            Dim j As Integer = order(jj)
+            S(jj) = sv(j)
+            For i As Integer = 0 To m - 1
+                UU(i, jj) = If(sv(j) = 0, 0, W(i, j) / sv(j))
+            Next
+            For i As Integer = 0 To n - 1
+                V2(i, jj) = VV(i, j)
+            Next
+        Next
+        If trans Then
+            U = V2 : V = UU
+        Else
+            U = UU : V = V2
+        End If
+    End Sub
+
+    ''' <summary>Moore-Penrose pseudo-inverse of A (n×m for an m×n A), through the SVD.</summary>
+    Public Function Math_Matrix_Pinv(ByVal A(,) As Double, ByRef ret(,) As Double) As Boolean
+        If A Is Nothing OrElse A.Length = 0 Then Return False
+        Dim U(,) As Double = Nothing, S() As Double = Nothing, V(,) As Double = Nothing
+        SvdJacobi(A, U, S, V)
+        Dim m As Integer = A.GetLength(0), n As Integer = A.GetLength(1)
+        Dim tol As Double = Math.Max(m, n) * If(S.Length > 0, S(0), 0) * 2.2E-16
+        Dim r(n - 1, m - 1) As Double
+        For k As Integer = 0 To S.Length - 1
+            If S(k) <= tol Then Continue For
+            Dim inv As Double = 1 / S(k)
+            For i As Integer = 0 To n - 1
+                Dim vik As Double = V(i, k) * inv
+                If vik = 0 Then Continue For
+                For j As Integer = 0 To m - 1
+                    r(i, j) += vik * U(j, k)
+                Next
+            Next
+        Next
+        ret = r
+        Return True
+    End Function
+#End Region
+
+#Region "特殊函数"
+    ''' <summary>
+    ''' Mittag-Leffler function E(α,β; z) = Σ z^k / Γ(αk+β), summed until the terms no longer change
+    ''' the result (at most 2000 terms); n is the number of significant digits wanted (16 default).
+    ''' For |z| large and 0 &lt; α &lt; 2 with real z the asymptotic expansion is used.
+    ''' </summary>
+    Public Function MittagLeffler(alpha As Double, beta As Double, z As Plural, Optional n As Integer = 16) As Plural
+        Dim res As New Plural(0.0, 0.0)
+        If z Is Nothing Then z = New Plural(0.0, 0.0)
+        Dim tol As Double = Math.Pow(10, -Math.Max(4, Math.Min(n, 17)))
+        Dim zr As Double = z.Real, zi As Double = z.Imag
+        Dim absz As Double = Math.Sqrt(zr * zr + zi * zi)
+        If alpha <= 0 Then Return New Plural(Double.NaN, Double.NaN)
+        ' large negative real argument: E(α,β;z) ≈ -Σ_{k=1}^{K} z^{-k} / Γ(β-αk)
+        If zi = 0 AndAlso zr < -15 AndAlso alpha < 2 Then
+            Dim s As Double = 0
+            For k As Integer = 1 To 30
+                Dim g As Double = GammaReal(beta - alpha * k)
+                If Double.IsInfinity(g) OrElse g = 0 Then Continue For
+                s -= Math.Pow(zr, -k) / g
+            Next
+            Return New Plural(s, 0.0)
+        End If
+        ' power series with log-gamma to avoid overflow
+        Dim pr As Double = 1, pi_ As Double = 0  ' z^k
+        For k As Integer = 0 To 2000
+            Dim arg As Double = alpha * k + beta
+            Dim tr, ti As Double
+            Dim lg As Double = LogGammaAbs(arg)
+            Dim sg As Double = GammaSign(arg)
+            If sg = 0 Then
+                tr = 0 : ti = 0
+            Else
+                Dim f As Double = sg * Math.Exp(-lg)
+                tr = pr * f : ti = pi_ * f
+            End If
+            res.Real += tr : res.Imag += ti
+            If k > 5 AndAlso Math.Sqrt(tr * tr + ti * ti) <= tol * Math.Max(1.0, Math.Sqrt(res.Real * res.Real + res.Imag * res.Imag)) Then Exit For
+            Dim nr As Double = pr * zr - pi_ * zi
+            Dim ni As Double = pr * zi + pi_ * zr
+            pr = nr : pi_ = ni
+            If Double.IsInfinity(pr) OrElse Double.IsInfinity(pi_) Then Exit For
+        Next
+        Return res
+    End Function
+
+    ''' <summary>Γ(x) for real x (Lanczos, with reflection for x &lt; 0.5).</summary>
+    Public Shared Function GammaReal(x As Double) As Double
+        If x = Math.Floor(x) AndAlso x <= 0 Then Return Double.PositiveInfinity
+        If x < 0.5 Then Return Math.PI / (Math.Sin(Math.PI * x) * GammaReal(1 - x))
+        If x > 171.7 Then Return Double.PositiveInfinity
+        Return Math.Exp(LogGammaAbs(x))
+    End Function
+
+    Private Shared ReadOnly LanczosG As Double() = {0.99999999999980993, 676.5203681218851, -1259.1392167224028,
+        771.32342877765313, -176.61502916214059, 12.507343278686905, -0.13857109526572012,
+        0.0000099843695780195716, 0.00000015056327351493116}
+
+    ''' <summary>ln|Γ(x)|.</summary>
+    Public Shared Function LogGammaAbs(x As Double) As Double
+        If x < 0.5 Then
+            Dim s As Double = Math.Sin(Math.PI * x)
+            If s = 0 Then Return Double.PositiveInfinity
+            Return Math.Log(Math.PI / Math.Abs(s)) - LogGammaAbs(1 - x)
+        End If
+        x -= 1
+        Dim a As Double = LanczosG(0)
+        Dim t As Double = x + 7.5
+        For i As Integer = 1 To 8
+            a += LanczosG(i) / (x + i)
+        Next
+        Return 0.5 * Math.Log(2 * Math.PI) + (x + 0.5) * Math.Log(t) - t + Math.Log(a)
+    End Function
+
+    ''' <summary>Sign of Γ(x): 0 at the poles.</summary>
+    Private Shared Function GammaSign(x As Double) As Double
+        If x > 0 Then Return 1
+        If x = Math.Floor(x) Then Return 0
+        Return If(CInt(Math.Floor(x)) Mod 2 = 0, 1, -1)
+    End Function
+#End Region
+
+#Region "符号求导"
+    ''' <summary>
+    ''' Symbolic derivative of the expression f with respect to the variable x, as text. Supports
+    ''' + - * / ^, unary minus, and the functions sin cos tan cot sec csc asin acos atan sinh cosh
+    ''' tanh exp log/ln lg/log10 sqrt abs sign. Simplify cleans up the result (0 and 1 factors,
+    ''' constant folding). A parse error gives "".
+    ''' </summary>
+    Public Function Diff(ByVal f As String, ByVal x As String, Optional ByVal Simplify As Boolean = True) As String
+        Try
+            Dim t As ExprNode = ExprNode.Parse(f)
+            Dim d As ExprNode = ExprNode.Derive(t, x.Trim.ToLower)
+            d = ExprNode.Simplify(d)
+            Return d.ToString
+        Catch ex As Exception
+            Return ""
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' A parsed arithmetic expression: number, variable, operator (+ - * / ^ and "neg") or
+    ''' function call. Parse reads the command line's syntax (a' is the transpose, a.*b and a./b
+    ''' elementwise), and the tree is shared by the symbolic derivative and by the command line's
+    ''' matrix evaluation.
+    ''' </summary>
+    Public Class ExprNode
+        Public Kind As Char          ' "n" number, "v" variable, "o" operator, "f" function
+        Public Value As Double
+        Public Name As String = ""   ' variable / function name or operator text
+        Public Args As New List(Of ExprNode)
+
+        Public Shared Function Num(v As Double) As ExprNode
+            Return New ExprNode With {.Kind = "n"c, .Value = v}
+        End Function
+        Public Shared Function Var(n As String) As ExprNode
+            Return New ExprNode With {.Kind = "v"c, .Name = n}
+        End Function
+        Public Shared Function Op(o As String, ParamArray a() As ExprNode) As ExprNode
+            Dim e As New ExprNode With {.Kind = "o"c, .Name = o}
+            e.Args.AddRange(a)
+            Return e
+        End Function
+        Public Shared Function Fn(n As String, ParamArray a() As ExprNode) As ExprNode
+            Dim e As New ExprNode With {.Kind = "f"c, .Name = n}
+            e.Args.AddRange(a)
+            Return e
+        End Function
+
+#Region "parser"
+        Private src As String
+        Private pos As Integer
+
+        Public Shared Function Parse(s As String) As ExprNode
+            Dim p As New ExprNode With {.src = s.Replace(" ", "").Replace(vbTab, "").Replace("**", "^"), .pos = 0}
+            Dim e As ExprNode = p.PExpr()
+            If p.pos <> p.src.Length Then Throw New FormatException("表达式有误:" & s)
+            Return e
+        End Function
+
+        Private Function Peek() As Char
+            If pos < src.Length Then Return src(pos)
+            Return ChrW(0)
+        End Function
+
+        Private Function PExpr() As ExprNode
+            Dim l As ExprNode = PTerm()
+            While pos < src.Length AndAlso (Peek() = "+"c OrElse Peek() = "-"c)
+                Dim o As Char = Peek() : pos += 1
+                l = Op(o, l, PTerm())
+            End While
+            Return l
+        End Function
+
+        Private Function PTerm() As ExprNode
+            Dim l As ExprNode = PUnary()
+            Do
+                If pos + 1 < src.Length AndAlso src(pos) = "."c AndAlso (src(pos + 1) = "*"c OrElse src(pos + 1) = "/"c) Then
+                    Dim o As String = src.Substring(pos, 2) : pos += 2
+                    l = Op(o, l, PUnary())
+                ElseIf pos < src.Length AndAlso (Peek() = "*"c OrElse Peek() = "/"c OrElse Peek() = "\"c OrElse Peek() = "%"c) Then
+                    Dim o As Char = Peek() : pos += 1
+                    l = Op(o, l, PUnary())
+                Else
+                    Exit Do
+                End If
+            Loop
+            Return l
+        End Function
+
+        Private Function PUnary() As ExprNode
+            If Peek() = "-"c Then pos += 1 : Return Op("neg", PUnary())
+            If Peek() = "+"c Then pos += 1 : Return PUnary()
+            Return PPow()
+        End Function
+
+        Private Function PPow() As ExprNode
+            Dim b As ExprNode = PPostfix()
+            If pos + 1 < src.Length AndAlso src(pos) = "."c AndAlso src(pos + 1) = "^"c Then
+                pos += 2
+                Return Op(".^", b, PUnary())
+            End If
+            If Peek() = "^"c Then
+                pos += 1
+                Return Op("^", b, PUnary())   ' right associative, allows 2^-1
+            End If
+            Return b
+        End Function
+
+        Private Function PPostfix() As ExprNode
+            Dim e As ExprNode = PPrimary()
+            While Peek() = "'"c OrElse Peek() = "!"c
+                If Peek() = "'"c Then e = Op("'", e) Else e = Fn("factorial", e)
+                pos += 1
+            End While
+            Return e
+        End Function
+
+        Private Function PPrimary() As ExprNode
+            Dim c As Char = Peek()
+            If c = "["c Then
+                ' matrix literal: rows separated by ";", elements by ","
+                pos += 1
+                Dim m As New ExprNode With {.Kind = "m"c}
+                Dim row As New ExprNode With {.Kind = "r"c}
+                Do
+                    If Peek() = "]"c Then pos += 1 : Exit Do
+                    If Peek() = ";"c Then
+                        pos += 1
+                        If row.Args.Count > 0 Then m.Args.Add(row)
+                        row = New ExprNode With {.Kind = "r"c}
+                        Continue Do
+                    End If
+                    If Peek() = ","c Then pos += 1 : Continue Do
+                    If pos >= src.Length Then Throw New FormatException("缺少]")
+                    row.Args.Add(PExpr())
+                Loop
+                If row.Args.Count > 0 Then m.Args.Add(row)
+                Return m
+            End If
+            If c = "("c Then
+                pos += 1
+                Dim e As ExprNode = PExpr()
+                If Peek() <> ")"c Then Throw New FormatException("缺少右括号")
+                pos += 1
+                Return e
+            End If
+            If Char.IsDigit(c) OrElse c = "."c Then
+                Dim m As Match = Regex.Match(src.Substring(pos), "^(\d+\.?\d*|\.\d+)([eE][+-]?\d+)?")
+                If Not m.Success Then Throw New FormatException("数字有误")
+                pos += m.Length
+                Return Num(Double.Parse(m.Value, Globalization.CultureInfo.InvariantCulture))
+            End If
+            If Char.IsLetter(c) OrElse c = "_"c Then
+                Dim st As Integer = pos
+                While pos < src.Length AndAlso (Char.IsLetterOrDigit(src(pos)) OrElse src(pos) = "_"c)
+                    pos += 1
+                End While
+                Dim name As String = src.Substring(st, pos - st).ToLower
+                If Peek() = "("c Then
+                    pos += 1
+                    Dim f As ExprNode = Fn(name)
+                    If Peek() <> ")"c Then
+                        f.Args.Add(PExpr())
+                        While Peek() = ","c
+                            pos += 1
+                            f.Args.Add(PExpr())
+                        End While
+                    End If
+                    If Peek() <> ")"c Then Throw New FormatException("缺少右括号")
+                    pos += 1
+                    Return f
+                End If
+                Return Var(name)
+            End If
+            Throw New FormatException("表达式有误")
+        End Function
+#End Region
+
+#Region "derivative"
+        Private Shared Function IsNum(e As ExprNode, v As Double) As Boolean
+            Return e.Kind = "n"c AndAlso e.Value = v
+        End Function
+
+        Public Shared Function DependsOn(e As ExprNode, x As String) As Boolean
+            If e.Kind = "v"c Then Return e.Name = x
+            For Each a As ExprNode In e.Args
+                If DependsOn(a, x) Then Return True
+            Next
+            Return False
+        End Function
+
+        Public Shared Function Derive(e As ExprNode, x As String) As ExprNode
+            If Not DependsOn(e, x) Then Return Num(0)
+            Select Case e.Kind
+                Case "v"c
+                    Return Num(1)
+                Case "o"c
+                    Dim a As ExprNode = e.Args(0)
+                    Dim b As ExprNode = If(e.Args.Count > 1, e.Args(1), Nothing)
+                    Select Case e.Name
+                        Case "neg" : Return Op("neg", Derive(a, x))
+                        Case "+", "-" : Return Op(e.Name, Derive(a, x), Derive(b, x))
+                        Case "*", ".*"
+                            Return Op("+", Op("*", Derive(a, x), b), Op("*", a, Derive(b, x)))
+                        Case "/", "./"
+                            Return Op("/", Op("-", Op("*", Derive(a, x), b), Op("*", a, Derive(b, x))), Op("^", b, Num(2)))
+                        Case "^", ".^"
+                            If Not DependsOn(b, x) Then
+                                Return Op("*", Op("*", b, Op("^", a, Op("-", b, Num(1)))), Derive(a, x))
+                            End If
+                            ' d(a^b) = a^b (b' ln a + b a'/a)
+                            Return Op("*", e, Op("+", Op("*", Derive(b, x), Fn("log", a)), Op("/", Op("*", b, Derive(a, x)), a)))
+                        Case "'"
+                            Return Op("'", Derive(a, x))
+                    End Select
+                Case "f"c
+                    If e.Args.Count <> 1 Then Throw New NotSupportedException(e.Name)
+                    Dim u As ExprNode = e.Args(0)
+                    Dim du As ExprNode = Derive(u, x)
+                    Dim g As ExprNode
+                    Select Case e.Name
+                        Case "sin" : g = Fn("cos", u)
+                        Case "cos" : g = Op("neg", Fn("sin", u))
+                        Case "tan" : g = Op("^", Fn("sec", u), Num(2))
+                        Case "cot" : g = Op("neg", Op("^", Fn("csc", u), Num(2)))
+                        Case "sec" : g = Op("*", Fn("sec", u), Fn("tan", u))
+                        Case "csc" : g = Op("neg", Op("*", Fn("csc", u), Fn("cot", u)))
+                        Case "asin" : g = Op("/", Num(1), Fn("sqrt", Op("-", Num(1), Op("^", u, Num(2)))))
+                        Case "acos" : g = Op("neg", Op("/", Num(1), Fn("sqrt", Op("-", Num(1), Op("^", u, Num(2))))))
+                        Case "atan" : g = Op("/", Num(1), Op("+", Num(1), Op("^", u, Num(2))))
+                        Case "sinh" : g = Fn("cosh", u)
+                        Case "cosh" : g = Fn("sinh", u)
+                        Case "tanh" : g = Op("-", Num(1), Op("^", Fn("tanh", u), Num(2)))
+                        Case "exp" : g = Fn("exp", u)
+                        Case "log", "ln" : g = Op("/", Num(1), u)
+                        Case "lg", "log10" : g = Op("/", Num(1), Op("*", u, Fn("log", Num(10))))
+                        Case "sqrt" : g = Op("/", Num(1), Op("*", Num(2), Fn("sqrt", u)))
+                        Case "abs" : g = Fn("sign", u)
+                        Case "sign" : g = Num(0)
+                        Case Else : Throw New NotSupportedException(e.Name)
+                    End Select
+                    Return Op("*", g, du)
+            End Select
+            Return Num(0)
+        End Function
+
+        ''' <summary>Folds constants and drops 0 and 1 terms.</summary>
+        Public Shared Function Simplify(e As ExprNode) As ExprNode
+            If e.Kind = "n"c OrElse e.Kind = "v"c Then Return e
+            Dim a As New List(Of ExprNode)
+            For Each t As ExprNode In e.Args
+                a.Add(Simplify(t))
+            Next
+            If e.Kind = "f"c Then
+                Dim f As ExprNode = Fn(e.Name, a.ToArray)
+                Return f
+            End If
+            Dim l As ExprNode = a(0)
+            Dim r As ExprNode = If(a.Count > 1, a(1), Nothing)
+            Select Case e.Name
+                Case "neg"
+                    If l.Kind = "n"c Then Return Num(-l.Value)
+                    If l.Kind = "o"c AndAlso l.Name = "neg" Then Return l.Args(0)
+                    Return Op("neg", l)
+                Case "+"
+                    If l.Kind = "n"c AndAlso r.Kind = "n"c Then Return Num(l.Value + r.Value)
+                    If IsNum(l, 0) Then Return r
+                    If IsNum(r, 0) Then Return l
+                    If r.Kind = "o"c AndAlso r.Name = "neg" Then Return Op("-", l, r.Args(0))
+                Case "-"
+                    If l.Kind = "n"c AndAlso r.Kind = "n"c Then Return Num(l.Value - r.Value)
+                    If IsNum(r, 0) Then Return l
+                    If IsNum(l, 0) Then Return Simplify(Op("neg", r))
+                    If r.Kind = "o"c AndAlso r.Name = "neg" Then Return Op("+", l, r.Args(0))
+                Case "*", ".*"
+                    If l.Kind = "n"c AndAlso r.Kind = "n"c Then Return Num(l.Value * r.Value)
+                    If IsNum(l, 0) OrElse IsNum(r, 0) Then Return Num(0)
+                    If IsNum(l, 1) Then Return r
+                    If IsNum(r, 1) Then Return l
+                    If IsNum(l, -1) Then Return Simplify(Op("neg", r))
+                    If IsNum(r, -1) Then Return Simplify(Op("neg", l))
+                    If r.Kind = "n"c Then Return Op(e.Name, r, l)
+                    If l.Kind = "o"c AndAlso l.Name = "neg" Then Return Simplify(Op("neg", Op(e.Name, l.Args(0), r)))
+                    If r.Kind = "o"c AndAlso r.Name = "neg" Then Return Simplify(Op("neg", Op(e.Name, l, r.Args(0))))
+                Case "/", "./"
+                    If l.Kind = "n"c AndAlso r.Kind = "n"c AndAlso r.Value <> 0 Then Return Num(l.Value / r.Value)
+                    If IsNum(l, 0) Then Return Num(0)
+                    If IsNum(r, 1) Then Return l
+                Case "^", ".^"
+                    If l.Kind = "n"c AndAlso r.Kind = "n"c Then Return Num(Math.Pow(l.Value, r.Value))
+                    If IsNum(r, 0) Then Return Num(1)
+                    If IsNum(r, 1) Then Return l
+            End Select
+            Dim o As ExprNode = Op(e.Name)
+            o.Args.AddRange(a)
+            Return o
+        End Function
+#End Region
+
+#Region "printing"
+        Private Shared Function Prec(e As ExprNode) As Integer
+            If e.Kind <> "o"c Then Return 10
+            Select Case e.Name
+                Case "+", "-" : Return 1
+                Case "*", "/", ".*", "./", "\", "%" : Return 2
+                Case "neg" : Return 3
+                Case "^", ".^" : Return 4
+                Case "'" : Return 5
+            End Select
+            Return 10
+        End Function
+
+        Public Overrides Function ToString() As String
+            Select Case Kind
+                Case "n"c
+                    If Value < 0 Then Return "(" & NumToText(Value) & ")"
+                    Return NumToText(Value)
+                Case "v"c
+                    Return Name
+                Case "f"c
+                    Dim parts As New List(Of String)
+                    For Each a As ExprNode In Args
+                        parts.Add(a.ToString)
+                    Next
+                    Return Name & "(" & String.Join(",", parts) & ")"
+            End Select
+            Dim p As Integer = Prec(Me)
+            If Name = "neg" Then Return "-" & Wrap(Args(0), p, False)
+            If Name = "'" Then Return Wrap(Args(0), p, False) & "'"
+            Dim leftStrict As Boolean = (Name = "^" OrElse Name = ".^")
+            Return Wrap(Args(0), p, leftStrict) & Name & Wrap(Args(1), p, Not leftStrict)
+        End Function
+
+        Private Shared Function Wrap(e As ExprNode, p As Integer, strict As Boolean) As String
+            Dim q As Integer = Prec(e)
+            If q < p OrElse (strict AndAlso q = p) Then Return "(" & e.ToString & ")"
+            Return e.ToString
+        End Function
+#End Region
+    End Class
+#End Region
+
 End Class

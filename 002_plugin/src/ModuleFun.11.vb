@@ -118,6 +118,22 @@ Partial Public Module ModuleFun
         HypergeometricU_E = 174
         WhittakerM_E = 180
         WhittakerW_E = 181
+        ''' <summary>Matrix commands of the main window routed through OneVarFun1.</summary>
+        Hess_E = 182
+        Hamilton_E = 183
+        Hankel_E = 184
+    End Enum
+
+    ''' <summary>The special matrices that FormNumber.Eye builds (its tp argument).</summary>
+    Public Enum SpecialMatrixType
+        Eye_E = 1
+        Ones_E = 2
+        Lehmer_E = 4
+        Pascal_E = 6
+        Magic_E = 7
+        Zeros_E = 8
+        Hadamard_E = 9
+        Hilbert_E = 10
     End Enum
 
     Public Delegate Function EnumWindowProc(hWnd As IntPtr, lParam As IntPtr) As Boolean

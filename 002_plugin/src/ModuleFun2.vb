@@ -395,6 +395,11 @@ Public Module ModuleFun2
         HermitePoly_E
         StepFun_E
         WrightOmega_E
+        ' Commands of the main window that share OneVarFun1 / API_Function (not passed to MathLib)
+        MaxIndexInRow_E
+        GeoConvexHull_E
+        GeoLineLength_E
+        GoToFile_E
         '随机数
         RandNorm_E = 200
         RandCauchy_E
