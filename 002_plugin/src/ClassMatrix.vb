@@ -528,6 +528,180 @@ Partial Public Class ClassMatrix
     End Function
 #End Region
 
+
+#Region "文本与数据"
+    ''' <summary>Removes spaces, tabs, line breaks and the separators "," ";" from both ends.</summary>
+    Public Function Trim_(ByVal s As String) As String
+        If s Is Nothing Then Return ""
+        Return s.Trim(" "c, ","c, ";"c, ChrW(9), ChrW(10), ChrW(13))
+    End Function
+
+    ''' <summary>
+    ''' Counts the elements of data in each interval [a, b] given by the rows of intervals (two
+    ''' columns); ret(i, 0) is the count of row i.
+    ''' </summary>
+    Public Sub DataCount(ByRef data(,) As Double, ByRef intervals(,) As Double, ByRef ret(,) As Double)
+        Dim m As Integer = intervals.GetLength(0)
+        ReDim ret(m - 1, 0)
+        For i As Integer = 0 To m - 1
+            Dim a As Double = Math.Min(intervals(i, 0), intervals(i, 1))
+            Dim b As Double = Math.Max(intervals(i, 0), intervals(i, 1))
+            Dim c As Integer = 0
+            For Each v As Double In data
+                If v >= a AndAlso v <= b Then c += 1
+            Next
+            ret(i, 0) = c
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The elements of y that also occur in x (within the tolerance err), in y's order without
+    ''' repeats, as a column; found tells whether there was any.
+    ''' </summary>
+    Public Function DataIntersection(ByRef y(,) As Double, ByRef x(,) As Double, ByVal err As Double, ByRef found As Boolean) As Double(,)
+        Dim l As New List(Of Double)
+        For Each v As Double In y
+            Dim inX As Boolean = False
+            For Each w As Double In x
+                If Math.Abs(v - w) <= err Then inX = True : Exit For
+            Next
+            If Not inX Then Continue For
+            Dim dup As Boolean = False
+            For Each u As Double In l
+                If Math.Abs(u - v) <= err Then dup = True : Exit For
+            Next
+            If Not dup Then l.Add(v)
+        Next
+        found = l.Count > 0
+        Dim r(Math.Max(l.Count, 1) - 1, 0) As Double
+        For i As Integer = 0 To l.Count - 1
+            r(i, 0) = l(i)
+        Next
+        Return r
+    End Function
+#End Region
+
+#Region "复数表达式"
+    ''' <summary>
+    ''' Variables of the complex-number expressions: entries 1..n are the stored variables
+    ''' (PluralRunData), entry 0 is unused.
+    ''' </summary>
+    Public PluralData(0) As Plural
+
+    Private pluralFun_ As HashSet(Of String)
+
+    ''' <summary>Builds the table of functions the complex-number expressions know.</summary>
+    Public Sub InitMapKey()
+        pluralFun_ = New HashSet(Of String) From {"sin", "cos", "tan", "cot", "sec", "csc", "asin", "acos", "atan",
+            "sinh", "cosh", "tanh", "exp", "log", "ln", "lg", "log10", "sqrt", "abs", "arg", "conj", "real", "imag",
+            "pow", "gamma", "erf", "sign"}
+    End Sub
+
+    ''' <summary>
+    ''' Evaluates a complex-number expression (i is the imaginary unit, 2i = 2*i) with the
+    ''' variables of PluralData. False when the expression is not valid.
+    ''' </summary>
+    Public Function PluralRunMain(ByVal expr As String, ByRef re As Double, ByRef im As Double) As Boolean
+        If pluralFun_ Is Nothing Then InitMapKey()
+        Try
+            Dim s As String = Regex.Replace(expr, "(\d|\.)i\b", "$1*i")
+            Dim t As ExprNode = ExprNode.Parse(s)
+            Dim c As Complex = EvalComplex(t)
+            re = c.Real : im = c.Imaginary
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    Private Function EvalComplex(ByVal n As ExprNode) As Complex
+        Select Case n.Kind
+            Case "n"c : Return New Complex(n.Value, 0)
+            Case "v"c
+                If PluralData IsNot Nothing Then
+                    For k As Integer = PluralData.Length - 1 To 0 Step -1
+                        If PluralData(k) IsNot Nothing AndAlso PluralData(k).Name = n.Name Then Return New Complex(PluralData(k).Real, PluralData(k).Imag)
+                    Next
+                End If
+                Select Case n.Name
+                    Case "i" : Return Complex.ImaginaryOne
+                    Case "pi" : Return New Complex(Math.PI, 0)
+                    Case "e" : Return New Complex(Math.E, 0)
+                    Case "inf" : Return New Complex(Double.PositiveInfinity, 0)
+                End Select
+                Throw New ArgumentException(n.Name)
+            Case "o"c
+                Dim a As Complex = EvalComplex(n.Args(0))
+                If n.Name = "neg" Then Return -a
+                If n.Name = "'" Then Return Complex.Conjugate(a)
+                Dim b As Complex = EvalComplex(n.Args(1))
+                Select Case n.Name
+                    Case "+" : Return a + b
+                    Case "-" : Return a - b
+                    Case "*", ".*" : Return a * b
+                    Case "/", "./" : Return a / b
+                    Case "\" : Return b / a
+                    Case "^", ".^" : Return CPow(a, b)
+                    Case "%"
+                        If a.Imaginary <> 0 OrElse b.Imaginary <> 0 Then Throw New ArgumentException("%")
+                        Return New Complex(a.Real - b.Real * Math.Floor(a.Real / b.Real), 0)
+                End Select
+            Case "f"c
+                Dim args As New List(Of Complex)
+                For Each a As ExprNode In n.Args
+                    args.Add(EvalComplex(a))
+                Next
+                If args.Count = 2 AndAlso n.Name = "pow" Then Return CPow(args(0), args(1))
+                If args.Count = 2 AndAlso n.Name = "log" Then Return Complex.Log(args(1)) / Complex.Log(args(0))
+                If args.Count <> 1 Then Throw New ArgumentException(n.Name)
+                Dim z As Complex = args(0)
+                Dim realArg As Boolean = z.Imaginary = 0
+                Select Case n.Name
+                    Case "sin" : Return If(realArg, New Complex(Plural.Sin(z.Real), 0), Complex.Sin(z))
+                    Case "cos" : Return If(realArg, New Complex(Plural.Cos(z.Real), 0), Complex.Cos(z))
+                    Case "tan" : Return If(realArg, New Complex(Plural.Tan(z.Real), 0), Complex.Tan(z))
+                    Case "cot" : Return 1 / Complex.Tan(z)
+                    Case "sec" : Return 1 / Complex.Cos(z)
+                    Case "csc" : Return 1 / Complex.Sin(z)
+                    Case "asin" : Return If(realArg AndAlso Math.Abs(z.Real) <= 1, New Complex(Math.Asin(z.Real), 0), Complex.Asin(z))
+                    Case "acos" : Return If(realArg AndAlso Math.Abs(z.Real) <= 1, New Complex(Math.Acos(z.Real), 0), Complex.Acos(z))
+                    Case "atan" : Return If(realArg, New Complex(Math.Atan(z.Real), 0), Complex.Atan(z))
+                    Case "sinh" : Return Complex.Sinh(z)
+                    Case "cosh" : Return Complex.Cosh(z)
+                    Case "tanh" : Return Complex.Tanh(z)
+                    Case "exp" : Return Complex.Exp(z)
+                    Case "log", "ln" : Return Complex.Log(z)
+                    Case "lg", "log10" : Return Complex.Log10(z)
+                    Case "sqrt" : Return If(realArg AndAlso z.Real >= 0, New Complex(Math.Sqrt(z.Real), 0), Complex.Sqrt(z))
+                    Case "abs" : Return New Complex(Complex.Abs(z), 0)
+                    Case "arg" : Return New Complex(z.Phase, 0)
+                    Case "conj" : Return Complex.Conjugate(z)
+                    Case "real" : Return New Complex(z.Real, 0)
+                    Case "imag" : Return New Complex(z.Imaginary, 0)
+                    Case "sign" : Return New Complex(Math.Sign(z.Real), 0)
+                    Case "gamma"
+                        If realArg Then Return New Complex(GammaReal(z.Real), 0)
+                        Dim g As New Plural(z.Real, z.Imaginary)
+                        Dim r As Plural = g.PluralGamma(g)
+                        Return New Complex(r.Real, r.Imag)
+                    Case "erf"
+                        Dim g As New Plural(z.Real, z.Imaginary)
+                        Dim r As Plural = g.PluralErf(g)
+                        Return New Complex(r.Real, r.Imag)
+                End Select
+        End Select
+        Throw New ArgumentException(n.Name)
+    End Function
+
+    Private Shared Function CPow(a As Complex, b As Complex) As Complex
+        If a.Imaginary = 0 AndAlso b.Imaginary = 0 AndAlso (a.Real >= 0 OrElse b.Real = Math.Floor(b.Real)) Then
+            Return New Complex(Math.Pow(a.Real, b.Real), 0)
+        End If
+        If a = Complex.Zero Then Return Complex.Zero
+        Return Complex.Pow(a, b)
+    End Function
+#End Region
+
 #Region "伪逆与奇异值分解"
     ''' <summary>
     ''' Singular value decomposition A = U·diag(S)·Vᵀ by one-sided Jacobi rotations: U is m×k,

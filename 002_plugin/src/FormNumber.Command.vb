@@ -187,7 +187,7 @@ Partial Public Class FormNumber
 
     Public Sub FileDialog(IniPath As String, IniFile As String, Ents As String, ByRef IsSave As Boolean)
         Dim indx As Integer
-        Dim reg As New System.Text.RegularExpressions.Regex("\.[a-z\d]+|[a-z\d]+", Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Dim reg As New System.Text.RegularExpressions.Regex("\.[a-z\d]+|[a-z\d]+", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         If IniFile <> "" Then
             indx = GetSymIndex(IniFile)
             If indx <> -1 Then IniFile = SymValue_(indx).ArryValue.Item(0)
@@ -344,7 +344,7 @@ Partial Public Class FormNumber
             Case 0
                 indx = GetSymIndex(a)
                 If indx <> -1 Then a = SymValue_(indx).ArryValue.Item(0)
-                Err_ = ApiLoadLibrary(a)
+                Err_ = ModuleFun.ApiLoadLibrary(a)
             Case 1
                 a = getSymMatrix(a)
                 Try

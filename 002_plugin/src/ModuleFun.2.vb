@@ -374,11 +374,11 @@ Partial Public Module ModuleFun
                 sk_ar.Add(New Type_Integral2(AddressOf IntegralFun1D2))
                 Dim odeObj As Type_ODE
                 ' One Type_ODE is created on first use and shared by every later script.
-                If bl.vp IsNot Nothing Then
-                    odeObj = bl.vp
+                If scriptOde_ IsNot Nothing Then
+                    odeObj = scriptOde_
                 Else
-                    odeObj = New Type_ODE(bl.vo.wb)
-                    bl.vp = odeObj
+                    odeObj = New Type_ODE(AddressOf ScriptODE45)
+                    scriptOde_ = odeObj
                 End If
                 sk_ar.Add(odeObj)
                 sk_ar.Add(New Type_Diff(AddressOf DiffFun1D))
@@ -537,6 +537,13 @@ Partial Public Module ModuleFun
         bu.Dispose()
         Rich.Dispose()
     End Sub
+    ''' <summary>The ODE solver handed to compiled scripts (Type_ODE), created once.</summary>
+    Private scriptOde_ As Type_ODE = Nothing
+
+    Private Sub ScriptODE45(fun As ModuleFun2.ODEFunPtr2, x0 As Double, ByRef y0 As Double(), ByRef x As Double(), ByRef y As Double(,))
+        ODE45Solve(fun, x0, y0, x, y)
+    End Sub
+
     Public Function InputBoxStr$(ByRef Tip$, ByRef Title$, ByVal DefaultReturn$, ByRef Fonts As Font)
         Dim form As New Form '输入窗口
         Dim la As New Label '提示

@@ -255,6 +255,14 @@ lab:
     ''' Implicit members continue from the previous one: Matrix=0, Sym=1, Obj=2, UnkownType=3,
     ''' MathString=4, List=7, Data2D=8, then SVM through ByOptFunForVibration take 9 to 14.
     ''' </summary>
+    ''' <summary>Record tags of the variable files (SaveDataToStream): matrix, symbol, object, complex number.</summary>
+    Public Enum VariableType As Byte
+        Data_Matrix = 0
+        Data_ClassSym = 1
+        Data_ClassObj = 2
+        Data_Plural = 255
+    End Enum
+
     Enum ObjectValueType 'Mathtype
         Data_Matrix
         Data_ClassSym

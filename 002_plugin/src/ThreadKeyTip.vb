@@ -98,7 +98,7 @@ Public Class ThreadKeyTip
         For i = 0 To types.Length - 1
             Dim ff As Object = types(i)
             Dim t As Type = ff.GetType()
-            ReflectionNET(t, ll, False)
+            ModuleFun.ReflectionNET(t, ll, False)
             Dim s As String = ff.GetType.ToString
             ' ToString gives the full name, such as "System.Windows.Forms.Button". Cutting after
             ' the last dot leaves "Button".

@@ -1,0 +1,463 @@
+Imports System.Text
+Imports System.Text.RegularExpressions
+
+''' <summary>
+''' Start-up of the main window (Load_Main), command files, the function notes, and the handlers
+''' of the main window's own buttons, lists and menus.
+''' </summary>
+Partial Public Class FormNumber
+
+#Region "启动"
+    ''' <summary>
+    ''' Runs after LoadInformation when the window loads: the first (unnamed) slots of the symbol
+    ''' and object stores, the function names and notes for the input tips (from the help folders
+    ''' Help\矩阵运算 and Help\算式解析 and the command files Data\矩阵运算), and the history file.
+    ''' </summary>
+    Private Sub Load_Main()
+        If SymValue_.Count = 0 Then SymValue_.Add(New ClassSym With {.Name = ""})
+        If ObjVar_.Count = 0 Then ObjVar_.Add(New ClassObj With {.Name = ""})
+        Dim baseDir As String = IO.Path.GetDirectoryName(Application.ExecutablePath)
+        LoadNotes(keyTipMatrix_, IO.Path.Combine(baseDir, "Calculator", "Help", "矩阵运算"))
+        LoadNotes(keyTipMatrix_, IO.Path.Combine(baseDir, "Data", "矩阵运算"))
+        LoadNotes(keyTipPlural_, IO.Path.Combine(baseDir, "Calculator", "Help", "算式解析"))
+        For Each f As String In New String() {"sin", "cos", "tan", "asin", "acos", "atan", "sinh", "cosh", "tanh", "exp", "log", "ln", "lg", "sqrt", "abs", "inv", "det", "trace", "trans"}
+            If Not keyTipMatrix_.isFunKey(f) Then keyTipMatrix_.AddKey(f, True)
+        Next
+        If History = "" Then
+            Try
+                Dim hdir As String = IO.Path.Combine(baseDir, "Calculator")
+                IO.Directory.CreateDirectory(hdir)
+                History = IO.Path.Combine(hdir, "History.txt")
+                HistoryPlural = IO.Path.Combine(hdir, "HistoryPlural.txt")
+            Catch ex As Exception
+                History = ""
+            End Try
+        End If
+    End Sub
+
+    ''' <summary>Each file NAME.* of dir is a function; its first line is the note shown while typing.</summary>
+    Private Shared Sub LoadNotes(ByVal tip As ClassKeyTip, ByVal dir As String)
+        If Not IO.Directory.Exists(dir) Then Exit Sub
+        For Each f As String In IO.Directory.GetFiles(dir)
+            Dim name As String = IO.Path.GetFileNameWithoutExtension(f).ToLower
+            If name = "" OrElse tip.mapNote_.ContainsKey(name) Then Continue For
+            Dim note As String = ""
+            Try
+                Using r As New IO.StreamReader(f, True)
+                    note = r.ReadLine()
+                End Using
+            Catch ex As Exception
+            End Try
+            tip.mapNote_(name) = If(note, "")
+            tip.AddKey(name, True)
+        Next
+    End Sub
+
+    ''' <summary>Runs the command file path (command lines, see RunProgromCode).</summary>
+    Private Sub RunMyCode_(ByVal path As String, ByVal isHide As Boolean, ByRef e As KeyEventArgs)
+        If Not My.Computer.FileSystem.FileExists(path) Then
+            DispContant("文件不存在:" & path, True)
+            Exit Sub
+        End If
+        Dim code As String = My.Computer.FileSystem.ReadAllText(path, Run_Function.GetFileEncoding(path))
+        If isHide Then Me.Hide()
+        RunProgromCode(code, e)
+    End Sub
+
+    ''' <summary>Compiles and runs VB.NET code (RunExe's "_vbCode:"); its result is shown.</summary>
+    Private Sub RunVBNETCode(ByVal code As String, ByVal entry As String, ByRef e As KeyEventArgs)
+        Dim r As String = RunCode(code, True)
+        If r <> "" Then DispContant(r, True)
+    End Sub
+
+    ''' <summary>Sets the font of the command and expression boxes (settings file).</summary>
+    Private Sub SetFont(ByVal f As Font)
+        If f Is Nothing Then Exit Sub
+        RichTextBox_math1.Font = f
+        RichTextBox_express.Font = f
+        RichTextBox_HighlightFunction.Font = f
+    End Sub
+
+    ''' <summary>A key of the on-screen keypad types its text into the active box.</summary>
+    Private Sub ButtonClick(ByVal sender As Object, ByVal e As EventArgs)
+        Dim b As Button = TryCast(sender, Button)
+        If b Is Nothing Then Exit Sub
+        Dim box As RichTextBox = If(RichTextBox_express.Visible, RichTextBox_express, RichTextBox_math1)
+        box.SelectedText = b.Text
+        box.Focus()
+    End Sub
+#End Region
+
+#Region "提示"
+    ''' <summary>"2(" → "2*(" (a number before a bracket means a product).</summary>
+    Private Function ReplaceData(ByVal m As Match) As String
+        Return m.Value & "*"
+    End Function
+
+    ''' <summary>")2" → ")*2", ")(" → ")*(".</summary>
+    Private Function ReplaceData2(ByVal m As Match) As String
+        Return "*" & m.Value
+    End Function
+
+    ''' <summary>"{text&lt;link&gt;}" in a note shows as text.</summary>
+    Public Function NoteRep(ByVal m As Match) As String
+        Dim v As String = m.Value
+        Dim i As Integer = v.IndexOf("<"c)
+        If i < 1 Then Return v
+        Return v.Substring(1, i - 1)
+    End Function
+
+    ''' <summary>
+    ''' While a function call is typed, shows its note (first line of its help file) under the
+    ''' caret; isMatrix picks the matrix or the complex-number functions.
+    ''' </summary>
+    Private Sub ShowNote(ByVal obj As RichTextBox, ByVal isMatrix As Boolean)
+        If Not IsShowNote OrElse PopIsTrue Then RichTextBox_Note.Hide() : Exit Sub
+        Try
+            Dim row As Integer = obj.GetLineFromCharIndex(obj.SelectionStart)
+            If row < 0 OrElse row >= obj.Lines.Length Then RichTextBox_Note.Hide() : Exit Sub
+            Dim lineText As String = obj.Lines(row)
+            Dim col As Integer = obj.SelectionStart - obj.GetFirstCharIndexFromLine(row)
+            If col < lineText.Length Then lineText = lineText.Substring(0, Math.Max(col, 0))
+            Dim fun As Match = RegNote.Match(lineText)
+            Dim tip As ClassKeyTip = If(isMatrix, keyTipMatrix_, keyTipPlural_)
+            If Not fun.Success OrElse Not tip.mapNote_.ContainsKey(fun.Value.ToLower) Then RichTextBox_Note.Hide() : Exit Sub
+            Dim note As String = tip.mapNote_(fun.Value.ToLower)
+            If note = "" Then RichTextBox_Note.Hide() : Exit Sub
+            RichTextBox_Note.Text = RegNoteClc.Replace(note, AddressOf NoteRep)
+            Dim p As Point = obj.GetPositionFromCharIndex(obj.GetFirstCharIndexFromLine(row) + fun.Index)
+            RichTextBox_Note.Left = obj.Left + p.X + 2
+            RichTextBox_Note.Top = obj.Top + p.Y + CInt(obj.Font.Height * 1.5)
+            RichTextBox_Note.Show()
+            RichTextBox_Note.BringToFront()
+        Catch ex As Exception
+            RichTextBox_Note.Hide()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' After highlighting: shows the list of variable and function names that start with the word
+    ''' being typed (ListBox1 for the command box, ListBox2 for the expression box).
+    ''' </summary>
+    Private Sub PopUpSk(ByVal obj As RichTextBox)
+        If PopIsTrue OrElse Not IsNoteOK Then Exit Sub
+        Dim lb As ListBox = If(obj Is RichTextBox_express, ListBox2, ListBox1)
+        Dim tip As ClassKeyTip = If(obj Is RichTextBox_express, keyTipPlural_, keyTipMatrix_)
+        Try
+            Dim st As Integer = obj.SelectionStart
+            Dim i As Integer = st
+            While i > 0 AndAlso (Char.IsLetterOrDigit(obj.Text(i - 1)) OrElse obj.Text(i - 1) = "_"c)
+                i -= 1
+            End While
+            Dim word As String = obj.Text.Substring(i, st - i)
+            If word.Length < 2 OrElse Char.IsDigit(word(0)) Then lb.Hide() : Exit Sub
+            Dim res() As String = Nothing
+            If Not tip.GetTip(word, res) OrElse res Is Nothing OrElse res.Length = 0 Then lb.Hide() : Exit Sub
+            lb.Items.Clear()
+            For Each s As String In res
+                If s IsNot Nothing AndAlso s <> "" AndAlso s.ToLower <> word.ToLower Then lb.Items.Add(s)
+                If lb.Items.Count >= 30 Then Exit For
+            Next
+            If lb.Items.Count = 0 Then lb.Hide() : Exit Sub
+            Dim p As Point = obj.GetPositionFromCharIndex(i)
+            lb.Left = obj.Left + p.X
+            lb.Top = obj.Top + p.Y + obj.Font.Height + 4
+            lb.Height = Math.Min(lb.Items.Count, 8) * lb.ItemHeight + 6
+            lb.Tag = i
+            lb.Show()
+            lb.BringToFront()
+        Catch ex As Exception
+            lb.Hide()
+        End Try
+    End Sub
+
+    ''' <summary>Puts the chosen name of a tip list in place of the word being typed.</summary>
+    Private Sub AcceptTip(ByVal lb As ListBox, ByVal obj As RichTextBox)
+        If lb.SelectedItem Is Nothing Then lb.Hide() : obj.Focus() : Exit Sub
+        Dim st As Integer = If(TypeOf lb.Tag Is Integer, CInt(lb.Tag), obj.SelectionStart)
+        Dim en As Integer = obj.SelectionStart
+        If st > en Then st = en
+        PopIsTrue = True
+        obj.SelectionStart = st
+        obj.SelectionLength = en - st
+        obj.SelectedText = CStr(lb.SelectedItem)
+        PopIsTrue = False
+        lb.Hide()
+        obj.Focus()
+    End Sub
+#End Region
+
+#Region "Case_i"
+    ''' <summary>
+    ''' Commands starting with i: inv(A) inverse, isprime(n) prime test (element by element),
+    ''' imag/integer helpers, int(A) rounding toward zero; anything else is tried as a variable
+    ''' index or reported as an unknown command by 命令2补充.
+    ''' </summary>
+    Private Sub Case_i(ByRef comment As String, ByRef arry() As String, ByRef n As Integer, ByRef IsRun As Boolean, ByRef e As KeyEventArgs)
+        Select Case comment
+            Case "inv"
+                If n <> 1 Then DispContant("Inv只接受1个参数", False) : Exit Select
+                Dim p As Matrix = Nothing
+                If Not GetMatrixFromVar(arry(0), 1, p) Then Exit Select
+                Try
+                    ShowMatrix(EvalMatrix("inv(" & arry(0) & ")"), 0)
+                Catch ex As Exception
+                    DispContant(ex.Message, False)
+                End Try
+            Case "isprime"
+                If n <> 1 Then DispContant("IsPrime只接受1个参数", False) : Exit Select
+                Dim p As Matrix = Nothing
+                If Not GetMatrixFromVar(arry(0), 1, p) Then Exit Select
+                Dim r(p.K1.GetLength(0) - 1, p.K1.GetLength(1) - 1) As Double
+                For i As Integer = 0 To r.GetLength(0) - 1
+                    For j As Integer = 0 To r.GetLength(1) - 1
+                        Dim v As Double = p.K1(i, j)
+                        Dim isP As Boolean = v >= 2 AndAlso v = Math.Floor(v)
+                        If isP Then
+                            Dim q As Long = CLng(v)
+                            Dim d As Long = 2
+                            While d * d <= q
+                                If q Mod d = 0 Then isP = False : Exit While
+                                d += 1
+                            End While
+                        End If
+                        r(i, j) = If(isP, 1, 0)
+                    Next
+                Next
+                ShowMatrix(r, 0)
+            Case "int", "integer"
+                If n <> 1 Then DispContant("Int只接受1个参数", False) : Exit Select
+                Dim p As Matrix = Nothing
+                If Not GetMatrixFromVar(arry(0), 1, p) Then Exit Select
+                Dim r(,) As Double = Nothing
+                Int1(p.K1, p.K1.GetLength(0), r)
+                If r Is Nothing Then DispContant("数值超出整数范围", False) Else ShowMatrix(r, 0)
+            Case Else
+                IsRun = True
+        End Select
+    End Sub
+#End Region
+
+#Region "处理程序"
+    Private Sub Button3_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button3.Click
+        If RichTextBox_express.Visible Then
+            RichTextBox_express_KeyDown(RichTextBox_express, New KeyEventArgs(Keys.Enter))
+            RichTextBox_express.AppendText(vbCrLf)
+        Else
+            RichTextBox_math1.SelectionStart = RichTextBox_math1.TextLength
+            RunCaretLine()
+        End If
+    End Sub
+
+    ''' <summary>← deletes the character before the caret.</summary>
+    Private Sub Button2_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button2.Click
+        Dim box As RichTextBox = If(RichTextBox_express.Visible, RichTextBox_express, RichTextBox_math1)
+        If box.SelectionLength = 0 AndAlso box.SelectionStart > 0 Then
+            box.SelectionStart -= 1
+            box.SelectionLength = 1
+        End If
+        box.SelectedText = ""
+        box.Focus()
+    End Sub
+
+    ''' <summary>U/d shows or hides the keypad.</summary>
+    Private Sub Button_Trans_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button_Trans.Click
+        Panel_Key.Visible = Not Panel_Key.Visible
+    End Sub
+
+    Private Sub ContextMenuStrip11_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip11.Opening
+        Dim hasSel As Boolean = RichTextBox_math1.SelectionLength > 0
+        复制ToolStripMenuItem10.Enabled = hasSel
+        剪切ToolStripMenuItem10.Enabled = hasSel
+        粘贴ToolStripMenuItem10.Enabled = Clipboard.ContainsText
+    End Sub
+
+    Private Sub ContextMenuStrip13_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip13.Opening
+        Dim hasSel As Boolean = RichTextBox_express.SelectionLength > 0
+        复制ToolStripMenuItem12.Enabled = hasSel
+        剪切ToolStripMenuItem12.Enabled = hasSel
+        粘贴ToolStripMenuItem12.Enabled = Clipboard.ContainsText
+    End Sub
+
+    Private Sub ListBox1_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles ListBox1.DoubleClick
+        AcceptTip(ListBox1, RichTextBox_math1)
+    End Sub
+
+    Private Sub ListBox1_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles ListBox1.KeyDown
+        If e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Tab Then
+            e.SuppressKeyPress = True : AcceptTip(ListBox1, RichTextBox_math1)
+        ElseIf e.KeyCode = Keys.Escape Then
+            ListBox1.Hide() : RichTextBox_math1.Focus()
+        End If
+    End Sub
+
+    Private Sub ListBox2_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles ListBox2.DoubleClick
+        AcceptTip(ListBox2, RichTextBox_express)
+    End Sub
+
+    Private Sub ListBox2_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles ListBox2.KeyDown
+        If e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Tab Then
+            e.SuppressKeyPress = True : AcceptTip(ListBox2, RichTextBox_express)
+        ElseIf e.KeyCode = Keys.Escape Then
+            ListBox2.Hide() : RichTextBox_express.Focus()
+        End If
+    End Sub
+
+    Private Sub RichTextBox_LinkClicked(ByVal sender As Object, ByVal e As LinkClickedEventArgs) Handles RichTextBox_math1.LinkClicked, RichTextBox_express.LinkClicked
+        OpenLink(e.LinkText)
+    End Sub
+
+    Private Sub OpenLink(ByVal link As String)
+        Try
+            Process.Start(link)
+        Catch ex As Exception
+            DispContant("无法打开:" & link, True)
+        End Try
+    End Sub
+
+    Private Sub MathWorldToolStripMenuItem1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MathWorldToolStripMenuItem1.Click
+        OpenLink("https://mathworld.wolfram.com/")
+    End Sub
+
+    Private Sub MathicsToolStripMenuItem2_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MathicsToolStripMenuItem2.Click
+        OpenLink("https://mathics.org/")
+    End Sub
+
+    ''' <summary>矩阵运算 (index 0) uses the command box, 算式解析 (1) the complex-number expression box.</summary>
+    Private Sub ToolStripComboBox_Type_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripComboBox_Type.SelectedIndexChanged, ToolStripComboBox_Type.TextChanged
+        Dim plural As Boolean = ToolStripComboBox_Type.SelectedIndex = 1 OrElse ToolStripComboBox_Type.Text = "算式解析"
+        RichTextBox_Note.Hide() : ListBox1.Hide() : ListBox2.Hide()
+        If plural Then
+            RichTextBox_express.Show() : RichTextBox_express.BringToFront() : RichTextBox_math1.Hide()
+            RichTextBox_express.Focus()
+        Else
+            RichTextBox_math1.Show() : RichTextBox_math1.BringToFront() : RichTextBox_express.Hide()
+            RichTextBox_math1.Focus()
+        End If
+    End Sub
+
+    Private Sub ToolStripDropDownButton1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripDropDownButton1.Click
+        ToolStripDropDownButton1.ShowDropDown()
+    End Sub
+
+    ''' <summary>命令帮助: the help of the command under the caret (or the help window).</summary>
+    Private Sub CommandHelp_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripMenuItem1.Click, ToolStripMenuItem2.Click, ToolStripMenuItem10.Click
+        Dim box As RichTextBox = If(sender Is ToolStripMenuItem2, RichTextBox_express, RichTextBox_math1)
+        Dim word As String = box.SelectedText.Trim
+        If word = "" Then
+            Dim row As Integer = box.GetLineFromCharIndex(box.SelectionStart)
+            If row >= 0 AndAlso row < box.Lines.Length Then
+                Dim m As Match = Regex.Match(box.Lines(row), "[A-Za-z_][A-Za-z0-9_]*")
+                If m.Success Then word = m.Value
+            End If
+        End If
+        ShowCommandHelp(word.ToLower, box Is RichTextBox_math1)
+    End Sub
+
+    ''' <summary>Shows the help text of a command (its help file), or lists the known commands.</summary>
+    Public Sub ShowCommandHelp(ByVal word As String, ByVal isMatrix As Boolean)
+        Dim tip As ClassKeyTip = If(isMatrix, keyTipMatrix_, keyTipPlural_)
+        Dim dir As String = If(isMatrix, DirectoryNoteMatrix, DirectoryNotePlural)
+        If word <> "" AndAlso dir <> "" Then
+            For Each ext As String In New String() {"", ".txt", ".sk"}
+                Dim f As String = dir & word & ext
+                If My.Computer.FileSystem.FileExists(f) Then
+                    DispContant(My.Computer.FileSystem.ReadAllText(f, Run_Function.GetFileEncoding(f)).TrimEnd, True)
+                    Exit Sub
+                End If
+            Next
+        End If
+        If word <> "" AndAlso tip.mapNote_.ContainsKey(word) Then
+            DispContant(tip.mapNote_(word), True)
+            Exit Sub
+        End If
+        Dim names As New List(Of String)(tip.mapNote_.Keys)
+        names.Sort()
+        DispContant(If(word = "", "", "没有" & word & "的帮助. ") & "命令: " & String.Join(", ", names), True)
+    End Sub
+
+    ''' <summary>打开: runs a command file.</summary>
+    Private Sub ToolStripMenuItem18_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripMenuItem18.Click
+        Using d As New OpenFileDialog
+            d.Filter = "命令文件|*.txt;*.sk;*.m|所有文件|*.*"
+            If d.ShowDialog <> DialogResult.OK Then Exit Sub
+            RunMyCode_(d.FileName, False, Nothing)
+        End Using
+        RichTextBox_math1.AppendText(vbCrLf)
+    End Sub
+
+    ''' <summary>保存: saves the text of the command box.</summary>
+    Private Sub ToolStripMenuItem19_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripMenuItem19.Click
+        Using d As New SaveFileDialog
+            d.Filter = "命令文件|*.txt|所有文件|*.*"
+            If d.ShowDialog <> DialogResult.OK Then Exit Sub
+            My.Computer.FileSystem.WriteAllText(d.FileName, RichTextBox_math1.Text, False, Encoding.UTF8)
+        End Using
+    End Sub
+
+    Private Sub 停止ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles 停止ToolStripMenuItem.Click
+        StopRun_ = True
+        playStop = True
+    End Sub
+
+    Private Sub 全选ToolStripMenuItem10_Click(ByVal sender As Object, ByVal e As EventArgs) Handles 全选ToolStripMenuItem10.Click
+        RichTextBox_math1.SelectAll()
+    End Sub
+
+    Private Sub 剪切ToolStripMenuItem10_Click(ByVal sender As Object, ByVal e As EventArgs) Handles 剪切ToolStripMenuItem10.Click
+        RichTextBox_math1.Cut()
+    End Sub
+
+    Private Sub 复制ToolStripMenuItem10_Click(ByVal sender As Object, ByVal e As EventArgs) Handles 复制ToolStripMenuItem10.Click
+        RichTextBox_math1.Copy()
+    End Sub
+
+    Private Sub 清空ToolStripMenuItem10_Click(ByVal sender As Object, ByVal e As EventArgs) Handles 清空ToolStripMenuItem10.Click
+        RichTextBox_math1.Clear()
+    End Sub
+
+    Private Sub 粘贴ToolStripMenuItem10_Click(ByVal sender As Object, ByVal e As EventArgs) Handles 粘贴ToolStripMenuItem10.Click
+        Paste_Rixh(RichTextBox_math1, Clipboard.GetText, False)
+    End Sub
+
+    ''' <summary>添加……: adds a command file (NAME.txt with the command's note) to the command tips.</summary>
+    Private Sub 添加ToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles 添加ToolStripMenuItem.Click
+        Using d As New OpenFileDialog
+            d.Filter = "命令说明|*.txt;*.sk|所有文件|*.*"
+            If d.ShowDialog <> DialogResult.OK Then Exit Sub
+            Dim dir As String = IO.Path.Combine(IO.Path.GetDirectoryName(Application.ExecutablePath), "Calculator", "Help", "矩阵运算")
+            IO.Directory.CreateDirectory(dir)
+            Dim target As String = IO.Path.Combine(dir, IO.Path.GetFileName(d.FileName))
+            IO.File.Copy(d.FileName, target, True)
+            LoadNotes(keyTipMatrix_, dir)
+            DispContant("已添加:" & IO.Path.GetFileNameWithoutExtension(d.FileName), True)
+        End Using
+    End Sub
+
+    ''' <summary>执行代码: runs the selected lines of the command box, or the code of an open code editor.</summary>
+    Private Sub ToolStripButton1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripButton1.Click
+        Dim code As String = RichTextBox_math1.SelectedText
+        If code.Trim = "" Then
+            For Each f As Form In Application.OpenForms
+                If TypeOf f Is FormProgram Then
+                    Dim rc As Control() = f.Controls.Find("RichTextBox_Code", True)
+                    If rc.Length > 0 Then code = rc(0).Text
+                    Exit For
+                End If
+            Next
+        End If
+        If code.Trim = "" Then
+            Using d As New OpenFileDialog
+                d.Filter = "命令文件|*.txt;*.sk;*.m|所有文件|*.*"
+                If d.ShowDialog <> DialogResult.OK Then Exit Sub
+                RunMyCode_(d.FileName, False, Nothing)
+            End Using
+        Else
+            RichTextBox_math1.SelectionStart = RichTextBox_math1.TextLength
+            RunProgromCode(code, Nothing)
+        End If
+        RichTextBox_math1.AppendText(vbCrLf)
+    End Sub
+#End Region
+
+End Class
