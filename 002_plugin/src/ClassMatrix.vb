@@ -702,6 +702,708 @@ Partial Public Class ClassMatrix
     End Function
 #End Region
 
+#Region "矩阵分解"
+    Private Shared Function Eye_(n As Integer) As Double(,)
+        Dim r(n - 1, n - 1) As Double
+        For i As Integer = 0 To n - 1
+            r(i, i) = 1
+        Next
+        Return r
+    End Function
+
+    Private Shared Function MulM(a(,) As Double, b(,) As Double) As Double(,)
+        Dim ra As Integer = a.GetLength(0), ca As Integer = a.GetLength(1), cb As Integer = b.GetLength(1)
+        Dim r(ra - 1, cb - 1) As Double
+        For i As Integer = 0 To ra - 1
+            For k As Integer = 0 To ca - 1
+                Dim v As Double = a(i, k)
+                If v = 0 Then Continue For
+                For j As Integer = 0 To cb - 1
+                    r(i, j) += v * b(k, j)
+                Next
+            Next
+        Next
+        Return r
+    End Function
+
+    Private Shared Function TransM(a(,) As Double) As Double(,)
+        Dim r(a.GetLength(1) - 1, a.GetLength(0) - 1) As Double
+        For i As Integer = 0 To a.GetLength(0) - 1
+            For j As Integer = 0 To a.GetLength(1) - 1
+                r(j, i) = a(i, j)
+            Next
+        Next
+        Return r
+    End Function
+
+    ''' <summary>1: symmetric positive definite, 0: symmetric only, -1: not symmetric (or not square).</summary>
+    Public Function Math_Matrix_SPD(ByVal A(,) As Double) As Integer
+        Dim n As Integer = A.GetLength(0)
+        If n <> A.GetLength(1) Then Return -1
+        For i As Integer = 0 To n - 1
+            For j As Integer = i + 1 To n - 1
+                If Math.Abs(A(i, j) - A(j, i)) > 1.0E-12 * (1 + Math.Abs(A(i, j))) Then Return -1
+            Next
+        Next
+        Dim L(,) As Double = Nothing
+        Return If(Math_Matrix_LLt(A, L), 1, 0)
+    End Function
+
+    ''' <summary>Cholesky factor: A = L·Lᵀ with L lower triangular. False when A is not positive definite.</summary>
+    Public Function Math_Matrix_LLt(ByVal A(,) As Double, ByRef L(,) As Double) As Boolean
+        Dim n As Integer = A.GetLength(0)
+        If n <> A.GetLength(1) Then Return False
+        Dim r(n - 1, n - 1) As Double
+        For j As Integer = 0 To n - 1
+            Dim s As Double = A(j, j)
+            For k As Integer = 0 To j - 1
+                s -= r(j, k) * r(j, k)
+            Next
+            If s <= 0 OrElse Double.IsNaN(s) Then Return False
+            r(j, j) = Math.Sqrt(s)
+            For i As Integer = j + 1 To n - 1
+                Dim t As Double = A(i, j)
+                For k As Integer = 0 To j - 1
+                    t -= r(i, k) * r(j, k)
+                Next
+                r(i, j) = t / r(j, j)
+            Next
+        Next
+        L = r
+        Return True
+    End Function
+
+    ''' <summary>A = L·U without pivoting, L with unit diagonal (Doolittle); n is the size.</summary>
+    Public Function Math_Matrix_LU(ByVal A(,) As Double, ByVal n As Integer, ByRef L(,) As Double, ByRef U(,) As Double) As Boolean
+        n = A.GetLength(0)
+        Dim l_(n - 1, n - 1) As Double, u_(n - 1, n - 1) As Double
+        For i As Integer = 0 To n - 1
+            For k As Integer = i To n - 1
+                Dim s As Double = A(i, k)
+                For j As Integer = 0 To i - 1
+                    s -= l_(i, j) * u_(j, k)
+                Next
+                u_(i, k) = s
+            Next
+            If Math.Abs(u_(i, i)) < 1.0E-300 Then Return False
+            l_(i, i) = 1
+            For k As Integer = i + 1 To n - 1
+                Dim s As Double = A(k, i)
+                For j As Integer = 0 To i - 1
+                    s -= l_(k, j) * u_(j, i)
+                Next
+                l_(k, i) = s / u_(i, i)
+            Next
+        Next
+        L = l_ : U = u_
+        Return True
+    End Function
+
+    ''' <summary>A = L·U without pivoting, U with unit diagonal (Crout).</summary>
+    Public Function Math_Matrix_LU2(ByVal A(,) As Double, ByVal n As Integer, ByRef L(,) As Double, ByRef U(,) As Double) As Boolean
+        Dim lt(,) As Double = Nothing, ut(,) As Double = Nothing
+        ' Crout of A is the transpose of Doolittle of Aᵀ
+        If Not Math_Matrix_LU(TransM(A), n, lt, ut) Then Return False
+        L = TransM(ut) : U = TransM(lt)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' P·A = L·U with partial (row) pivoting; n is the last index. crout True gives U a unit
+    ''' diagonal instead of L.
+    ''' </summary>
+    Public Function Math_Matrix_LUP(ByVal A(,) As Double, ByRef U(,) As Double, ByRef L(,) As Double, ByRef P(,) As Double, ByVal n As Integer, ByVal crout As Boolean) As Boolean
+        Dim sz As Integer = A.GetLength(0)
+        Dim a_(,) As Double = CType(A.Clone, Double(,))
+        Dim perm(sz - 1) As Integer
+        For i As Integer = 0 To sz - 1
+            perm(i) = i
+        Next
+        Dim l_(sz - 1, sz - 1) As Double
+        For k As Integer = 0 To sz - 1
+            Dim pv As Integer = k
+            For i As Integer = k + 1 To sz - 1
+                If Math.Abs(a_(i, k)) > Math.Abs(a_(pv, k)) Then pv = i
+            Next
+            If Math.Abs(a_(pv, k)) < 1.0E-300 Then Return False
+            If pv <> k Then
+                For j As Integer = 0 To sz - 1
+                    Dim t As Double = a_(k, j) : a_(k, j) = a_(pv, j) : a_(pv, j) = t
+                    t = l_(k, j) : l_(k, j) = l_(pv, j) : l_(pv, j) = t
+                Next
+                Dim ti As Integer = perm(k) : perm(k) = perm(pv) : perm(pv) = ti
+            End If
+            For i As Integer = k + 1 To sz - 1
+                Dim f As Double = a_(i, k) / a_(k, k)
+                l_(i, k) = f
+                For j As Integer = k To sz - 1
+                    a_(i, j) -= f * a_(k, j)
+                Next
+            Next
+        Next
+        Dim u_(sz - 1, sz - 1) As Double, p_(sz - 1, sz - 1) As Double
+        For i As Integer = 0 To sz - 1
+            l_(i, i) = 1
+            p_(i, perm(i)) = 1
+            For j As Integer = i To sz - 1
+                u_(i, j) = a_(i, j)
+            Next
+        Next
+        If crout Then
+            ' move the diagonal of U into L
+            For i As Integer = 0 To sz - 1
+                Dim d As Double = u_(i, i)
+                For j As Integer = i To sz - 1
+                    u_(i, j) /= d
+                Next
+                For k As Integer = i To sz - 1
+                    l_(k, i) *= d
+                Next
+            Next
+        End If
+        U = u_ : L = l_ : P = p_
+        Return True
+    End Function
+
+    ''' <summary>P·A·Q = L·U with full pivoting (rows P, columns Q); n is the last index.</summary>
+    Public Function Math_Matrix_LUPQ(ByVal A(,) As Double, ByRef U(,) As Double, ByRef L(,) As Double, ByRef Q(,) As Double, ByRef P(,) As Double, ByVal n As Integer, ByVal crout As Boolean) As Boolean
+        Dim sz As Integer = A.GetLength(0)
+        Dim a_(,) As Double = CType(A.Clone, Double(,))
+        Dim pr(sz - 1) As Integer, pc(sz - 1) As Integer
+        For i As Integer = 0 To sz - 1
+            pr(i) = i : pc(i) = i
+        Next
+        Dim l_(sz - 1, sz - 1) As Double
+        For k As Integer = 0 To sz - 1
+            Dim bi As Integer = k, bj As Integer = k
+            For i As Integer = k To sz - 1
+                For j As Integer = k To sz - 1
+                    If Math.Abs(a_(i, j)) > Math.Abs(a_(bi, bj)) Then bi = i : bj = j
+                Next
+            Next
+            If Math.Abs(a_(bi, bj)) < 1.0E-300 Then Return False
+            If bi <> k Then
+                For j As Integer = 0 To sz - 1
+                    Dim t As Double = a_(k, j) : a_(k, j) = a_(bi, j) : a_(bi, j) = t
+                    t = l_(k, j) : l_(k, j) = l_(bi, j) : l_(bi, j) = t
+                Next
+                Dim ti As Integer = pr(k) : pr(k) = pr(bi) : pr(bi) = ti
+            End If
+            If bj <> k Then
+                For i As Integer = 0 To sz - 1
+                    Dim t As Double = a_(i, k) : a_(i, k) = a_(i, bj) : a_(i, bj) = t
+                Next
+                Dim ti As Integer = pc(k) : pc(k) = pc(bj) : pc(bj) = ti
+            End If
+            For i As Integer = k + 1 To sz - 1
+                Dim f As Double = a_(i, k) / a_(k, k)
+                l_(i, k) = f
+                For j As Integer = k To sz - 1
+                    a_(i, j) -= f * a_(k, j)
+                Next
+            Next
+        Next
+        Dim u_(sz - 1, sz - 1) As Double, p_(sz - 1, sz - 1) As Double, q_(sz - 1, sz - 1) As Double
+        For i As Integer = 0 To sz - 1
+            l_(i, i) = 1
+            p_(i, pr(i)) = 1
+            q_(pc(i), i) = 1
+            For j As Integer = i To sz - 1
+                u_(i, j) = a_(i, j)
+            Next
+        Next
+        If crout Then
+            For i As Integer = 0 To sz - 1
+                Dim d As Double = u_(i, i)
+                For j As Integer = i To sz - 1
+                    u_(i, j) /= d
+                Next
+                For k As Integer = i To sz - 1
+                    l_(k, i) *= d
+                Next
+            Next
+        End If
+        U = u_ : L = l_ : P = p_ : Q = q_
+        Return True
+    End Function
+
+    ''' <summary>Inverse of a square matrix; False when singular.</summary>
+    Public Function MatrixInv(ByVal A(,) As Double, ByRef ret(,) As Double) As Boolean
+        Dim n As Integer = A.GetLength(0)
+        If n <> A.GetLength(1) Then Return False
+        Dim ok As Boolean
+        Dim r(,) As Double = Math_Matrix_Div_Gauss(A, Eye_(n), ok)
+        If Not ok Then Return False
+        ret = r
+        Return True
+    End Function
+
+    ''' <summary>Trace (sum of the diagonal).</summary>
+    Public Function Math_Matrix_Trace(ByVal A(,) As Double, ByVal n As Integer) As Double
+        Dim s As Double = 0
+        For i As Integer = 0 To Math.Min(A.GetLength(0), A.GetLength(1)) - 1
+            s += A(i, i)
+        Next
+        Return s
+    End Function
+
+    ''' <summary>Product of all elements.</summary>
+    Public Function Math_MulSum(ByVal A(,) As Double, ByVal m As Integer, ByVal len As Integer) As Double
+        Dim p As Double = 1
+        For Each v As Double In A
+            p *= v
+        Next
+        Return p
+    End Function
+
+    ''' <summary>Area of the polygon whose vertices are the columns of a 2×n matrix (shoelace formula).</summary>
+    Public Function POlyArea(ByVal A(,) As Double) As Double
+        Dim n As Integer = A.GetLength(1)
+        Dim s As Double = 0
+        For i As Integer = 0 To n - 1
+            Dim j As Integer = (i + 1) Mod n
+            s += A(0, i) * A(1, j) - A(0, j) * A(1, i)
+        Next
+        Return Math.Abs(s) / 2
+    End Function
+
+    ''' <summary>Pseudo-inverse; returns its row count (the columns of A), 0 on failure.</summary>
+    Public Function Math_Matrix_Pinv2(ByVal A(,) As Double, ByVal tol As Double, ByVal m As Integer, ByRef ret(,) As Double) As Integer
+        If Not Math_Matrix_Pinv(A, ret) Then Return 0
+        Return ret.GetLength(0)
+    End Function
+
+    ''' <summary>Symmetric square root of a symmetric positive semi-definite matrix (through its eigenvectors).</summary>
+    Private Shared Function SqrtSym(S(,) As Double) As Double(,)
+        Dim U(,) As Double = Nothing, sv() As Double = Nothing, V(,) As Double = Nothing
+        SvdJacobi(S, U, sv, V)
+        Dim n As Integer = S.GetLength(0)
+        Dim r(n - 1, n - 1) As Double
+        For k As Integer = 0 To sv.Length - 1
+            Dim sq As Double = Math.Sqrt(sv(k))
+            For i As Integer = 0 To n - 1
+                For j As Integer = 0 To n - 1
+                    r(i, j) += U(i, k) * sq * V(j, k)
+                Next
+            Next
+        Next
+        Return r
+    End Function
+
+    ''' <summary>Right polar decomposition A = U·P (U orthogonal, P = (AᵀA)^½ symmetric).</summary>
+    Public Function Math_Matrix_RU(ByVal A(,) As Double, ByVal n As Integer, ByRef U(,) As Double, ByRef P(,) As Double) As Boolean
+        Dim Uu(,) As Double = Nothing, s() As Double = Nothing, V(,) As Double = Nothing
+        If A.GetLength(0) <> A.GetLength(1) Then Return False
+        SvdJacobi(A, Uu, s, V)
+        If s(s.Length - 1) <= 1.0E-14 * Math.Max(1, s(0)) Then Return False
+        U = MulM(Uu, TransM(V))
+        Dim sz As Integer = s.Length
+        Dim D(sz - 1, sz - 1) As Double
+        For i As Integer = 0 To sz - 1
+            D(i, i) = s(i)
+        Next
+        P = MulM(MulM(V, D), TransM(V))
+        Return True
+    End Function
+
+    ''' <summary>Left polar decomposition A = P·U (P = (AAᵀ)^½ symmetric, U orthogonal): P first, U second.</summary>
+    Public Function Math_Matrix_VR(ByVal A(,) As Double, ByVal n As Integer, ByRef P(,) As Double, ByRef U(,) As Double) As Boolean
+        Dim Uu(,) As Double = Nothing, s() As Double = Nothing, V(,) As Double = Nothing
+        If A.GetLength(0) <> A.GetLength(1) Then Return False
+        SvdJacobi(A, Uu, s, V)
+        If s(s.Length - 1) <= 1.0E-14 * Math.Max(1, s(0)) Then Return False
+        U = MulM(Uu, TransM(V))
+        Dim sz As Integer = s.Length
+        Dim D(sz - 1, sz - 1) As Double
+        For i As Integer = 0 To sz - 1
+            D(i, i) = s(i)
+        Next
+        P = MulM(MulM(Uu, D), TransM(Uu))
+        Return True
+    End Function
+
+    ''' <summary>Gram-Schmidt: A = Q·R with orthonormal columns Q and upper triangular R; returns the rank found.</summary>
+    Public Function Math_Matrix_SG(ByVal A(,) As Double, ByRef Q(,) As Double, ByRef R(,) As Double) As Integer
+        Dim m As Integer = A.GetLength(0), n As Integer = A.GetLength(1)
+        Dim q_(m - 1, n - 1) As Double, r_(n - 1, n - 1) As Double
+        Dim rank As Integer = 0
+        For j As Integer = 0 To n - 1
+            Dim v(m - 1) As Double
+            For i As Integer = 0 To m - 1
+                v(i) = A(i, j)
+            Next
+            For k As Integer = 0 To j - 1
+                Dim d As Double = 0
+                For i As Integer = 0 To m - 1
+                    d += q_(i, k) * v(i)
+                Next
+                r_(k, j) = d
+                For i As Integer = 0 To m - 1
+                    v(i) -= d * q_(i, k)
+                Next
+            Next
+            Dim nv As Double = 0
+            For i As Integer = 0 To m - 1
+                nv += v(i) * v(i)
+            Next
+            nv = Math.Sqrt(nv)
+            r_(j, j) = nv
+            If nv > 1.0E-13 Then
+                rank += 1
+                For i As Integer = 0 To m - 1
+                    q_(i, j) = v(i) / nv
+                Next
+            End If
+        Next
+        Q = q_ : R = r_
+        Return rank
+    End Function
+
+    ''' <summary>Orthonormalizes the columns of a square matrix (Gram-Schmidt); False when they are dependent.</summary>
+    Public Function Math_Matrix_Schmidt(ByVal A(,) As Double, ByRef ret(,) As Double) As Boolean
+        If A.GetLength(0) <> A.GetLength(1) Then Return False
+        Dim R(,) As Double = Nothing
+        If Math_Matrix_SG(A, ret, R) < A.GetLength(1) Then Return False
+        Return True
+    End Function
+
+    ''' <summary>Scatter matrix Σ(xᵢ-x̄)(xᵢ-x̄)ᵀ of the rows xᵢ of A; returns its size.</summary>
+    Public Function Math_Matrix_Scatter(ByVal A(,) As Double, ByVal m As Integer, ByRef ret(,) As Double) As Integer
+        Dim r As Integer = A.GetLength(0), c As Integer = A.GetLength(1)
+        Dim mean(c - 1) As Double
+        For j As Integer = 0 To c - 1
+            For i As Integer = 0 To r - 1
+                mean(j) += A(i, j)
+            Next
+            mean(j) /= r
+        Next
+        Dim s(c - 1, c - 1) As Double
+        For i As Integer = 0 To r - 1
+            For ia As Integer = 0 To c - 1
+                For ib As Integer = 0 To c - 1
+                    s(ia, ib) += (A(i, ia) - mean(ia)) * (A(i, ib) - mean(ib))
+                Next
+            Next
+        Next
+        ret = s
+        Return c
+    End Function
+
+    ''' <summary>Householder reduction of a symmetric matrix to tridiagonal form; False when A is not symmetric.</summary>
+    Public Function Math_Matrix_SymTridMatrix(ByVal A(,) As Double, ByVal n As Integer, ByVal keepQ As Boolean, ByRef ret(,) As Double) As Boolean
+        If Math_Matrix_SPD(A) = -1 Then Return False
+        Dim sz As Integer = A.GetLength(0)
+        Dim a_(,) As Double = CType(A.Clone, Double(,))
+        For col As Integer = 0 To sz - 3
+            Dim alpha As Double = 0
+            For i As Integer = col + 1 To sz - 1
+                alpha += a_(i, col) * a_(i, col)
+            Next
+            alpha = Math.Sqrt(alpha)
+            If alpha = 0 Then Continue For
+            If a_(col + 1, col) > 0 Then alpha = -alpha
+            Dim v(sz - 1) As Double
+            v(col + 1) = a_(col + 1, col) - alpha
+            For i As Integer = col + 2 To sz - 1
+                v(i) = a_(i, col)
+            Next
+            Dim vv As Double = 0
+            For i As Integer = col + 1 To sz - 1
+                vv += v(i) * v(i)
+            Next
+            If vv = 0 Then Continue For
+            Dim H(,) As Double = Eye_(sz)
+            For i As Integer = 0 To sz - 1
+                For j As Integer = 0 To sz - 1
+                    H(i, j) -= 2 * v(i) * v(j) / vv
+                Next
+            Next
+            a_ = MulM(MulM(H, a_), H)
+        Next
+        For i As Integer = 0 To sz - 1
+            For j As Integer = 0 To sz - 1
+                If Math.Abs(i - j) > 1 OrElse Math.Abs(a_(i, j)) < 1.0E-15 Then If Math.Abs(i - j) > 1 Then a_(i, j) = 0
+            Next
+        Next
+        ret = a_
+        Return True
+    End Function
+
+    ''' <summary>Householder QR of a square matrix: A = Q·R.</summary>
+    Public Function Math_Matrix_QR(ByVal A(,) As Double, ByRef Q(,) As Double, ByRef R(,) As Double) As Boolean
+        If A.GetLength(0) <> A.GetLength(1) Then Return False
+        Dim rr As Integer = 0, nn As Integer = 0
+        Return Math_Matrix_QR22(A, Q, R, nn, rr)
+    End Function
+
+    ''' <summary>Householder QR of an m×n matrix: Q is m×m orthogonal, R is m×n upper triangular; m and n are returned.</summary>
+    Public Function Math_Matrix_QR22(ByVal A(,) As Double, ByRef Q(,) As Double, ByRef R(,) As Double, ByRef n As Integer, ByRef m As Integer) As Boolean
+        Dim rows As Integer = A.GetLength(0), cols As Integer = A.GetLength(1)
+        Dim r_(,) As Double = CType(A.Clone, Double(,))
+        Dim q_(,) As Double = Eye_(rows)
+        For k As Integer = 0 To Math.Min(rows - 1, cols) - 1
+            Dim alpha As Double = 0
+            For i As Integer = k To rows - 1
+                alpha += r_(i, k) * r_(i, k)
+            Next
+            alpha = Math.Sqrt(alpha)
+            If alpha = 0 Then Continue For
+            If r_(k, k) > 0 Then alpha = -alpha
+            Dim v(rows - 1) As Double
+            v(k) = r_(k, k) - alpha
+            For i As Integer = k + 1 To rows - 1
+                v(i) = r_(i, k)
+            Next
+            Dim vv As Double = 0
+            For i As Integer = k To rows - 1
+                vv += v(i) * v(i)
+            Next
+            If vv = 0 Then Continue For
+            For j As Integer = 0 To cols - 1
+                Dim s As Double = 0
+                For i As Integer = k To rows - 1
+                    s += v(i) * r_(i, j)
+                Next
+                s = 2 * s / vv
+                For i As Integer = k To rows - 1
+                    r_(i, j) -= s * v(i)
+                Next
+            Next
+            For i As Integer = 0 To rows - 1
+                Dim s As Double = 0
+                For j As Integer = k To rows - 1
+                    s += q_(i, j) * v(j)
+                Next
+                s = 2 * s / vv
+                For j As Integer = k To rows - 1
+                    q_(i, j) -= s * v(j)
+                Next
+            Next
+            For i As Integer = k + 1 To rows - 1
+                r_(i, k) = 0
+            Next
+        Next
+        Q = q_ : R = r_ : n = rows : m = cols
+        Return True
+    End Function
+
+    ''' <summary>Singular values of A (descending) as a column in ret; returns their number.</summary>
+    Public Function Math_Matrix_Svd(ByVal A(,) As Double, ByVal m As Integer, ByRef ret(,) As Double) As Integer
+        Dim U(,) As Double = Nothing, s() As Double = Nothing, V(,) As Double = Nothing
+        Try
+            SvdJacobi(A, U, s, V)
+        Catch ex As Exception
+            Return 0
+        End Try
+        Dim r(s.Length - 1, 0) As Double
+        For i As Integer = 0 To s.Length - 1
+            r(i, 0) = s(i)
+        Next
+        ret = r
+        Return s.Length
+    End Function
+
+    ''' <summary>
+    ''' Eigenvalues of an n×n matrix by Hessenberg reduction and shifted QR: ret(i, 0) real part,
+    ''' ret(i, 1) imaginary part. With round, they are rounded to the given number of decimals.
+    ''' </summary>
+    Public Function Math_Matrix_EigenValue(ByVal A(,) As Double, ByVal n As Integer, ByVal maxIter As Integer, ByVal digits As Integer, ByRef ret(,) As Double, ByVal round As Boolean) As Boolean
+        n = A.GetLength(0)
+        If n <> A.GetLength(1) Then Return False
+        Dim wr(n - 1) As Double, wi(n - 1) As Double
+        If Not Hqr(Hess_(A), n, wr, wi, Math.Max(maxIter, 60)) Then Return False
+        Dim r(n - 1, 1) As Double
+        For i As Integer = 0 To n - 1
+            r(i, 0) = wr(i) : r(i, 1) = wi(i)
+            If round Then
+                r(i, 0) = Math.Round(r(i, 0), Math.Min(Math.Max(digits, 0), 15))
+                r(i, 1) = Math.Round(r(i, 1), Math.Min(Math.Max(digits, 0), 15))
+            End If
+        Next
+        ret = r
+        Return True
+    End Function
+
+    Private Shared Function Hess_(A(,) As Double) As Double(,)
+        Dim n As Integer = A.GetLength(0)
+        Dim a_(,) As Double = CType(A.Clone, Double(,))
+        For m As Integer = 1 To n - 2
+            Dim x As Double = 0
+            Dim i As Integer = m
+            For j As Integer = m To n - 1
+                If Math.Abs(a_(j, m - 1)) > Math.Abs(x) Then x = a_(j, m - 1) : i = j
+            Next
+            If i <> m Then
+                For j As Integer = m - 1 To n - 1
+                    Dim t As Double = a_(i, j) : a_(i, j) = a_(m, j) : a_(m, j) = t
+                Next
+                For j As Integer = 0 To n - 1
+                    Dim t As Double = a_(j, i) : a_(j, i) = a_(j, m) : a_(j, m) = t
+                Next
+            End If
+            If x <> 0 Then
+                For i2 As Integer = m + 1 To n - 1
+                    Dim y As Double = a_(i2, m - 1)
+                    If y <> 0 Then
+                        y /= x
+                        a_(i2, m - 1) = y
+                        For j As Integer = m To n - 1
+                            a_(i2, j) -= y * a_(m, j)
+                        Next
+                        For j As Integer = 0 To n - 1
+                            a_(j, m) += y * a_(j, i2)
+                        Next
+                    End If
+                Next
+            End If
+        Next
+        For i As Integer = 2 To n - 1
+            For j As Integer = 0 To i - 2
+                a_(i, j) = 0
+            Next
+        Next
+        Return a_
+    End Function
+
+    ''' <summary>Eigenvalues of an upper Hessenberg matrix (Francis double shift QR, after Numerical Recipes hqr).</summary>
+    Private Shared Function Hqr(a(,) As Double, n As Integer, wr() As Double, wi() As Double, maxIter As Integer) As Boolean
+        Dim nn, m, l, k, j, its, i, mmin As Integer
+        Dim z, y, x, w, v, u, t, s, r, q, p, anorm As Double
+        r = 0 : q = 0 : p = 0
+        anorm = 0
+        For i = 0 To n - 1
+            For j = Math.Max(i - 1, 0) To n - 1
+                anorm += Math.Abs(a(i, j))
+            Next
+        Next
+        nn = n - 1
+        t = 0.0
+        While nn >= 0
+            its = 0
+            Do
+                For l = nn To 1 Step -1
+                    s = Math.Abs(a(l - 1, l - 1)) + Math.Abs(a(l, l))
+                    If s = 0.0 Then s = anorm
+                    If Math.Abs(a(l, l - 1)) + s = s Then
+                        a(l, l - 1) = 0.0
+                        Exit For
+                    End If
+                Next
+                If l < 0 Then l = 0
+                x = a(nn, nn)
+                If l = nn Then
+                    wr(nn) = x + t : wi(nn) = 0.0 : nn -= 1
+                    Exit Do
+                Else
+                    y = a(nn - 1, nn - 1)
+                    w = a(nn, nn - 1) * a(nn - 1, nn)
+                    If l = nn - 1 Then
+                        p = 0.5 * (y - x)
+                        q = p * p + w
+                        z = Math.Sqrt(Math.Abs(q))
+                        x += t
+                        If q >= 0.0 Then
+                            z = p + If(p >= 0, Math.Abs(z), -Math.Abs(z))
+                            wr(nn - 1) = x + z : wr(nn) = wr(nn - 1)
+                            If z <> 0 Then wr(nn) = x - w / z
+                            wi(nn - 1) = 0.0 : wi(nn) = 0.0
+                        Else
+                            wr(nn - 1) = x + p : wr(nn) = x + p
+                            wi(nn - 1) = -z : wi(nn) = z
+                        End If
+                        nn -= 2
+                        Exit Do
+                    Else
+                        If its = maxIter Then Return False
+                        If its = 10 OrElse its = 20 Then
+                            t += x
+                            For i = 0 To nn
+                                a(i, i) -= x
+                            Next
+                            s = Math.Abs(a(nn, nn - 1)) + Math.Abs(a(nn - 1, nn - 2))
+                            x = 0.75 * s : y = x
+                            w = -0.4375 * s * s
+                        End If
+                        its += 1
+                        For m = nn - 2 To l Step -1
+                            z = a(m, m)
+                            r = x - z
+                            s = y - z
+                            p = (r * s - w) / a(m + 1, m) + a(m, m + 1)
+                            q = a(m + 1, m + 1) - z - r - s
+                            r = a(m + 2, m + 1)
+                            s = Math.Abs(p) + Math.Abs(q) + Math.Abs(r)
+                            p /= s : q /= s : r /= s
+                            If m = l Then Exit For
+                            u = Math.Abs(a(m, m - 1)) * (Math.Abs(q) + Math.Abs(r))
+                            v = Math.Abs(p) * (Math.Abs(a(m - 1, m - 1)) + Math.Abs(z) + Math.Abs(a(m + 1, m + 1)))
+                            If u + v = v Then Exit For
+                        Next
+                        If m < l Then m = l
+                        For i = m + 2 To nn
+                            a(i, i - 2) = 0.0
+                            If i <> m + 2 Then a(i, i - 3) = 0.0
+                        Next
+                        For k = m To nn - 1
+                            If k <> m Then
+                                p = a(k, k - 1)
+                                q = a(k + 1, k - 1)
+                                r = 0.0
+                                If k <> nn - 1 Then r = a(k + 2, k - 1)
+                                x = Math.Abs(p) + Math.Abs(q) + Math.Abs(r)
+                                If x <> 0.0 Then
+                                    p /= x : q /= x : r /= x
+                                End If
+                            End If
+                            Dim sq As Double = Math.Sqrt(p * p + q * q + r * r)
+                            s = If(p >= 0, sq, -sq)
+                            If s <> 0 Then
+                                If k = m Then
+                                    If l <> m Then a(k, k - 1) = -a(k, k - 1)
+                                Else
+                                    a(k, k - 1) = -s * x
+                                End If
+                                p += s
+                                x = p / s : y = q / s : z = r / s
+                                q /= p : r /= p
+                                For j = k To nn
+                                    p = a(k, j) + q * a(k + 1, j)
+                                    If k <> nn - 1 Then
+                                        p += r * a(k + 2, j)
+                                        a(k + 2, j) -= p * z
+                                    End If
+                                    a(k + 1, j) -= p * y
+                                    a(k, j) -= p * x
+                                Next
+                                mmin = If(nn < k + 3, nn, k + 3)
+                                For i = l To mmin
+                                    p = x * a(i, k) + y * a(i, k + 1)
+                                    If k <> nn - 1 Then
+                                        p += z * a(i, k + 2)
+                                        a(i, k + 2) -= p * r
+                                    End If
+                                    a(i, k + 1) -= p * q
+                                    a(i, k) -= p
+                                Next
+                            End If
+                        Next
+                    End If
+                End If
+            Loop While l < nn - 1
+        End While
+        Return True
+    End Function
+
+    ''' <summary>Simplifies an expression text (constant folding, 0 and 1 terms); unparsable text comes back unchanged.</summary>
+    Public Function Simplef(ByVal f As String) As String
+        Try
+            Return ExprNode.Simplify(ExprNode.Parse(f)).ToString
+        Catch ex As Exception
+            Return f
+        End Try
+    End Function
+#End Region
+
 #Region "伪逆与奇异值分解"
     ''' <summary>
     ''' Singular value decomposition A = U·diag(S)·Vᵀ by one-sided Jacobi rotations: U is m×k,
