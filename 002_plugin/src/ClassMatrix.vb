@@ -1404,6 +1404,1203 @@ Partial Public Class ClassMatrix
     End Function
 #End Region
 
+#Region "高精度"
+    ''' <summary>ln(10) as text (cached for bglog10).</summary>
+    Public MyLog10 As String = ""
+
+    ''' <summary>Working digits of the high-precision functions (sin, exp, log, ...).</summary>
+    Public BigDigits As Integer = 60
+
+    Private Shared ReadOnly NumRe As New Regex("^\s*([+-]?)(\d*)(?:\.(\d*))?(?:[eE]([+-]?\d+))?\s*$")
+
+    ''' <summary>Parses a decimal text to the fixed-point value v·10^-p. False when it is no number.</summary>
+    Private Shared Function BigParse(ByVal s As String, ByVal p As Integer, ByRef v As BigInteger) As Boolean
+        If s Is Nothing Then Return False
+        Dim m As Match = NumRe.Match(s)
+        If Not m.Success OrElse (m.Groups(2).Value = "" AndAlso m.Groups(3).Value = "") Then Return False
+        Dim digits As String = m.Groups(2).Value & m.Groups(3).Value
+        If digits = "" Then digits = "0"
+        Dim ex As Integer = -m.Groups(3).Value.Length
+        If m.Groups(4).Value <> "" Then ex += Integer.Parse(m.Groups(4).Value)
+        v = BigInteger.Parse(digits)
+        ex += p
+        If ex >= 0 Then v *= BigInteger.Pow(10, ex) Else v /= BigInteger.Pow(10, -ex)
+        If m.Groups(1).Value = "-" Then v = -v
+        Return True
+    End Function
+
+    ''' <summary>Text of v·10^-p with at most d decimals, trailing zeros removed.</summary>
+    Private Shared Function BigFormat(ByVal v As BigInteger, ByVal p As Integer, ByVal d As Integer) As String
+        Dim neg As Boolean = v.Sign < 0
+        v = BigInteger.Abs(v)
+        If d < p Then
+            Dim f As BigInteger = BigInteger.Pow(10, p - d)
+            v = (v + f / 2) / f
+            p = d
+        End If
+        Dim s As String = v.ToString.PadLeft(p + 1, "0"c)
+        Dim ip As String = s.Substring(0, s.Length - p), fp As String = s.Substring(s.Length - p).TrimEnd("0"c)
+        Dim r As String = ip & If(fp = "", "", "." & fp)
+        If neg AndAlso r <> "0" Then r = "-" & r
+        Return r
+    End Function
+
+    Private Shared Function One(p As Integer) As BigInteger
+        Return BigInteger.Pow(10, p)
+    End Function
+
+    Private Shared Function FMul(a As BigInteger, b As BigInteger, p As Integer) As BigInteger
+        Return a * b / One(p)
+    End Function
+
+    Private Shared Function FDiv(a As BigInteger, b As BigInteger, p As Integer) As BigInteger
+        Return a * One(p) / b
+    End Function
+
+    Private Shared Function ISqrt(n As BigInteger) As BigInteger
+        If n.Sign <= 0 Then Return BigInteger.Zero
+        Dim x As BigInteger = BigInteger.Pow(2, CInt(Math.Ceiling(BigInteger.Log(n, 2) / 2)) + 1)
+        Do
+            Dim y As BigInteger = (x + n / x) / 2
+            If y >= x Then Return x
+            x = y
+        Loop
+    End Function
+
+    Private Shared Function FSqrt(a As BigInteger, p As Integer) As BigInteger
+        Return ISqrt(a * One(p))
+    End Function
+
+    Private Shared Function FPi(p As Integer) As BigInteger
+        Return BigPi(p)
+    End Function
+
+    Private Shared Function FExp(x As BigInteger, p As Integer) As BigInteger
+        ' exp(x) = exp(x/2^k)^(2^k)
+        Dim k As Integer = 0
+        Dim one_ As BigInteger = One(p)
+        While BigInteger.Abs(x) > one_ / 100
+            x /= 2 : k += 1
+        End While
+        Dim sum As BigInteger = one_, term As BigInteger = one_
+        Dim n As Integer = 1
+        Do
+            term = term * x / one_ / n
+            If term.IsZero Then Exit Do
+            sum += term
+            n += 1
+        Loop
+        For i As Integer = 1 To k
+            sum = FMul(sum, sum, p)
+        Next
+        Return sum
+    End Function
+
+    Private Shared Function FLn(x As BigInteger, p As Integer) As BigInteger
+        If x.Sign <= 0 Then Throw New ArgumentException("ln")
+        Dim one_ As BigInteger = One(p)
+        ' x = m·2^e with m in [0.5, 1)... reduce by powers of 2
+        Dim e As Integer = 0
+        While x > 2 * one_
+            x /= 2 : e += 1
+        End While
+        While x < one_ / 2
+            x *= 2 : e -= 1
+        End While
+        Dim z As BigInteger = FDiv(x - one_, x + one_, p)
+        Dim z2 As BigInteger = FMul(z, z, p)
+        Dim sum As BigInteger = BigInteger.Zero, term As BigInteger = z
+        Dim k As Integer = 1
+        Do
+            Dim t As BigInteger = term / k
+            If t.IsZero Then Exit Do
+            sum += t
+            term = FMul(term, z2, p)
+            k += 2
+        Loop
+        sum *= 2
+        If e <> 0 Then sum += e * FLn2(p)
+        Return sum
+    End Function
+
+    Private Shared Function FLn2(p As Integer) As BigInteger
+        ' ln2 = 2 atanh(1/3)
+        Dim one_ As BigInteger = One(p)
+        Dim z As BigInteger = one_ / 3, z2 As BigInteger = one_ / 9
+        Dim sum As BigInteger = BigInteger.Zero, term As BigInteger = z
+        Dim k As Integer = 1
+        Do
+            Dim t As BigInteger = term / k
+            If t.IsZero Then Exit Do
+            sum += t
+            term = FMul(term, z2, p)
+            k += 2
+        Loop
+        Return 2 * sum
+    End Function
+
+    Private Shared Function FSinCos(x As BigInteger, p As Integer, wantSin As Boolean) As BigInteger
+        Dim one_ As BigInteger = One(p)
+        Dim twoPi As BigInteger = 2 * FPi(p)
+        x = BigInteger.Remainder(x, twoPi)
+        Dim sum As BigInteger, term As BigInteger
+        Dim x2 As BigInteger = FMul(x, x, p)
+        Dim n As Integer
+        If wantSin Then
+            sum = x : term = x : n = 1
+        Else
+            sum = one_ : term = one_ : n = 0
+        End If
+        Do
+            term = -term * x2 / one_ / ((n + 1) * (n + 2))
+            If term.IsZero Then Exit Do
+            sum += term
+            n += 2
+        Loop
+        Return sum
+    End Function
+
+    Private Shared Function FAtan(x As BigInteger, p As Integer) As BigInteger
+        Dim one_ As BigInteger = One(p)
+        Dim neg As Boolean = x.Sign < 0
+        x = BigInteger.Abs(x)
+        Dim inv As Boolean = x > one_
+        If inv Then x = FDiv(one_, x, p)
+        ' halve the angle twice: atan(x) = 2 atan(x / (1 + sqrt(1 + x²)))
+        Dim doubling As Integer = 0
+        For i As Integer = 1 To 3
+            x = FDiv(x, one_ + FSqrt(one_ + FMul(x, x, p), p), p)
+            doubling += 1
+        Next
+        Dim x2 As BigInteger = FMul(x, x, p)
+        Dim sum As BigInteger = BigInteger.Zero, term As BigInteger = x
+        Dim k As Integer = 1, sg As Integer = 1
+        Do
+            Dim t As BigInteger = term / k
+            If t.IsZero Then Exit Do
+            sum += sg * t
+            term = FMul(term, x2, p)
+            k += 2 : sg = -sg
+        Loop
+        sum *= BigInteger.Pow(2, doubling)
+        If inv Then sum = FPi(p) / 2 - sum
+        Return If(neg, -sum, sum)
+    End Function
+
+    Private Function BigUnary(ByVal s As String, ByVal f As Func(Of BigInteger, Integer, BigInteger)) As String
+        Dim p As Integer = BigDigits + 15
+        Dim x As BigInteger
+        If Not BigParse(s, p, x) Then Return ""
+        Try
+            Return BigFormat(f(x, p), p, BigDigits)
+        Catch ex As Exception
+            Return ""
+        End Try
+    End Function
+
+    ''' <summary>a op b for big numbers: 1 +, 2 -, 3 ×, 4 ÷ (n decimals), 5 a·(a+1)·…·b, 6 gcd, 7 mod, 8 lcm.</summary>
+    Public Function BigNumberRun(ByVal a As String, ByVal b As String, ByVal n As Integer, ByVal type As Integer) As String
+        Select Case type
+            Case 1, 2, 3, 4
+                Dim p As Integer = Math.Max(n, 0) + 20
+                If type <> 4 Then p = Math.Max(DecimalsOf(a), DecimalsOf(b))
+                Dim x, y As BigInteger
+                If Not BigParse(a, p, x) OrElse Not BigParse(b, p, y) Then Return ""
+                Select Case type
+                    Case 1 : Return BigFormat(x + y, p, p)
+                    Case 2 : Return BigFormat(x - y, p, p)
+                    Case 3 : Return BigFormat(x * y, 2 * p, 2 * p)
+                    Case Else
+                        If y.IsZero Then Return ""
+                        Return BigFormat(FDiv(x, y, p), p, Math.Max(n, 0))
+                End Select
+            Case 5 : Return Factorials_(a, b)
+            Case 6, 7, 8
+                Dim x, y As BigInteger
+                If Not BigInteger.TryParse(a.Trim, x) OrElse Not BigInteger.TryParse(b.Trim, y) Then Return ""
+                Select Case type
+                    Case 6 : Return BigInteger.GreatestCommonDivisor(x, y).ToString
+                    Case 7
+                        If y.IsZero Then Return ""
+                        Dim r As BigInteger = BigInteger.Remainder(x, y)
+                        If r.Sign <> 0 AndAlso r.Sign <> y.Sign Then r += y
+                        Return r.ToString
+                    Case Else
+                        If x.IsZero OrElse y.IsZero Then Return "0"
+                        Return BigInteger.Abs(x / BigInteger.GreatestCommonDivisor(x, y) * y).ToString
+                End Select
+        End Select
+        Return ""
+    End Function
+
+    Private Shared Function DecimalsOf(s As String) As Integer
+        Dim m As Match = NumRe.Match(If(s, ""))
+        If Not m.Success Then Return 0
+        Dim d As Integer = m.Groups(3).Value.Length
+        If m.Groups(4).Value <> "" Then d -= Integer.Parse(m.Groups(4).Value)
+        Return Math.Max(d, 0)
+    End Function
+
+    ''' <summary>sin (1), cos (2), tan (3) or cot (4) of a big number.</summary>
+    Public Function BigNumberTriCal(ByVal s As String, ByVal type As Integer) As String
+        Return BigUnary(s, Function(x, p)
+                               Select Case type
+                                   Case 1 : Return FSinCos(x, p, True)
+                                   Case 2 : Return FSinCos(x, p, False)
+                                   Case 3 : Return FDiv(FSinCos(x, p, True), FSinCos(x, p, False), p)
+                                   Case Else : Return FDiv(FSinCos(x, p, False), FSinCos(x, p, True), p)
+                               End Select
+                           End Function)
+    End Function
+
+    Public Function BigNumberArctan(ByVal s As String) As String
+        Return BigUnary(s, AddressOf FAtan)
+    End Function
+
+    Public Function BigNumberArccot(ByVal s As String) As String
+        Return BigUnary(s, Function(x, p)
+                               If x.IsZero Then Return FPi(p) / 2
+                               Dim r As BigInteger = FAtan(FDiv(One(p), x, p), p)
+                               If x.Sign < 0 Then r += FPi(p)
+                               Return r
+                           End Function)
+    End Function
+
+    Public Function BigNumberArcsin(ByVal s As String) As String
+        Return BigUnary(s, Function(x, p)
+                               Dim one_ As BigInteger = One(p)
+                               If BigInteger.Abs(x) > one_ Then Throw New ArgumentException("asin")
+                               If BigInteger.Abs(x) = one_ Then Return x.Sign * FPi(p) / 2
+                               Return FAtan(FDiv(x, FSqrt(one_ - FMul(x, x, p), p), p), p)
+                           End Function)
+    End Function
+
+    Public Function BigNumberArccos(ByVal s As String) As String
+        Return BigUnary(s, Function(x, p)
+                               Dim one_ As BigInteger = One(p)
+                               If BigInteger.Abs(x) > one_ Then Throw New ArgumentException("acos")
+                               If BigInteger.Abs(x) = one_ Then Return If(x.Sign > 0, BigInteger.Zero, FPi(p))
+                               Return FPi(p) / 2 - FAtan(FDiv(x, FSqrt(one_ - FMul(x, x, p), p), p), p)
+                           End Function)
+    End Function
+
+    Public Function BigNumberLog(ByVal s As String) As String
+        Return BigUnary(s, AddressOf FLn)
+    End Function
+
+    Public Function BigNumberExp(ByVal s As String) As String
+        Return BigUnary(s, AddressOf FExp)
+    End Function
+
+    ''' <summary>Hyperbolic functions: 1 sinh, 2 cosh, 4 tanh, 8 coth; negative codes their inverses.</summary>
+    Public Function BigNumberHyperbolic(ByVal s As String, ByVal type As Integer) As String
+        Return BigUnary(s, Function(x, p)
+                               Dim one_ As BigInteger = One(p)
+                               Select Case type
+                                   Case 1, 2, 4, 8
+                                       Dim ep As BigInteger = FExp(x, p), em As BigInteger = FDiv(one_, ep, p)
+                                       Select Case type
+                                           Case 1 : Return (ep - em) / 2
+                                           Case 2 : Return (ep + em) / 2
+                                           Case 4 : Return FDiv(ep - em, ep + em, p)
+                                           Case Else : Return FDiv(ep + em, ep - em, p)
+                                       End Select
+                                   Case -1 : Return FLn(x + FSqrt(FMul(x, x, p) + one_, p), p)
+                                   Case -2 : Return FLn(x + FSqrt(FMul(x, x, p) - one_, p), p)
+                                   Case -4 : Return FLn(FDiv(one_ + x, one_ - x, p), p) / 2
+                                   Case Else : Return FLn(FDiv(x + one_, x - one_, p), p) / 2
+                               End Select
+                           End Function)
+    End Function
+
+    ''' <summary>π to n decimals.</summary>
+    Public Function BigNumberGetPi(ByVal n As Integer) As String
+        If n < 1 Then n = 1
+        Return BigFormat(BigPi(n + 10), n + 10, n)
+    End Function
+
+    ''' <summary>e to n decimals.</summary>
+    Public Function BigNumberGetE(ByVal n As Integer) As String
+        If n < 1 Then n = 1
+        Dim p As Integer = n + 10
+        Dim one_ As BigInteger = One(p), sum As BigInteger = one_, term As BigInteger = one_
+        Dim k As Integer = 1
+        Do
+            term /= k
+            If term.IsZero Then Exit Do
+            sum += term
+            k += 1
+        Loop
+        Return BigFormat(sum, p, n)
+    End Function
+
+    ''' <summary>a^n exactly for an integer n ≥ 0 (a may have decimals).</summary>
+    Public Function BigNumberPow6(ByVal a As String, ByVal n As String) As String
+        Dim e As Integer
+        If Not Integer.TryParse(n.Trim, e) OrElse e < 0 Then Return ""
+        Dim d As Integer = DecimalsOf(a)
+        Dim x As BigInteger
+        If Not BigParse(a, d, x) Then Return ""
+        Return BigFormat(BigInteger.Pow(x, e), d * e, d * e)
+    End Function
+
+    ''' <summary>Γ(n) = (n-1)! for a positive integer n.</summary>
+    Public Function BigNumberGamma(ByVal s As String) As String
+        Dim n As Integer
+        If Not Integer.TryParse(s.Trim, n) OrElse n < 1 OrElse n > 100000 Then Return ""
+        Return Factorials_(1, n - 1)
+    End Function
+
+    ''' <summary>The product n1·(n1+1)·…·n2 (1 when n2 &lt; n1).</summary>
+    Public Function Factorials_(ByVal n1 As Long, ByVal n2 As Long) As String
+        If n2 - n1 > 200000 Then Return ""
+        Dim r As BigInteger = BigInteger.One
+        For k As Long = Math.Max(n1, 1) To n2
+            r *= k
+        Next
+        If n1 <= 0 AndAlso n2 >= 0 Then r = BigInteger.Zero
+        Return r.ToString
+    End Function
+
+    ''' <summary>The product Π(a + k·L), k = 0 … n-1.</summary>
+    Public Function BigNumberContinueMul(ByVal a As String, ByVal L As Long, ByVal n As Integer) As String
+        Dim d As Integer = DecimalsOf(a)
+        Dim x As BigInteger
+        If Not BigParse(a, d, x) OrElse n > 200000 Then Return ""
+        Dim stepv As BigInteger = New BigInteger(L) * One(d)
+        Dim r As BigInteger = BigInteger.One
+        For k As Integer = 0 To n - 1
+            r *= x + k * stepv
+        Next
+        Return BigFormat(r, d * n, d * n)
+    End Function
+
+    ''' <summary>
+    ''' Prime factorization of a big integer as "p1^e1*p2^e2…" (trial division, then Pollard's rho
+    ''' for up to seconds s).
+    ''' </summary>
+    Public Function FactorialSpeed_(ByVal a As String, ByVal s As String) As String
+        Dim n As BigInteger
+        If Not BigInteger.TryParse(a.Trim, n) OrElse n.Sign <= 0 Then Return ""
+        If n.IsOne Then Return "1"
+        Dim secs As Double = 30
+        Double.TryParse(s, secs)
+        Dim until As DateTime = Now.AddSeconds(Math.Max(secs, 1))
+        Dim fs As New SortedDictionary(Of BigInteger, Integer)
+        For Each p As Integer In New Integer() {2, 3, 5}
+            While BigInteger.Remainder(n, p).IsZero
+                AddFactor(fs, p) : n /= p
+            End While
+        Next
+        Dim d As Long = 7
+        Dim inc() As Integer = {4, 2, 4, 2, 4, 6, 2, 6}
+        Dim ii As Integer = 0
+        While d < 100000 AndAlso New BigInteger(d) * d <= n
+            While BigInteger.Remainder(n, d).IsZero
+                AddFactor(fs, d) : n /= d
+            End While
+            d += inc(ii) : ii = (ii + 1) Mod 8
+        End While
+        Dim stack As New Stack(Of BigInteger)
+        If n > 1 Then stack.Push(n)
+        While stack.Count > 0
+            Dim m As BigInteger = stack.Pop
+            If IsProbablePrime(m) Then AddFactor(fs, m) : Continue While
+            If Now > until Then AddFactor(fs, m) : Continue While
+            Dim f As BigInteger = PollardRho(m, until)
+            If f.IsOne OrElse f = m Then AddFactor(fs, m) : Continue While
+            stack.Push(f) : stack.Push(m / f)
+        End While
+        Dim parts As New List(Of String)
+        For Each kv As KeyValuePair(Of BigInteger, Integer) In fs
+            parts.Add(kv.Key.ToString & If(kv.Value > 1, "^" & kv.Value, ""))
+        Next
+        Return String.Join("*", parts)
+    End Function
+
+    Private Shared Sub AddFactor(fs As SortedDictionary(Of BigInteger, Integer), p As BigInteger)
+        If fs.ContainsKey(p) Then fs(p) += 1 Else fs(p) = 1
+    End Sub
+
+    Private Shared Function IsProbablePrime(n As BigInteger) As Boolean
+        If n < 2 Then Return False
+        For Each p As Integer In New Integer() {2, 3, 5, 7, 11, 13, 17, 19, 23, 29, 31, 37}
+            If n = p Then Return True
+            If BigInteger.Remainder(n, p).IsZero Then Return False
+        Next
+        Dim d As BigInteger = n - 1
+        Dim r As Integer = 0
+        While d.IsEven
+            d /= 2 : r += 1
+        End While
+        For Each a As Integer In New Integer() {2, 3, 5, 7, 11, 13, 17, 19, 23, 29, 31, 37}
+            Dim x As BigInteger = BigInteger.ModPow(a, d, n)
+            If x.IsOne OrElse x = n - 1 Then Continue For
+            Dim comp As Boolean = True
+            For i As Integer = 1 To r - 1
+                x = BigInteger.ModPow(x, 2, n)
+                If x = n - 1 Then comp = False : Exit For
+            Next
+            If comp Then Return False
+        Next
+        Return True
+    End Function
+
+    Private Shared Function PollardRho(n As BigInteger, until As DateTime) As BigInteger
+        If n.IsEven Then Return 2
+        For c As Integer = 1 To 50
+            Dim x As BigInteger = 2, y As BigInteger = 2, d As BigInteger = 1
+            Dim cnt As Integer = 0
+            While d.IsOne
+                x = BigInteger.Remainder(x * x + c, n)
+                y = BigInteger.Remainder(y * y + c, n)
+                y = BigInteger.Remainder(y * y + c, n)
+                d = BigInteger.GreatestCommonDivisor(BigInteger.Abs(x - y), n)
+                cnt += 1
+                If cnt Mod 1000 = 0 AndAlso Now > until Then Return n
+            End While
+            If d <> n Then Return d
+        Next
+        Return n
+    End Function
+
+    ''' <summary>A decimal text as an exact reduced fraction "p/q".</summary>
+    Public Function BigNumberToFraction(ByVal s As String) As String
+        Dim d As Integer = DecimalsOf(s)
+        Dim x As BigInteger
+        If Not BigParse(s, d, x) Then Return ""
+        Dim q As BigInteger = One(d)
+        Dim g As BigInteger = BigInteger.GreatestCommonDivisor(x, q)
+        If g.IsZero Then Return "0"
+        x /= g : q /= g
+        If q.IsOne Then Return x.ToString
+        Return x.ToString & "/" & q.ToString
+    End Function
+#End Region
+
+#Region "插值"
+    ''' <summary>The (x, y) points sorted by x, from two matrices of the same size.</summary>
+    Private Shared Sub SortedPoints(x(,) As Double, y(,) As Double, ByRef xs() As Double, ByRef ys() As Double)
+        Dim n As Integer = x.Length
+        xs = New Double(n - 1) {} : ys = New Double(n - 1) {}
+        Dim k As Integer = 0
+        For Each v As Double In x
+            xs(k) = v : k += 1
+        Next
+        k = 0
+        For Each v As Double In y
+            ys(k) = v : k += 1
+        Next
+        Array.Sort(xs, ys)
+    End Sub
+
+    Private Shared Function MapZ(z(,) As Double, f As Func(Of Double, Double)) As Double(,)
+        Dim r(z.GetLength(0) - 1, z.GetLength(1) - 1) As Double
+        For i As Integer = 0 To z.GetLength(0) - 1
+            For j As Integer = 0 To z.GetLength(1) - 1
+                r(i, j) = f(z(i, j))
+            Next
+        Next
+        Return r
+    End Function
+
+    Private Shared Function LagrangeAt(xs() As Double, ys() As Double, lo As Integer, hi As Integer, t As Double) As Double
+        Dim s As Double = 0
+        For i As Integer = lo To hi
+            Dim l As Double = 1
+            For j As Integer = lo To hi
+                If j <> i Then l *= (t - xs(j)) / (xs(i) - xs(j))
+            Next
+            s += l * ys(i)
+        Next
+        Return s
+    End Function
+
+    ''' <summary>Lagrange interpolation through all points (x, y) at the values z; returns the rows of ret, 0 on failure.</summary>
+    Public Function Math_Matrix_LagrangeInterplation(ByVal x(,) As Double, ByVal y(,) As Double, ByVal xm As Integer, ByVal ym As Integer, ByVal z(,) As Double, ByVal zm As Integer, ByRef ret(,) As Double) As Integer
+        If x.Length < 2 OrElse x.Length <> y.Length Then Return 0
+        Dim xs() As Double = Nothing, ys() As Double = Nothing
+        SortedPoints(x, y, xs, ys)
+        For i As Integer = 1 To xs.Length - 1
+            If xs(i) = xs(i - 1) Then Return 0
+        Next
+        ret = MapZ(z, Function(t) LagrangeAt(xs, ys, 0, xs.Length - 1, t))
+        Return ret.GetLength(0)
+    End Function
+
+    ''' <summary>Piecewise Lagrange interpolation with n+1 neighbouring points per piece.</summary>
+    Public Function Math_Matrix_PiecewiseInterpolation(ByVal x(,) As Double, ByVal y(,) As Double, ByVal xm As Integer, ByVal z(,) As Double, ByVal zm As Integer, ByRef ret(,) As Double, ByVal eps As Double, ByVal n As Integer) As Integer
+        If x.Length < 2 OrElse x.Length <> y.Length Then Return 0
+        Dim xs() As Double = Nothing, ys() As Double = Nothing
+        SortedPoints(x, y, xs, ys)
+        Dim np As Integer = Math.Max(2, Math.Min(n + 1, xs.Length))
+        ret = MapZ(z, Function(t)
+                          Dim k As Integer = Array.BinarySearch(xs, t)
+                          If k < 0 Then k = Not k
+                          Dim lo As Integer = Math.Max(0, Math.Min(k - np \ 2, xs.Length - np))
+                          Return LagrangeAt(xs, ys, lo, lo + np - 1, t)
+                      End Function)
+        Return ret.GetLength(0)
+    End Function
+
+    ''' <summary>Bézier curve with the points (x, y) as control points, evaluated where its x equals each z.</summary>
+    Public Function Math_Matrix_BezierInterpolation(ByVal x(,) As Double, ByVal y(,) As Double, ByVal xm As Integer, ByVal z(,) As Double, ByVal zm As Integer, ByRef ret(,) As Double, ByVal eps As Double) As Integer
+        If x.Length < 2 OrElse x.Length <> y.Length Then Return 0
+        Dim xs() As Double = Nothing, ys() As Double = Nothing
+        SortedPoints(x, y, xs, ys)
+        Dim bez As Func(Of Double(), Double, Double) = Function(c, t)
+                                                           Dim w() As Double = CType(c.Clone, Double())
+                                                           For r As Integer = w.Length - 1 To 1 Step -1
+                                                               For i As Integer = 0 To r - 1
+                                                                   w(i) = (1 - t) * w(i) + t * w(i + 1)
+                                                               Next
+                                                           Next
+                                                           Return w(0)
+                                                       End Function
+        Dim ok As Boolean = True
+        ret = MapZ(z, Function(v)
+                          If v < xs(0) OrElse v > xs(xs.Length - 1) Then ok = False : Return Double.NaN
+                          Dim a As Double = 0, b As Double = 1
+                          For it As Integer = 1 To 200
+                              Dim m As Double = (a + b) / 2
+                              If bez(xs, m) < v Then a = m Else b = m
+                              If b - a < Math.Max(eps, 1.0E-15) Then Exit For
+                          Next
+                          Return bez(ys, (a + b) / 2)
+                      End Function)
+        Return If(ok, ret.GetLength(0), 0)
+    End Function
+
+    ''' <summary>Slopes of a monotone piecewise cubic Hermite interpolant (Fritsch-Carlson).</summary>
+    Private Shared Function HermiteSlopes(xs() As Double, ys() As Double) As Double()
+        Dim n As Integer = xs.Length
+        Dim d(n - 1) As Double, m(n - 1) As Double
+        For i As Integer = 0 To n - 2
+            d(i) = (ys(i + 1) - ys(i)) / (xs(i + 1) - xs(i))
+        Next
+        m(0) = d(0) : m(n - 1) = d(n - 2)
+        For i As Integer = 1 To n - 2
+            If d(i - 1) * d(i) <= 0 Then m(i) = 0 Else m(i) = (d(i - 1) + d(i)) / 2
+        Next
+        Return m
+    End Function
+
+    Private Shared Function HermiteAt(xs() As Double, ys() As Double, m() As Double, t As Double) As Double
+        Dim k As Integer = Array.BinarySearch(xs, t)
+        If k >= 0 Then Return ys(k)
+        k = (Not k) - 1
+        If k < 0 Then k = 0
+        If k > xs.Length - 2 Then k = xs.Length - 2
+        Dim h As Double = xs(k + 1) - xs(k), s As Double = (t - xs(k)) / h
+        Dim h00 As Double = 2 * s ^ 3 - 3 * s ^ 2 + 1, h10 As Double = s ^ 3 - 2 * s ^ 2 + s
+        Dim h01 As Double = -2 * s ^ 3 + 3 * s ^ 2, h11 As Double = s ^ 3 - s ^ 2
+        Return h00 * ys(k) + h10 * h * m(k) + h01 * ys(k + 1) + h11 * h * m(k + 1)
+    End Function
+
+    ''' <summary>Piecewise cubic Hermite interpolation at z; Nothing on failure.</summary>
+    Public Function Math_Matrix_HermiteInterpolation(ByVal x(,) As Double, ByVal y(,) As Double, ByVal xm As Integer, ByVal z(,) As Double, ByVal zm As Integer) As Double(,)
+        If x.Length < 2 OrElse x.Length <> y.Length Then Return Nothing
+        Dim xs() As Double = Nothing, ys() As Double = Nothing
+        SortedPoints(x, y, xs, ys)
+        For i As Integer = 1 To xs.Length - 1
+            If xs(i) = xs(i - 1) Then Return Nothing
+        Next
+        Dim m() As Double = HermiteSlopes(xs, ys)
+        Return MapZ(z, Function(t) HermiteAt(xs, ys, m, t))
+    End Function
+
+    ''' <summary>Linear interpolation at z (extrapolating from the end pieces).</summary>
+    Public Function InterpolationLine(ByVal x(,) As Double, ByVal y(,) As Double, ByVal z(,) As Double) As Double(,)
+        If x.Length < 2 OrElse x.Length <> y.Length Then Return Nothing
+        Dim xs() As Double = Nothing, ys() As Double = Nothing
+        SortedPoints(x, y, xs, ys)
+        Return MapZ(z, Function(t)
+                           Dim k As Integer = Array.BinarySearch(xs, t)
+                           If k >= 0 Then Return ys(k)
+                           k = (Not k) - 1
+                           If k < 0 Then k = 0
+                           If k > xs.Length - 2 Then k = xs.Length - 2
+                           Return ys(k) + (ys(k + 1) - ys(k)) * (t - xs(k)) / (xs(k + 1) - xs(k))
+                       End Function)
+    End Function
+
+    ''' <summary>Natural cubic spline through (x, y), evaluated at z.</summary>
+    Public Function InterpolationSpline(ByVal x(,) As Double, ByVal y(,) As Double, ByVal z(,) As Double) As Double(,)
+        If x.Length < 2 OrElse x.Length <> y.Length Then Return Nothing
+        Dim xs() As Double = Nothing, ys() As Double = Nothing
+        SortedPoints(x, y, xs, ys)
+        Dim n As Integer = xs.Length
+        Dim M2(n - 1) As Double
+        If n > 2 Then
+            Dim a(n - 1) As Double, b(n - 1) As Double, c(n - 1) As Double, r(n - 1) As Double
+            b(0) = 1 : b(n - 1) = 1
+            For i As Integer = 1 To n - 2
+                Dim h0 As Double = xs(i) - xs(i - 1), h1 As Double = xs(i + 1) - xs(i)
+                a(i) = h0 : b(i) = 2 * (h0 + h1) : c(i) = h1
+                r(i) = 6 * ((ys(i + 1) - ys(i)) / h1 - (ys(i) - ys(i - 1)) / h0)
+            Next
+            For i As Integer = 1 To n - 1
+                Dim w As Double = a(i) / b(i - 1)
+                b(i) -= w * c(i - 1) : r(i) -= w * r(i - 1)
+            Next
+            M2(n - 1) = r(n - 1) / b(n - 1)
+            For i As Integer = n - 2 To 0 Step -1
+                M2(i) = (r(i) - c(i) * M2(i + 1)) / b(i)
+            Next
+        End If
+        Return MapZ(z, Function(t)
+                           Dim k As Integer = Array.BinarySearch(xs, t)
+                           If k >= 0 Then Return ys(k)
+                           k = (Not k) - 1
+                           If k < 0 Then k = 0
+                           If k > n - 2 Then k = n - 2
+                           Dim h As Double = xs(k + 1) - xs(k)
+                           Dim A_ As Double = (xs(k + 1) - t) / h, B_ As Double = (t - xs(k)) / h
+                           Return A_ * ys(k) + B_ * ys(k + 1) + ((A_ ^ 3 - A_) * M2(k) + (B_ ^ 3 - B_) * M2(k + 1)) * h * h / 6
+                       End Function)
+    End Function
+
+    ''' <summary>VB.NET source of a function Interpolation(x) doing the piecewise interpolation of (x, y) with n+1 points per piece.</summary>
+    Public Function Math_Matrix_InterpolationFunctionCode(ByVal x(,) As Double, ByVal y(,) As Double, ByVal xm As Integer, ByVal eps As Double, ByVal n As Integer) As String
+        Dim xs() As Double = Nothing, ys() As Double = Nothing
+        SortedPoints(x, y, xs, ys)
+        Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+        Dim sb As New StringBuilder
+        sb.AppendLine("Public Function Interpolation(ByVal x As Double) As Double")
+        sb.Append("    Dim xs() As Double = {").Append(String.Join(", ", xs.Select(Function(v) v.ToString("R", inv)))).AppendLine("}")
+        sb.Append("    Dim ys() As Double = {").Append(String.Join(", ", ys.Select(Function(v) v.ToString("R", inv)))).AppendLine("}")
+        sb.AppendLine("    Dim np As Integer = " & Math.Max(2, Math.Min(n + 1, xs.Length)).ToString)
+        sb.AppendLine("    Dim k As Integer = Array.BinarySearch(xs, x)")
+        sb.AppendLine("    If k < 0 Then k = Not k")
+        sb.AppendLine("    Dim lo As Integer = Math.Max(0, Math.Min(k - np \ 2, xs.Length - np))")
+        sb.AppendLine("    Dim s As Double = 0")
+        sb.AppendLine("    For i As Integer = lo To lo + np - 1")
+        sb.AppendLine("        Dim l As Double = 1")
+        sb.AppendLine("        For j As Integer = lo To lo + np - 1")
+        sb.AppendLine("            If j <> i Then l *= (x - xs(j)) / (xs(i) - xs(j))")
+        sb.AppendLine("        Next")
+        sb.AppendLine("        s += l * ys(i)")
+        sb.AppendLine("    Next")
+        sb.AppendLine("    Return s")
+        sb.AppendLine("End Function")
+        Return sb.ToString
+    End Function
+#End Region
+
+#Region "多项式"
+    ' Polynomials are one-row matrices of coefficients, highest power first.
+    Private Shared Function RowToList(a(,) As Double) As List(Of Double)
+        Dim l As New List(Of Double)
+        For Each v As Double In a
+            l.Add(v)
+        Next
+        While l.Count > 1 AndAlso l(0) = 0
+            l.RemoveAt(0)
+        End While
+        Return l
+    End Function
+
+    Private Shared Function ListToRow(l As List(Of Double), digits As Integer) As Double(,)
+        Dim r(0, Math.Max(l.Count, 1) - 1) As Double
+        For i As Integer = 0 To l.Count - 1
+            r(0, i) = If(digits > 0, Math.Round(l(i), Math.Min(digits, 15)), l(i))
+        Next
+        Return r
+    End Function
+
+    Private Shared Sub PolyDivide(a As List(Of Double), b As List(Of Double), ByRef q As List(Of Double), ByRef r As List(Of Double))
+        r = New List(Of Double)(a)
+        q = New List(Of Double)
+        If b.Count > a.Count Then q.Add(0) : Return
+        Dim n As Integer = a.Count - b.Count
+        For i As Integer = 0 To n
+            Dim f As Double = r(i) / b(0)
+            q.Add(f)
+            For j As Integer = 0 To b.Count - 1
+                r(i + j) -= f * b(j)
+            Next
+        Next
+        r = r.GetRange(n + 1, b.Count - 1)
+        If r.Count = 0 Then r.Add(0)
+    End Sub
+
+    ''' <summary>Remainder of A ÷ B (rounded to digits decimals).</summary>
+    Public Sub Math_Matrix_PolyMod(ByVal A(,) As Double, ByVal B(,) As Double, ByRef Ret(,) As Double, ByVal digits As Integer)
+        Dim q As List(Of Double) = Nothing, r As List(Of Double) = Nothing
+        PolyDivide(RowToList(A), RowToList(B), q, r)
+        Dim rl As New List(Of Double)(r)
+        While rl.Count > 1 AndAlso Math.Abs(rl(0)) < 1.0E-12
+            rl.RemoveAt(0)
+        End While
+        Ret = ListToRow(rl, digits)
+    End Sub
+
+    ''' <summary>Quotient of A ÷ B in Ret (and the remainder in R when given).</summary>
+    Public Sub Math_Matrix_PolyDiv(ByVal A(,) As Double, ByVal B(,) As Double, ByRef R(,) As Double, ByRef Ret(,) As Double, ByVal digits As Integer)
+        Dim q As List(Of Double) = Nothing, rr As List(Of Double) = Nothing
+        PolyDivide(RowToList(A), RowToList(B), q, rr)
+        Ret = ListToRow(q, digits)
+        R = ListToRow(rr, digits)
+    End Sub
+
+    ''' <summary>Product A·B.</summary>
+    Public Sub Math_Matrix_PolyMul(ByVal A(,) As Double, ByVal B(,) As Double, ByRef Ret(,) As Double)
+        Dim a_ As List(Of Double) = RowToList(A), b_ As List(Of Double) = RowToList(B)
+        Dim r As New List(Of Double)(New Double(a_.Count + b_.Count - 2) {})
+        For i As Integer = 0 To a_.Count - 1
+            For j As Integer = 0 To b_.Count - 1
+                r(i + j) += a_(i) * b_(j)
+            Next
+        Next
+        Ret = ListToRow(r, 0)
+    End Sub
+
+    ''' <summary>Greatest common factor of A and B (monic).</summary>
+    Public Sub Math_Matrix_PolyGCF(ByVal A(,) As Double, ByVal A_m As Integer, ByVal B(,) As Double, ByVal B_m As Integer, ByRef Ret(,) As Double, ByVal digits As Integer)
+        Dim a_ As List(Of Double) = RowToList(A), b_ As List(Of Double) = RowToList(B)
+        Dim scale As Double = 0
+        For Each v As Double In a_.Concat(b_)
+            scale = Math.Max(scale, Math.Abs(v))
+        Next
+        Dim tol As Double = Math.Max(scale, 1) * 1.0E-9
+        While b_.Count > 1 OrElse Math.Abs(b_(0)) > tol
+            Dim q As List(Of Double) = Nothing, r As List(Of Double) = Nothing
+            PolyDivide(a_, b_, q, r)
+            While r.Count > 1 AndAlso Math.Abs(r(0)) < tol
+                r.RemoveAt(0)
+            End While
+            a_ = b_ : b_ = r
+            If b_.Count = 1 AndAlso Math.Abs(b_(0)) <= tol Then Exit While
+        End While
+        Dim lead As Double = a_(0)
+        Ret = ListToRow(a_.Select(Function(v) v / lead).ToList, digits)
+    End Sub
+
+    Private Shared Function PolyEvalL(p As List(Of Double), x As Double) As Double
+        Dim s As Double = 0
+        For Each c As Double In p
+            s = s * x + c
+        Next
+        Return s
+    End Function
+
+    ''' <summary>Number of sign changes of the Sturm sequence of A at x.</summary>
+    Public Function Math_Matrix_PolySturm(ByVal A(,) As Double, ByVal x As Double) As Integer
+        Dim p0 As List(Of Double) = RowToList(A)
+        Dim seq As New List(Of List(Of Double)) From {p0}
+        Dim n As Integer = p0.Count - 1
+        Dim d As New List(Of Double)
+        For i As Integer = 0 To n - 1
+            d.Add(p0(i) * (n - i))
+        Next
+        If d.Count = 0 Then d.Add(0)
+        seq.Add(d)
+        While seq(seq.Count - 1).Count > 1
+            Dim q As List(Of Double) = Nothing, r As List(Of Double) = Nothing
+            PolyDivide(seq(seq.Count - 2), seq(seq.Count - 1), q, r)
+            While r.Count > 1 AndAlso Math.Abs(r(0)) < 1.0E-12
+                r.RemoveAt(0)
+            End While
+            If r.Count = 1 AndAlso Math.Abs(r(0)) < 1.0E-12 Then Exit While
+            seq.Add(r.Select(Function(v) -v).ToList)
+        End While
+        Dim changes As Integer = 0, last As Integer = 0
+        For Each p As List(Of Double) In seq
+            Dim v As Double = PolyEvalL(p, x)
+            Dim s As Integer = Math.Sign(v)
+            If s = 0 Then Continue For
+            If last <> 0 AndAlso s <> last Then changes += 1
+            last = s
+        Next
+        Return changes
+    End Function
+
+    ''' <summary>Roots of a polynomial (eigenvalues of its companion matrix) as rows [re, im].</summary>
+    Public Function PolyRootsComplex(ByVal p As List(Of Double)) As Double(,)
+        Dim n As Integer = p.Count - 1
+        If n < 1 Then Return Nothing
+        Dim C(n - 1, n - 1) As Double
+        For j As Integer = 0 To n - 1
+            C(0, j) = -p(j + 1) / p(0)
+        Next
+        For i As Integer = 1 To n - 1
+            C(i, i - 1) = 1
+        Next
+        Dim r(,) As Double = Nothing
+        If Not Math_Matrix_EigenValue(C, n, 400, 12, r, False) Then Return Nothing
+        Return r
+    End Function
+
+    ''' <summary>
+    ''' Real factorization of A into rows [a2, a1, a0, exponent] (linear factors x-r as
+    ''' [0,1,-r,1], quadratics for complex pairs, the leading coefficient as [0,0,c,1]); returns
+    ''' the number of rows, 0 on failure.
+    ''' </summary>
+    Public Function Math_Matrix_PolyFactor(ByVal A(,) As Double, ByVal n As Integer, ByRef Ret(,) As Double) As Integer
+        Dim p As List(Of Double) = RowToList(A)
+        If p.Count < 2 Then Return 0
+        Dim roots(,) As Double = PolyRootsComplex(p)
+        If roots Is Nothing Then Return 0
+        Dim rows As New List(Of Double())
+        If p(0) <> 1 Then rows.Add(New Double() {0, 0, p(0), 1})
+        Dim used(roots.GetLength(0) - 1) As Boolean
+        For i As Integer = 0 To roots.GetLength(0) - 1
+            If used(i) Then Continue For
+            Dim re As Double = Math.Round(roots(i, 0), 10), im As Double = Math.Round(roots(i, 1), 10)
+            used(i) = True
+            If im = 0 Then
+                rows.Add(New Double() {0, 1, -re, 1})
+            Else
+                For j As Integer = i + 1 To roots.GetLength(0) - 1
+                    If Not used(j) AndAlso Math.Abs(roots(j, 0) - roots(i, 0)) < 1.0E-8 AndAlso Math.Abs(roots(j, 1) + roots(i, 1)) < 1.0E-8 Then used(j) = True : Exit For
+                Next
+                rows.Add(New Double() {1, Math.Round(-2 * re, 10), Math.Round(re * re + im * im, 10), 1})
+            End If
+        Next
+        Dim r(rows.Count - 1, 3) As Double
+        For i As Integer = 0 To rows.Count - 1
+            For j As Integer = 0 To 3
+                r(i, j) = rows(i)(j)
+            Next
+        Next
+        Ret = r
+        Return rows.Count
+    End Function
+
+    ''' <summary>
+    ''' Factors of a monic polynomial: linear ones in addret (row 0: the constant c of (x+c), row 1:
+    ''' multiplicity) and quadratic ones in addret1 (rows: b, c, multiplicity of x²+bx+c). Returns 1
+    ''' for linear factors only, -1 for quadratic only, 0 for both, 2 on failure.
+    ''' </summary>
+    Public Function Math_Matrix_PolyRoots(ByVal A(,) As Double, ByRef addret(,) As Double, ByRef addret1(,) As Double) As Short
+        Dim F(,) As Double = Nothing
+        Dim cnt As Integer = Math_Matrix_PolyFactor(A, A.Length, F)
+        If cnt = 0 Then Return 2
+        Dim lin As New List(Of Double()), quad As New List(Of Double())
+        For i As Integer = 0 To cnt - 1
+            If F(i, 0) = 0 AndAlso F(i, 1) = 0 Then Continue For
+            If F(i, 0) = 0 Then
+                Dim c As Double = F(i, 2)
+                Dim hit As Double() = lin.FirstOrDefault(Function(v) Math.Abs(v(0) - c) < 1.0E-8)
+                If hit Is Nothing Then lin.Add(New Double() {c, 1}) Else hit(1) += 1
+            Else
+                Dim b As Double = F(i, 1), c As Double = F(i, 2)
+                Dim hit As Double() = quad.FirstOrDefault(Function(v) Math.Abs(v(0) - b) < 1.0E-8 AndAlso Math.Abs(v(1) - c) < 1.0E-8)
+                If hit Is Nothing Then quad.Add(New Double() {b, c, 1}) Else hit(2) += 1
+            End If
+        Next
+        If lin.Count > 0 Then
+            ReDim addret(1, lin.Count - 1)
+            For i As Integer = 0 To lin.Count - 1
+                addret(0, i) = lin(i)(0) : addret(1, i) = lin(i)(1)
+            Next
+        End If
+        If quad.Count > 0 Then
+            ReDim addret1(2, quad.Count - 1)
+            For i As Integer = 0 To quad.Count - 1
+                addret1(0, i) = quad(i)(0) : addret1(1, i) = quad(i)(1) : addret1(2, i) = quad(i)(2)
+            Next
+        End If
+        If lin.Count > 0 AndAlso quad.Count > 0 Then Return 0
+        If lin.Count > 0 Then Return 1
+        If quad.Count > 0 Then Return -1
+        Return 2
+    End Function
+
+    ' Special polynomial families: coefficient arrays in ascending powers (index = power).
+    Private Shared Function PAdd(a() As Double, b() As Double) As Double()
+        Dim r(Math.Max(a.Length, b.Length) - 1) As Double
+        For i As Integer = 0 To a.Length - 1
+            r(i) += a(i)
+        Next
+        For i As Integer = 0 To b.Length - 1
+            r(i) += b(i)
+        Next
+        Return r
+    End Function
+
+    Private Shared Function PScale(a() As Double, s As Double, Optional shift As Integer = 0) As Double()
+        Dim r(a.Length - 1 + shift) As Double
+        For i As Integer = 0 To a.Length - 1
+            r(i + shift) = a(i) * s
+        Next
+        Return r
+    End Function
+
+    Private Shared Function Recur(n As Integer, p0() As Double, p1() As Double, f As Func(Of Integer, Double(), Double(), Double())) As Double()
+        If n = 0 Then Return p0
+        Dim a() As Double = p0, b() As Double = p1
+        For k As Integer = 1 To n - 1
+            Dim c() As Double = f(k, a, b)
+            a = b : b = c
+        Next
+        Return b
+    End Function
+
+    Private Shared Function Binom(n As Integer, k As Integer) As Double
+        Dim r As Double = 1
+        For i As Integer = 1 To k
+            r = r * (n - k + i) / i
+        Next
+        Return r
+    End Function
+
+    ''' <summary>Legendre P_n.</summary>
+    Public Function LegendrePoly(ByVal n As Integer) As Double()
+        Return Recur(n, {1.0}, {0.0, 1.0}, Function(k, a, b) PAdd(PScale(b, (2 * k + 1) / (k + 1), 1), PScale(a, -k / (k + 1))))
+    End Function
+
+    ''' <summary>Laguerre L_n.</summary>
+    Public Function LaguerrePoly(ByVal n As Integer) As Double()
+        Dim r(n) As Double
+        Dim f As Double = 1
+        For k As Integer = 0 To n
+            If k > 0 Then f *= k
+            r(k) = If(k Mod 2 = 0, 1, -1) * Binom(n, k) / f
+        Next
+        Return r
+    End Function
+
+    ''' <summary>Hermite H_n (physicists').</summary>
+    Public Function HermitePoly(ByVal n As Integer) As Double()
+        Return Recur(n, {1.0}, {0.0, 2.0}, Function(k, a, b) PAdd(PScale(b, 2, 1), PScale(a, -2 * k)))
+    End Function
+
+    ''' <summary>Lucas polynomials: L0 = 2, L1 = x, Ln = x·Ln-1 + Ln-2.</summary>
+    Public Function LucasPoly(ByVal n As Integer) As Double()
+        Return Recur(n, {2.0}, {0.0, 1.0}, Function(k, a, b) PAdd(PScale(b, 1, 1), a))
+    End Function
+
+    ''' <summary>Pell polynomials: P0 = 0, P1 = 1, Pn = 2x·Pn-1 + Pn-2.</summary>
+    Public Function PellPoly(ByVal n As Integer) As Double()
+        Return Recur(n, {0.0}, {1.0}, Function(k, a, b) PAdd(PScale(b, 2, 1), a))
+    End Function
+
+    ''' <summary>Spread polynomials: S0 = 0, S1 = x, Sn+1 = 2(1-2x)Sn - Sn-1 + 2x.</summary>
+    Public Function SpreadPoly(ByVal n As Integer) As Double()
+        Return Recur(n, {0.0}, {0.0, 1.0}, Function(k, a, b) PAdd(PAdd(PAdd(PScale(b, 2), PScale(b, -4, 1)), PScale(a, -1)), {0.0, 2.0}))
+    End Function
+
+    ''' <summary>Rook polynomial of the n×n board: Σ C(n,k)² k! x^k.</summary>
+    Public Function RookPoly(ByVal n As Integer) As Double()
+        Dim r(n) As Double
+        Dim f As Double = 1
+        For k As Integer = 0 To n
+            If k > 0 Then f *= k
+            r(k) = Binom(n, k) ^ 2 * f
+        Next
+        Return r
+    End Function
+
+    ''' <summary>Touchard polynomials: Σ S(n,k) x^k with Stirling numbers of the second kind.</summary>
+    Public Function TouchardPoly(ByVal n As Integer) As Double()
+        Dim S(n, n) As Double
+        S(0, 0) = 1
+        For i As Integer = 1 To n
+            For k As Integer = 1 To i
+                S(i, k) = k * S(i - 1, k) + S(i - 1, k - 1)
+            Next
+        Next
+        Dim r(n) As Double
+        For k As Integer = 0 To n
+            r(k) = S(n, k)
+        Next
+        Return r
+    End Function
+
+    ''' <summary>Bernoulli polynomials B_n(x) = Σ C(n,k) B_k x^(n-k) (B1 = -1/2).</summary>
+    Public Function BernoulliPoly(ByVal n As Integer) As Double()
+        Dim B(n) As Double
+        B(0) = 1
+        For m As Integer = 1 To n
+            Dim s As Double = 0
+            For k As Integer = 0 To m - 1
+                s += Binom(m + 1, k) * B(k)
+            Next
+            B(m) = -s / (m + 1)
+        Next
+        Dim r(n) As Double
+        For k As Integer = 0 To n
+            r(n - k) = Binom(n, k) * B(k)
+        Next
+        Return r
+    End Function
+
+    ''' <summary>Euler polynomials: E_n = x^n - ½ Σ_{k&lt;n} C(n,k) E_k.</summary>
+    Public Function EulerPoly(ByVal n As Integer) As Double()
+        Dim E As New List(Of Double())
+        For m As Integer = 0 To n
+            Dim r(m) As Double
+            r(m) = 1
+            For k As Integer = 0 To m - 1
+                Dim c As Double = Binom(m, k) / 2
+                For i As Integer = 0 To E(k).Length - 1
+                    r(i) -= c * E(k)(i)
+                Next
+            Next
+            E.Add(r)
+        Next
+        Return E(n)
+    End Function
+
+    ''' <summary>
+    ''' Text of a special polynomial of degree n in x (type 1 Legendre, 2 Laguerre, 3 Hermite,
+    ''' 4 Euler, 5 Bernoulli), for use in generated VB code.
+    ''' </summary>
+    Public Function GetPoly(ByVal n As Integer, ByVal type As Integer, ByVal unused As String, ByVal digits As Integer, ByVal asc As Boolean) As String
+        Dim c() As Double
+        Select Case type
+            Case 2 : c = LaguerrePoly(n)
+            Case 3 : c = HermitePoly(n)
+            Case 4 : c = EulerPoly(n)
+            Case 5 : c = BernoulliPoly(n)
+            Case Else : c = LegendrePoly(n)
+        End Select
+        Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+        Dim parts As New List(Of String)
+        For k As Integer = c.Length - 1 To 0 Step -1
+            If c(k) = 0 Then Continue For
+            Dim t As String = "(" & c(k).ToString("R", inv) & ")"
+            If k = 1 Then t &= "*x" Else If k > 1 Then t &= "*x^" & k
+            parts.Add(t)
+        Next
+        If parts.Count = 0 Then Return "0"
+        Return "(" & String.Join("+", parts) & ")"
+    End Function
+#End Region
+
+#Region "分布"
+    ''' <summary>P(a, x), the regularized lower incomplete gamma.</summary>
+    Public Shared Function RegGammaP(a As Double, x As Double) As Double
+        If x <= 0 Then Return 0
+        Dim lg As Double = LogGammaAbs(a)
+        If x < a + 1 Then
+            Dim sum As Double = 1 / a, del As Double = sum, ap As Double = a
+            For n As Integer = 1 To 1000
+                ap += 1 : del *= x / ap : sum += del
+                If Math.Abs(del) < Math.Abs(sum) * 1.0E-16 Then Exit For
+            Next
+            Return sum * Math.Exp(-x + a * Math.Log(x) - lg)
+        End If
+        Dim b As Double = x + 1 - a, c As Double = 1.0E+300, d As Double = 1 / b, h As Double = d
+        For i As Integer = 1 To 1000
+            Dim an As Double = -i * (i - a)
+            b += 2
+            d = an * d + b : If Math.Abs(d) < 1.0E-300 Then d = 1.0E-300
+            c = b + an / c : If Math.Abs(c) < 1.0E-300 Then c = 1.0E-300
+            d = 1 / d
+            Dim del As Double = d * c
+            h *= del
+            If Math.Abs(del - 1) < 1.0E-16 Then Exit For
+        Next
+        Return 1 - Math.Exp(-x + a * Math.Log(x) - lg) * h
+    End Function
+
+    ''' <summary>I_x(a, b), the regularized incomplete beta.</summary>
+    Public Shared Function RegBeta(a As Double, b As Double, x As Double) As Double
+        If x <= 0 Then Return 0
+        If x >= 1 Then Return 1
+        Dim bt As Double = Math.Exp(LogGammaAbs(a + b) - LogGammaAbs(a) - LogGammaAbs(b) + a * Math.Log(x) + b * Math.Log(1 - x))
+        If x < (a + 1) / (a + b + 2) Then Return bt * BetaCF(a, b, x) / a
+        Return 1 - bt * BetaCF(b, a, 1 - x) / b
+    End Function
+
+    Private Shared Function BetaCF(a As Double, b As Double, x As Double) As Double
+        Dim qab As Double = a + b, qap As Double = a + 1, qam As Double = a - 1
+        Dim c As Double = 1, d As Double = 1 - qab * x / qap
+        If Math.Abs(d) < 1.0E-300 Then d = 1.0E-300
+        d = 1 / d
+        Dim h As Double = d
+        For m As Integer = 1 To 1000
+            Dim m2 As Integer = 2 * m
+            Dim aa As Double = m * (b - m) * x / ((qam + m2) * (a + m2))
+            d = 1 + aa * d : If Math.Abs(d) < 1.0E-300 Then d = 1.0E-300
+            c = 1 + aa / c : If Math.Abs(c) < 1.0E-300 Then c = 1.0E-300
+            d = 1 / d : h *= d * c
+            aa = -(a + m) * (qab + m) * x / ((a + m2) * (qap + m2))
+            d = 1 + aa * d : If Math.Abs(d) < 1.0E-300 Then d = 1.0E-300
+            c = 1 + aa / c : If Math.Abs(c) < 1.0E-300 Then c = 1.0E-300
+            d = 1 / d
+            Dim del As Double = d * c
+            h *= del
+            If Math.Abs(del - 1) < 1.0E-16 Then Exit For
+        Next
+        Return h
+    End Function
+
+    ''' <summary>Inverts a nondecreasing cdf on [lo, hi] by bisection (hi grows while cdf(hi) &lt; p).</summary>
+    Private Shared Function InvertCdf(cdf As Func(Of Double, Double), p As Double, lo As Double, hi As Double, Optional growHi As Boolean = True) As Double
+        If growHi Then
+            While cdf(hi) < p AndAlso hi < 1.0E+300
+                lo = hi : hi *= 2
+            End While
+        End If
+        For i As Integer = 1 To 200
+            Dim m As Double = (lo + hi) / 2
+            If cdf(m) < p Then lo = m Else hi = m
+            If hi - lo <= 1.0E-15 * Math.Max(1, Math.Abs(m)) Then Exit For
+        Next
+        Return (lo + hi) / 2
+    End Function
+
+    ''' <summary>Student t cumulative distribution at x with n degrees of freedom.</summary>
+    Public Function Tdis(ByVal x As Double, ByVal n As Integer) As Double
+        Dim t As Double = 0.5 * RegBeta(n / 2.0, 0.5, n / (n + x * x))
+        Return If(x >= 0, 1 - t, t)
+    End Function
+
+    ''' <summary>x with Tdis(x, n) = p.</summary>
+    Public Function Tdisp(ByVal p As Double, ByVal n As Double) As Double
+        If p <= 0 Then Return Double.NegativeInfinity
+        If p >= 1 Then Return Double.PositiveInfinity
+        Dim nn As Integer = CInt(n)
+        Dim lo As Double = -1, hi As Double = 1
+        While Tdis(lo, nn) > p AndAlso lo > -1.0E+300
+            lo *= 2
+        End While
+        While Tdis(hi, nn) < p AndAlso hi < 1.0E+300
+            hi *= 2
+        End While
+        Return InvertCdf(Function(x) Tdis(x, nn), p, lo, hi, False)
+    End Function
+
+    ''' <summary>x with χ²(df) cumulative probability p.</summary>
+    Public Function X2disp(ByVal p As Double, ByVal df As Double) As Double
+        If p <= 0 Then Return 0
+        If p >= 1 Then Return Double.PositiveInfinity
+        Return InvertCdf(Function(x) RegGammaP(df / 2, x / 2), p, 0, Math.Max(1, df))
+    End Function
+
+    ''' <summary>F with F(d1, d2) cumulative probability p.</summary>
+    Public Function FdisP(ByVal p As Double, ByVal d1 As Double, ByVal d2 As Double) As Double
+        If p <= 0 Then Return 0
+        If p >= 1 Then Return Double.PositiveInfinity
+        Return InvertCdf(Function(f) RegBeta(d1 / 2, d2 / 2, d1 * f / (d1 * f + d2)), p, 0, 2)
+    End Function
+
+    ''' <summary>Beta(a, b) cumulative distribution at x.</summary>
+    Public Function BetaDis3(ByVal x As Double, ByVal a As Double, ByVal b As Double) As Double
+        Return RegBeta(a, b, x)
+    End Function
+
+    ''' <summary>x with Beta(a, b) cumulative probability p (0 when it cannot be found).</summary>
+    Public Function InverseBeta(ByVal a As Double, ByVal b As Double, ByVal p As Double) As Double
+        If p < 0 OrElse p > 1 OrElse a <= 0 OrElse b <= 0 Then Return 0
+        If p = 0 Then Return 0
+        If p = 1 Then Return 1
+        Return InvertCdf(Function(x) RegBeta(a, b, x), p, 0, 1, False)
+    End Function
+
+    ''' <summary>Binomial probability P(X = k) for n trials with probability p.</summary>
+    Public Function Binomial(ByVal k As Double, ByVal p As Double, ByVal n As Double) As Double
+        If k < 0 OrElse k > n OrElse k <> Math.Floor(k) Then Return 0
+        Dim lc As Double = LogGammaAbs(n + 1) - LogGammaAbs(k + 1) - LogGammaAbs(n - k + 1)
+        If p = 0 Then Return If(k = 0, 1, 0)
+        If p = 1 Then Return If(k = n, 1, 0)
+        Return Math.Exp(lc + k * Math.Log(p) + (n - k) * Math.Log(1 - p))
+    End Function
+#End Region
+
 #Region "伪逆与奇异值分解"
     ''' <summary>
     ''' Singular value decomposition A = U·diag(S)·Vᵀ by one-sided Jacobi rotations: U is m×k,

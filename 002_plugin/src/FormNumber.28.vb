@@ -158,8 +158,9 @@ Partial Public Class FormNumber
                         Run_Function.MyLog10 = My.Computer.FileSystem.ReadAllText(comment2, Encoding.Default)
                         comment1 = Run_Function.BigNumberRun(comment1, Run_Function.MyLog10, 300, 4)
                     Else
-                        DispContant("MyLog10.sym文件丢失", False)
-                        comment1 = ""
+                        ' Without the file, ln(10) is computed to the same working precision.
+                        Run_Function.MyLog10 = Run_Function.BigNumberLog("10")
+                        comment1 = Run_Function.BigNumberRun(comment1, Run_Function.MyLog10, 300, 4)
                     End If
                 Else
                     comment1 = Run_Function.BigNumberRun(comment1, Run_Function.MyLog10, 300, 4)
