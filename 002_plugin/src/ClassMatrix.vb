@@ -2601,6 +2601,634 @@ Partial Public Class ClassMatrix
     End Function
 #End Region
 
+#Region "方程与映射"
+    ''' <summary>Real value of an expression with one variable (x = v); functions as in the command line.</summary>
+    Public Function EvalReal(ByVal e As ExprNode, ByVal x As String, ByVal v As Double) As Double
+        Select Case e.Kind
+            Case "n"c : Return e.Value
+            Case "v"c
+                If e.Name = x Then Return v
+                Select Case e.Name
+                    Case "pi" : Return Math.PI
+                    Case "e" : Return Math.E
+                    Case "inf" : Return Double.PositiveInfinity
+                End Select
+                Throw New ArgumentException(e.Name)
+            Case "o"c
+                Dim a As Double = EvalReal(e.Args(0), x, v)
+                If e.Name = "neg" Then Return -a
+                If e.Name = "'" Then Return a
+                Dim b As Double = EvalReal(e.Args(1), x, v)
+                Select Case e.Name
+                    Case "+" : Return a + b
+                    Case "-" : Return a - b
+                    Case "*", ".*" : Return a * b
+                    Case "/", "./" : Return a / b
+                    Case "\" : Return b / a
+                    Case "^", ".^" : Return Math.Pow(a, b)
+                    Case "%" : Return a - b * Math.Floor(a / b)
+                End Select
+            Case "f"c
+                Dim args As New List(Of Double)
+                For Each a As ExprNode In e.Args
+                    args.Add(EvalReal(a, x, v))
+                Next
+                If args.Count = 2 Then
+                    Select Case e.Name
+                        Case "pow" : Return Math.Pow(args(0), args(1))
+                        Case "atan2" : Return Math.Atan2(args(0), args(1))
+                        Case "max" : Return Math.Max(args(0), args(1))
+                        Case "min" : Return Math.Min(args(0), args(1))
+                        Case "mod" : Return args(0) - args(1) * Math.Floor(args(0) / args(1))
+                        Case "log" : Return Math.Log(args(1)) / Math.Log(args(0))
+                    End Select
+                ElseIf args.Count = 1 Then
+                    Dim t As Double = args(0)
+                    Select Case e.Name
+                        Case "sin" : Return Plural.Sin(t)
+                        Case "cos" : Return Plural.Cos(t)
+                        Case "tan" : Return Plural.Tan(t)
+                        Case "cot" : Return 1 / Plural.Tan(t)
+                        Case "sec" : Return 1 / Plural.Cos(t)
+                        Case "csc" : Return 1 / Plural.Sin(t)
+                        Case "asin" : Return Math.Asin(t)
+                        Case "acos" : Return Math.Acos(t)
+                        Case "atan" : Return Math.Atan(t)
+                        Case "sinh" : Return Math.Sinh(t)
+                        Case "cosh" : Return Math.Cosh(t)
+                        Case "tanh" : Return Math.Tanh(t)
+                        Case "exp" : Return Math.Exp(t)
+                        Case "log", "ln" : Return Math.Log(t)
+                        Case "lg", "log10" : Return Math.Log10(t)
+                        Case "sqrt" : Return Math.Sqrt(t)
+                        Case "abs" : Return Math.Abs(t)
+                        Case "sign" : Return Math.Sign(t)
+                        Case "floor" : Return Math.Floor(t)
+                        Case "ceil", "ceiling" : Return Math.Ceiling(t)
+                        Case "round" : Return Math.Round(t, MidpointRounding.AwayFromZero)
+                        Case "gamma" : Return GammaReal(t)
+                        Case "factorial" : Return GammaReal(t + 1)
+                    End Select
+                End If
+        End Select
+        Throw New ArgumentException(e.Name)
+    End Function
+
+    ''' <summary>True when the text is a valid expression.</summary>
+    Public Function SimpleIsOK(ByVal f As String) As Boolean
+        Try
+            ExprNode.Parse(f)
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    Private Shared Function ParseNum(s As String, d As Double) As Double
+        Dim v As Double
+        If Double.TryParse(s, v) Then Return v
+        Return d
+    End Function
+
+    ''' <summary>
+    ''' Root of f(x) = 0 by Newton's method from x0 (derivative taken symbolically); loopk restarts
+    ''' from shifted points when an iteration diverges. Returns "root,|f(root)|", "" on failure.
+    ''' </summary>
+    Public Function SolveRootNewton(ByVal f As String, ByVal x As String, ByVal x0 As String, ByVal err As String, ByVal loopn As String, ByVal loopk As String) As String
+        Try
+            Dim t As ExprNode = ExprNode.Parse(f.ToLower)
+            Dim d As ExprNode = ExprNode.Simplify(ExprNode.Derive(t, x.Trim.ToLower))
+            Dim xv As Double = ParseNum(x0, 0), tol As Double = ParseNum(err, 1.0E-12)
+            Dim n As Integer = CInt(ParseNum(loopn, 100)), k As Integer = Math.Max(1, CInt(ParseNum(loopk, 1)))
+            Dim xn As String = x.Trim.ToLower
+            Dim bestX As Double = xv, bestF As Double = Double.PositiveInfinity
+            For r As Integer = 0 To k - 1
+                Dim xi As Double = xv + r * (1 + Math.Abs(xv))
+                For i As Integer = 1 To Math.Max(n, 1)
+                    Dim fx As Double = EvalReal(t, xn, xi)
+                    If Math.Abs(fx) < Math.Abs(bestF) Then bestF = fx : bestX = xi
+                    If Math.Abs(fx) <= tol Then Exit For
+                    Dim dx As Double = EvalReal(d, xn, xi)
+                    If dx = 0 OrElse Double.IsNaN(dx) Then Exit For
+                    xi -= fx / dx
+                    If Double.IsNaN(xi) OrElse Double.IsInfinity(xi) Then Exit For
+                Next
+                If Math.Abs(bestF) <= tol Then Exit For
+            Next
+            If Double.IsInfinity(bestF) Then Return ""
+            Return bestX.ToString("R") & "," & Math.Abs(bestF).ToString("R")
+        Catch ex As Exception
+            Return ""
+        End Try
+    End Function
+
+    ''' <summary>Root of f(x) = 0 by Steffensen's method from x0. Returns "root,|f(root)|", "" on failure.</summary>
+    Public Function SolveRootSteffensen(ByVal f As String, ByVal x As String, ByVal x0 As String, ByVal err As String, ByVal loopn As String) As String
+        Try
+            Dim t As ExprNode = ExprNode.Parse(f.ToLower)
+            Dim xn As String = x.Trim.ToLower
+            Dim xi As Double = ParseNum(x0, 0), tol As Double = ParseNum(err, 1.0E-12)
+            Dim n As Integer = CInt(ParseNum(loopn, 100))
+            For i As Integer = 1 To Math.Max(n, 1)
+                Dim fx As Double = EvalReal(t, xn, xi)
+                If Math.Abs(fx) <= tol Then Exit For
+                Dim g As Double = (EvalReal(t, xn, xi + fx) - fx) / fx
+                If g = 0 OrElse Double.IsNaN(g) Then Exit For
+                xi -= fx / g
+            Next
+            Dim fr As Double = EvalReal(t, xn, xi)
+            If Double.IsNaN(fr) Then Return ""
+            Return xi.ToString("R") & "," & Math.Abs(fr).ToString("R")
+        Catch ex As Exception
+            Return ""
+        End Try
+    End Function
+
+    Private Shared Sub MapRange(ByRef b(,) As Double, cells As IEnumerable(Of Point), up As Double, down As Double)
+        Dim mn As Double = Double.PositiveInfinity, mx As Double = Double.NegativeInfinity
+        For Each p As Point In cells
+            mn = Math.Min(mn, b(p.X, p.Y)) : mx = Math.Max(mx, b(p.X, p.Y))
+        Next
+        For Each p As Point In cells
+            b(p.X, p.Y) = If(mx = mn, (up + down) / 2, down + (b(p.X, p.Y) - mn) * (up - down) / (mx - mn))
+        Next
+    End Sub
+
+    ''' <summary>Maps all values of b linearly onto [down, up].</summary>
+    Public Sub Math_Matrix_ValueMapping(ByRef b(,) As Double, ByVal m As Integer, ByVal up As Double, ByVal down As Double)
+        Dim cells As New List(Of Point)
+        For i As Integer = 0 To b.GetLength(0) - 1
+            For j As Integer = 0 To b.GetLength(1) - 1
+                cells.Add(New Point(i, j))
+            Next
+        Next
+        MapRange(b, cells, up, down)
+    End Sub
+
+    ''' <summary>Maps each column of b linearly onto [down, up].</summary>
+    Public Sub Math_Matrix_ValueMappingCol(ByRef b(,) As Double, ByVal m As Integer, ByVal up As Double, ByVal down As Double)
+        For j As Integer = 0 To b.GetLength(1) - 1
+            Dim cells As New List(Of Point)
+            For i As Integer = 0 To b.GetLength(0) - 1
+                cells.Add(New Point(i, j))
+            Next
+            MapRange(b, cells, up, down)
+        Next
+    End Sub
+
+    ''' <summary>Maps each row of b linearly onto [down, up].</summary>
+    Public Sub Math_Matrix_ValueMappingRow(ByRef b(,) As Double, ByVal m As Integer, ByVal up As Double, ByVal down As Double)
+        For i As Integer = 0 To b.GetLength(0) - 1
+            Dim cells As New List(Of Point)
+            For j As Integer = 0 To b.GetLength(1) - 1
+                cells.Add(New Point(i, j))
+            Next
+            MapRange(b, cells, up, down)
+        Next
+    End Sub
+
+    ''' <summary>count elements of m.K1 (row by row) from index start with the given step, as one row.</summary>
+    Public Function GetDataByIndex(ByVal m As Matrix, ByVal start As Integer, ByVal count As Integer, ByVal stepN As Integer) As Double(,)
+        Dim c As Integer = m.K1.GetLength(1)
+        Dim r(0, Math.Max(count, 1) - 1) As Double
+        For k As Integer = 0 To count - 1
+            Dim q As Integer = start + k * stepN
+            r(0, k) = m.K1(q \ c, q Mod c)
+        Next
+        Return r
+    End Function
+
+    ''' <summary>
+    ''' Rotates the points (x, y, z) in place: by a about the z axis, b about the x axis and c about
+    ''' the y axis (coordinates turn by -angle). With all angles ≤ 0 the rotations run in the
+    ''' opposite order, so (-a, -b, -c) undoes (a, b, c).
+    ''' </summary>
+    Public Sub CoordinateTransformation(ByRef x(,) As Double, ByRef y(,) As Double, ByRef z(,) As Double, ByVal a As Double, ByVal b As Double, ByVal c As Double)
+        Dim xa(,) As Double = x, ya(,) As Double = y, za(,) As Double = z
+        Dim rz As Action = Sub()
+                               Dim ca As Double = Math.Cos(a), sa As Double = Math.Sin(a)
+                               For i As Integer = 0 To xa.GetLength(0) - 1
+                                   For j As Integer = 0 To xa.GetLength(1) - 1
+                                       Dim u As Double = xa(i, j), v As Double = ya(i, j)
+                                       xa(i, j) = u * ca + v * sa : ya(i, j) = -u * sa + v * ca
+                                   Next
+                               Next
+                           End Sub
+        Dim rx As Action = Sub()
+                               Dim cb As Double = Math.Cos(b), sb As Double = Math.Sin(b)
+                               For i As Integer = 0 To xa.GetLength(0) - 1
+                                   For j As Integer = 0 To xa.GetLength(1) - 1
+                                       Dim u As Double = ya(i, j), v As Double = za(i, j)
+                                       ya(i, j) = u * cb + v * sb : za(i, j) = -u * sb + v * cb
+                                   Next
+                               Next
+                           End Sub
+        Dim ry As Action = Sub()
+                               Dim cc As Double = Math.Cos(c), sc As Double = Math.Sin(c)
+                               For i As Integer = 0 To xa.GetLength(0) - 1
+                                   For j As Integer = 0 To xa.GetLength(1) - 1
+                                       Dim u As Double = xa(i, j), v As Double = za(i, j)
+                                       xa(i, j) = u * cc + v * sc : za(i, j) = -u * sc + v * cc
+                                   Next
+                               Next
+                           End Sub
+        If a <= 0 AndAlso b <= 0 AndAlso c <= 0 Then
+            If c <> 0 Then ry()
+            If b <> 0 Then rx()
+            If a <> 0 Then rz()
+        Else
+            If a <> 0 Then rz()
+            If b <> 0 Then rx()
+            If c <> 0 Then ry()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The similarity (rotation, scale, shift) that takes the segment given by the two rows of a
+    ''' onto the segment given by the rows of b, applied to the points (rows) of pts into m.
+    ''' Returns 0 when a's rows coincide, 1 when b's do, 2 when done.
+    ''' </summary>
+    Public Function GeoSimilarTransformation(ByVal a(,) As Double, ByVal b(,) As Double, ByVal pts(,) As Double, ByRef m(,) As Double) As Byte
+        Dim ax As Double = a(1, 0) - a(0, 0), ay As Double = a(1, 1) - a(0, 1)
+        Dim bx As Double = b(1, 0) - b(0, 0), by As Double = b(1, 1) - b(0, 1)
+        If ax = 0 AndAlso ay = 0 Then Return 0
+        If bx = 0 AndAlso by = 0 Then Return 1
+        ' complex ratio (b)/(a) gives scale·rotation
+        Dim den As Double = ax * ax + ay * ay
+        Dim cr As Double = (bx * ax + by * ay) / den, ci As Double = (by * ax - bx * ay) / den
+        Dim n As Integer = pts.GetLength(0)
+        Dim r(n - 1, 1) As Double
+        For i As Integer = 0 To n - 1
+            Dim px As Double = pts(i, 0) - a(0, 0), py As Double = pts(i, 1) - a(0, 1)
+            r(i, 0) = b(0, 0) + cr * px - ci * py
+            r(i, 1) = b(0, 1) + ci * px + cr * py
+        Next
+        m = r
+        Return 2
+    End Function
+#End Region
+
+#Region "图像"
+    ''' <summary>Counts the values of k (rounded) into the bins 0 … n of arry(n, 0).</summary>
+    Public Sub ImageHistCount(ByVal k(,) As Double, ByRef arry(,) As Double)
+        Dim n As Integer = arry.GetLength(0) - 1
+        For Each v As Double In k
+            Dim b As Integer = CInt(Math.Round(v))
+            If b >= 0 AndAlso b <= n Then arry(b, 0) += 1
+        Next
+    End Sub
+
+    ''' <summary>Histogram equalization of each colour channel of src into dst with the given number of levels.</summary>
+    Public Sub ImageHistEqu(ByVal src As Bitmap, ByRef dst As Bitmap, ByVal levels As Integer)
+        Dim w As Integer = src.Width, h As Integer = src.Height
+        Dim total As Integer = w * h
+        Dim hist(2, 255) As Integer
+        For y As Integer = 0 To h - 1
+            For x As Integer = 0 To w - 1
+                Dim c As Color = src.GetPixel(x, y)
+                hist(0, c.R) += 1 : hist(1, c.G) += 1 : hist(2, c.B) += 1
+            Next
+        Next
+        Dim map(2, 255) As Integer
+        For ch As Integer = 0 To 2
+            Dim cum As Integer = 0
+            For v As Integer = 0 To 255
+                cum += hist(ch, v)
+                Dim lv As Integer = CInt(Math.Floor(cum / CDbl(total) * levels))
+                If lv > levels - 1 Then lv = levels - 1
+                map(ch, v) = CInt(Math.Round(lv * 255.0 / Math.Max(levels - 1, 1)))
+            Next
+        Next
+        If dst Is Nothing OrElse dst.Width <> w OrElse dst.Height <> h Then dst = New Bitmap(w, h)
+        For y As Integer = 0 To h - 1
+            For x As Integer = 0 To w - 1
+                Dim c As Color = src.GetPixel(x, y)
+                dst.SetPixel(x, y, Color.FromArgb(c.A, map(0, c.R), map(1, c.G), map(2, c.B)))
+            Next
+        Next
+    End Sub
+
+    ''' <summary>Normalized size×size Gaussian kernel with standard deviation sigma.</summary>
+    Public Function ImageTemplateGauss(ByVal size As Integer, ByVal sigma As Double) As Double(,)
+        If sigma <= 0 Then sigma = 1
+        Dim r(size - 1, size - 1) As Double
+        Dim c As Double = (size - 1) / 2.0, s As Double = 0
+        For i As Integer = 0 To size - 1
+            For j As Integer = 0 To size - 1
+                r(i, j) = Math.Exp(-((i - c) ^ 2 + (j - c) ^ 2) / (2 * sigma * sigma))
+                s += r(i, j)
+            Next
+        Next
+        For i As Integer = 0 To size - 1
+            For j As Integer = 0 To size - 1
+                r(i, j) /= s
+            Next
+        Next
+        Return r
+    End Function
+
+    ''' <summary>
+    ''' Hides the watermark (nonzero = 1) in the lowest bit of the image values: the watermark is
+    ''' enlarged by zoom to (w+1)×(h+1) and written from (lx, ly); a key permutes the cells it uses.
+    ''' Nothing when it does not fit.
+    ''' </summary>
+    Public Function ImageToWaterMark(ByVal img(,) As Double, ByVal water(,) As Double, ByVal lx As Integer, ByVal ly As Integer, ByVal w As Integer, ByVal h As Integer, ByVal key() As Integer, ByVal zoom As Integer) As Double(,)
+        If zoom < 1 Then zoom = 1
+        Dim R As Integer = img.GetLength(0), C As Integer = img.GetLength(1)
+        If lx < 0 OrElse ly < 0 OrElse ly + h >= R + 1 OrElse lx + w >= C + 1 Then Return Nothing
+        Dim res(,) As Double = CType(img.Clone, Double(,))
+        Dim cells As Integer = (w + 1) * (h + 1)
+        Dim order(cells - 1) As Integer
+        For i As Integer = 0 To cells - 1
+            order(i) = i
+        Next
+        If key IsNot Nothing AndAlso key.Length > 0 Then
+            Dim seed As Integer = 17
+            For Each k As Integer In key
+                seed = seed * 31 + k
+            Next
+            Dim rnd As New Random(seed)
+            For i As Integer = cells - 1 To 1 Step -1
+                Dim j As Integer = rnd.Next(i + 1)
+                Dim t As Integer = order(i) : order(i) = order(j) : order(j) = t
+            Next
+        End If
+        For q As Integer = 0 To cells - 1
+            Dim i As Integer = q \ (w + 1), j As Integer = q Mod (w + 1)
+            Dim wi As Integer = Math.Min(i \ zoom, water.GetLength(0) - 1), wj As Integer = Math.Min(j \ zoom, water.GetLength(1) - 1)
+            Dim bit As Integer = If(water(wi, wj) <> 0, 1, 0)
+            Dim tgt As Integer = order(q)
+            Dim ti As Integer = ly + tgt \ (w + 1), tj As Integer = lx + tgt Mod (w + 1)
+            Dim v As Long = CLng(Math.Floor(res(ti, tj)))
+            res(ti, tj) = (v And (Not 1L)) Or bit
+        Next
+        Return res
+    End Function
+#End Region
+
+#Region "文件读写"
+    ''' <summary>Reads a variable text file (matrix{…} symbol{…} plural{…}) into the window's variables.</summary>
+    Public Sub Txt_Read(ByVal path As String)
+        Dim f As FormNumber = My.Forms.FormNumber
+        Dim s As String = IO.File.ReadAllText(path, GetFileEncoding(path))
+        f.ReadMatrixVariable(s)
+    End Sub
+
+    ''' <summary>Writes the chosen variables (indices into the stores) as a binary variable file.</summary>
+    Public Function SK_Write(ByVal FilePath As String, ByVal ArrySym() As Integer, ByVal ArryMath() As Integer, ByVal ArryPlural() As Integer) As Boolean
+        Dim f As FormNumber = My.Forms.FormNumber
+        Dim data As New ArrayList, types As New List(Of Byte)
+        If ArryMath IsNot Nothing Then
+            For Each i As Integer In ArryMath
+                If i >= 0 AndAlso i < f.Math1.Length Then data.Add(f.Math1(i)) : types.Add(VariableType.Data_Matrix)
+            Next
+        End If
+        If ArrySym IsNot Nothing Then
+            For Each i As Integer In ArrySym
+                If i >= 0 AndAlso i < f.SymValue_.Count Then data.Add(f.SymValue_(i)) : types.Add(VariableType.Data_ClassSym)
+            Next
+        End If
+        If ArryPlural IsNot Nothing Then
+            For Each i As Integer In ArryPlural
+                If i >= 0 AndAlso i < f.PluralRunData.Length Then data.Add(f.PluralRunData(i)) : types.Add(VariableType.Data_Plural)
+            Next
+        End If
+        Try
+            Return SaveDataToStream(FilePath, data, types)
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Reads a binary variable file written by SK_Write / SaveDataToStream: matrices, symbols and
+    ''' complex numbers go into the window's stores (only the listed names when names is given).
+    ''' False when the file is not such a file.
+    ''' </summary>
+    Public Function SK_Read(ByVal FilePath As String, ByVal names() As String, ByRef IsMatrix As Boolean) As Boolean
+        Dim f As FormNumber = My.Forms.FormNumber
+        Dim want As New HashSet(Of String)
+        If names IsNot Nothing Then
+            For Each n As String In names
+                If n IsNot Nothing AndAlso n.Trim <> "" Then want.Add(n.Trim.ToLower)
+            Next
+        End If
+        Try
+            Using fr As New IO.FileStream(FilePath, IO.FileMode.Open, IO.FileAccess.Read)
+                Dim hdr(3) As Byte
+                If fr.Read(hdr, 0, 4) <> 4 OrElse hdr(0) <> 20 OrElse hdr(1) <> 20 OrElse hdr(2) <> 1 OrElse hdr(3) <> 18 Then Return False
+                Dim symLen As Integer = ReadInteger(fr)
+                If symLen > 0 Then fr.Seek(symLen, IO.SeekOrigin.Current)
+                While fr.Position < fr.Length
+                    Dim tag As Integer = fr.ReadByte
+                    If tag < 0 Then Exit While
+                    Select Case tag
+                        Case VariableType.Data_Matrix
+                            Dim m As Matrix = Nothing
+                            ReadMatrixForStream(fr, m)
+                            If want.Count = 0 OrElse want.Contains(m.Name) Then
+                                Dim i As Integer = f.MathIndex(m.Name)
+                                f.Math1(i).m = m.K1.GetLength(0)
+                                f.Math1(i).K1 = m.K1
+                                IsMatrix = True
+                            End If
+                        Case VariableType.Data_ClassSym
+                            Dim s As ClassSym = Nothing
+                            ReadSymVectorForStream(fr, s)
+                            If want.Count = 0 OrElse want.Contains(s.Name) Then
+                                Dim i As Integer = f.SymIndex(s.Name)
+                                CType(f.SymValue_(i), ClassSym).ArryValue = s.ArryValue
+                            End If
+                        Case VariableType.Data_Plural
+                            Dim p As New Plural
+                            ReadPluralForStream(fr, p)
+                            If want.Count = 0 OrElse want.Contains(p.Name) Then
+                                Dim k As Integer = -1
+                                For q As Integer = 0 To f.PluralRunData.Length - 1
+                                    If f.PluralRunData(q) IsNot Nothing AndAlso f.PluralRunData(q).Name = p.Name Then k = q
+                                Next
+                                If k = -1 Then
+                                    k = f.PluralRunData.Length
+                                    ReDim Preserve f.PluralRunData(k)
+                                    f.PluralRunData(k) = New Plural
+                                    f.keyTipPlural_.AddKey(p.Name, False)
+                                End If
+                                f.PluralRunData(k).Name = p.Name
+                                f.PluralRunData(k).Real = p.Real
+                                f.PluralRunData(k).Imag = p.Imag
+                            End If
+                        Case Else
+                            ' objects need their own readers; the rest of the file is left
+                            Exit While
+                    End Select
+                End While
+            End Using
+        Catch ex As Exception
+            Return False
+        End Try
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Encrypts (or decrypts) a file with a key text: XOR with a keystream drawn from SHA-256 of
+    ''' the key and a block counter, so the same call with IsEncry False restores the file.
+    ''' dst may equal src.
+    ''' </summary>
+    Public Function FileEncryption(ByVal src As String, ByVal dst As String, ByVal Keys As String, ByVal IsEncry As Boolean) As Boolean
+        Try
+            Dim data() As Byte = IO.File.ReadAllBytes(src)
+            Dim kb() As Byte = Encoding.UTF8.GetBytes(If(Keys, ""))
+            Using sha As Security.Cryptography.SHA256 = Security.Cryptography.SHA256.Create
+                Dim block As Long = -1
+                Dim ks() As Byte = Nothing
+                For i As Integer = 0 To data.Length - 1
+                    Dim b As Long = i \ 32
+                    If b <> block Then
+                        block = b
+                        Dim inp(kb.Length + 7) As Byte
+                        Array.Copy(kb, inp, kb.Length)
+                        Array.Copy(BitConverter.GetBytes(b), 0, inp, kb.Length, 8)
+                        ks = sha.ComputeHash(inp)
+                    End If
+                    data(i) = data(i) Xor ks(i Mod 32)
+                Next
+            End Using
+            If Not IsEncry AndAlso dst.EndsWith(".Encryption") Then dst = dst.Substring(0, dst.Length - ".Encryption".Length)
+            IO.File.WriteAllBytes(dst, data)
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>Writes text gzip-compressed (UTF-8) to file.</summary>
+    Public Sub GZipCompress(ByVal text As String, ByVal file As String)
+        Using fs As New IO.FileStream(file, IO.FileMode.Create)
+            Using gz As New IO.Compression.GZipStream(fs, IO.Compression.CompressionMode.Compress)
+                Dim b() As Byte = Encoding.UTF8.GetBytes(If(text, ""))
+                gz.Write(b, 0, b.Length)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>Reads a gzip-compressed text file (UTF-8) into text; a file that is not gzip is read as plain text.</summary>
+    Public Sub GZipDeCompress(ByVal file As String, ByRef text As String)
+        Try
+            Using fs As New IO.FileStream(file, IO.FileMode.Open, IO.FileAccess.Read)
+                Using gz As New IO.Compression.GZipStream(fs, IO.Compression.CompressionMode.Decompress)
+                    Using r As New IO.StreamReader(gz, Encoding.UTF8)
+                        text = r.ReadToEnd
+                    End Using
+                End Using
+            End Using
+        Catch ex As Exception
+            text = IO.File.ReadAllText(file, GetFileEncoding(file))
+        End Try
+    End Sub
+
+    ''' <summary>The text of an HTML file (tags removed, line breaks kept, entities decoded).</summary>
+    Public Function OpenHtml(ByVal file As String) As String
+        Dim s As String = IO.File.ReadAllText(file, GetFileEncoding(file))
+        s = Regex.Replace(s, "(?is)<(script|style|head)[^>]*>.*?</\1>", "")
+        s = Regex.Replace(s, "(?i)<br\s*/?>|</p>|</div>", vbCrLf)
+        s = Regex.Replace(s, "<[^>]+>", "")
+        Return Net.WebUtility.HtmlDecode(s).Replace(ChrW(160), " "c)
+    End Function
+
+    ''' <summary>Shows the file in the file manager (its folder).</summary>
+    Public Sub GotoFileAndSelectFile(ByVal path As String)
+        ModuleFun.GotoFileAndSelectFile(path)
+    End Sub
+#End Region
+
+#Region "数据"
+    ''' <summary>dst becomes a copy of src.</summary>
+    Public Sub CopyArry(ByVal src() As Double, ByRef dst() As Double)
+        dst = If(src Is Nothing, Nothing, CType(src.Clone, Double()))
+    End Sub
+
+    ''' <summary>
+    ''' Rows of A whose value in column ca equals the value of some row of B in column cb: the
+    ''' matching rows of A go to p, those of B to p1. False when there is none.
+    ''' </summary>
+    Public Function IntersectionByCol(ByVal A(,) As Double, ByVal B(,) As Double, ByRef p(,) As Double, ByRef p1(,) As Double, ByVal ca As Integer, ByVal cb As Integer) As Boolean
+        Dim ra As New List(Of Integer), rb As New List(Of Integer)
+        For i As Integer = 0 To A.GetLength(0) - 1
+            For j As Integer = 0 To B.GetLength(0) - 1
+                If A(i, ca) = B(j, cb) Then ra.Add(i) : rb.Add(j) : Exit For
+            Next
+        Next
+        If ra.Count = 0 Then Return False
+        Dim ac As Integer = A.GetLength(1), bc As Integer = B.GetLength(1)
+        ReDim p(ra.Count - 1, ac - 1)
+        ReDim p1(ra.Count - 1, bc - 1)
+        For k As Integer = 0 To ra.Count - 1
+            For j As Integer = 0 To ac - 1
+                p(k, j) = A(ra(k), j)
+            Next
+            For j As Integer = 0 To bc - 1
+                p1(k, j) = B(rb(k), j)
+            Next
+        Next
+        Return True
+    End Function
+
+    ''' <summary>A copy of obj: arrays and ICloneable through Clone, serializable objects deeply, others shallowly.</summary>
+    Public Function ObjectClone(ByVal obj As Object) As Object
+        If obj Is Nothing Then Return Nothing
+        If TypeOf obj Is ICloneable Then Return CType(obj, ICloneable).Clone
+        If obj.GetType.IsSerializable Then
+            Try
+                Using ms As New IO.MemoryStream
+                    Dim bf As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                    bf.Serialize(ms, obj)
+                    ms.Position = 0
+                    Return bf.Deserialize(ms)
+                End Using
+            Catch ex As Exception
+            End Try
+        End If
+        Dim mc As Reflection.MethodInfo = GetType(Object).GetMethod("MemberwiseClone", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Return mc.Invoke(obj, Nothing)
+    End Function
+
+    ''' <summary>Solves ZA·Zx = Zb (Gaussian elimination); Zindex receives the pivot order.</summary>
+    Public Function Math_Matrix_Div_Gauss2(ByRef ZA(,) As Double, ByRef Zb() As Double, ByRef Zindex() As Integer, ByRef Zx() As Double) As Boolean
+        Return MathSove_nlinFit(ZA, Zb, Zb.Length - 1, Zx, Zindex)
+    End Function
+
+    ''' <summary>Full convolution y = x * h (length n + m - 1).</summary>
+    Public Sub Wavelet_Convolution(ByVal x() As Double, ByVal h() As Double, ByRef y() As Double)
+        Dim n As Integer = x.Length + h.Length - 1
+        Dim r(n - 1) As Double
+        For i As Integer = 0 To x.Length - 1
+            For j As Integer = 0 To h.Length - 1
+                r(i + j) += x(i) * h(j)
+            Next
+        Next
+        y = r
+    End Sub
+
+    ''' <summary>Downsampling by 2: every second value (indices 1, 3, 5 …).</summary>
+    Public Sub Wave_GetDown(ByVal x() As Double, ByRef y() As Double)
+        Dim n As Integer = Math.Max(x.Length \ 2, 1)
+        Dim r(n - 1) As Double
+        For i As Integer = 0 To n - 1
+            r(i) = x(Math.Min(2 * i + 1, x.Length - 1))
+        Next
+        y = r
+    End Sub
+
+    ''' <summary>Upsampling by 2: a zero before every value.</summary>
+    Public Sub Wave_GetUp(ByVal x() As Double, ByRef y() As Double)
+        Dim r(2 * x.Length - 1) As Double
+        For i As Integer = 0 To x.Length - 1
+            r(2 * i + 1) = x(i)
+        Next
+        y = r
+    End Sub
+#End Region
+
 #Region "伪逆与奇异值分解"
     ''' <summary>
     ''' Singular value decomposition A = U·diag(S)·Vᵀ by one-sided Jacobi rotations: U is m×k,

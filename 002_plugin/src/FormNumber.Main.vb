@@ -460,4 +460,115 @@ Partial Public Class FormNumber
     End Sub
 #End Region
 
+
+#Region "多项式与文件"
+    ''' <summary>A ± B of two coefficient rows (highest power first), aligned at the constant term.</summary>
+    Private Sub PolyAddandSub(ByVal A(,) As Double, ByVal B(,) As Double, ByRef Ret(,) As Double, ByVal isAdd As Boolean)
+        Dim na As Integer = A.Length, nb As Integer = B.Length
+        Dim n As Integer = Math.Max(na, nb)
+        Dim r(n - 1) As Double
+        For i As Integer = 0 To na - 1
+            r(n - na + i) += A(0, i)
+        Next
+        For i As Integer = 0 To nb - 1
+            r(n - nb + i) += If(isAdd, 1, -1) * B(0, i)
+        Next
+        Dim st As Integer = 0
+        While st < n - 1 AndAlso r(st) = 0
+            st += 1
+        End While
+        ReDim Ret(0, n - st - 1)
+        For i As Integer = st To n - 1
+            Ret(0, i - st) = r(i)
+        Next
+    End Sub
+
+    ''' <summary>"#RRGGBB" of an ARGB colour value.</summary>
+    Public Function GetHtmlColor(ByVal argb As Integer) As String
+        Dim c As Color = Color.FromArgb(argb)
+        Return "#" & c.R.ToString("X2") & c.G.ToString("X2") & c.B.ToString("X2")
+    End Function
+
+    ''' <summary>Saves command code as an HTML page (monospaced, in the command box's colours).</summary>
+    Public Sub SaveAsHtml(ByVal text As String, ByVal file As String)
+        Dim sb As New StringBuilder
+        sb.AppendLine("<!DOCTYPE html><html><head><meta charset=""utf-8""/><title>" & Net.WebUtility.HtmlEncode(IO.Path.GetFileNameWithoutExtension(file)) & "</title></head>")
+        sb.Append("<body style=""background:").Append(GetHtmlColor(RichTextBox_math1.BackColor.ToArgb)).Append(""">")
+        sb.Append("<pre style=""color:").Append(GetHtmlColor(RichTextBox_math1.ForeColor.ToArgb)).Append(";font-family:Consolas,monospace"">")
+        sb.Append(Net.WebUtility.HtmlEncode(If(text, "")))
+        sb.AppendLine("</pre></body></html>")
+        My.Computer.FileSystem.WriteAllText(file, sb.ToString, False, Encoding.UTF8)
+    End Sub
+
+    ''' <summary>
+    ''' Runs a user function from DefineFunction\VBNET: a .vb/.txt source is compiled (its
+    ''' functions sit in RunC.Test), an .exe/.dll is loaded; the public static method named
+    ''' FunctionName gets the arguments (numbers, matrices or texts as its parameters ask) and its
+    ''' result is stored in Names(0). False when the function cannot be found or run.
+    ''' </summary>
+    Private Function RunDefineFunctionVBNET(ByVal name_ As String, ByVal FunctionName As String, ByVal var() As String, ByVal path As String) As Boolean
+        Dim asm As Reflection.Assembly = Nothing
+        Try
+            Dim ext As String = IO.Path.GetExtension(path).ToLower
+            If ext = ".exe" OrElse ext = ".dll" Then
+                asm = Reflection.Assembly.LoadFrom(path)
+            Else
+                Dim code As String = My.Computer.FileSystem.ReadAllText(path, Run_Function.GetFileEncoding(path))
+                Dim err As String = ModuleFun.RunVBCode(code, asm, "")
+                If err <> "" Then DispContant("自定义函数编译出错:" & err, False) : Return True
+            End If
+        Catch ex As Exception
+            DispContant("自定义函数加载出错:" & ex.Message, False)
+            Return True
+        End Try
+        Dim mi As Reflection.MethodInfo = Nothing
+        For Each t As Type In asm.GetTypes
+            For Each m As Reflection.MethodInfo In t.GetMethods(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
+                If String.Equals(m.Name, FunctionName, StringComparison.OrdinalIgnoreCase) AndAlso m.GetParameters.Length = var.Length Then mi = m : Exit For
+            Next
+            If mi IsNot Nothing Then Exit For
+        Next
+        If mi Is Nothing Then Return False
+        Dim ps() As Reflection.ParameterInfo = mi.GetParameters
+        Dim args(ps.Length - 1) As Object
+        For i As Integer = 0 To ps.Length - 1
+            Dim pt As Type = ps(i).ParameterType
+            If pt.IsByRef Then pt = pt.GetElementType
+            Dim m As Matrix = Nothing
+            If pt Is GetType(String) Then
+                args(i) = getSymMatrix(var(i))
+            ElseIf pt Is GetType(Double(,)) Then
+                If Not GetMatrixFromVar(var(i), i + 1, m) Then Return True
+                args(i) = m.K1.Clone
+            ElseIf pt Is GetType(Double()) Then
+                If Not GetMatrixFromVar(var(i), i + 1, m) Then Return True
+                args(i) = CopyArry2DTo1D(m.K1)
+            Else
+                Dim d As Double
+                If Not GetDoubleFromStr(var(i), d, 0, i + 1) Then Return True
+                args(i) = Convert.ChangeType(d, pt)
+            End If
+        Next
+        Dim r As Object
+        Try
+            r = mi.Invoke(Nothing, args)
+        Catch ex As Exception
+            DispContant("运行自定义函数出错:" & If(ex.InnerException, ex).Message, False)
+            Return True
+        End Try
+        If TypeOf r Is Double(,) Then
+            ShowMatrix(CType(r, Double(,)), 0)
+        ElseIf TypeOf r Is Double() Then
+            ShowMatrix(CType(r, Double()), 0)
+        ElseIf TypeOf r Is String Then
+            ShowSym(CStr(r), 0)
+        ElseIf r IsNot Nothing AndAlso r.GetType.IsPrimitive Then
+            ShowMatrix(CDbl(r), 0)
+        ElseIf r IsNot Nothing Then
+            ShowObject(r, 0)
+        End If
+        Return True
+    End Function
+#End Region
+
 End Class

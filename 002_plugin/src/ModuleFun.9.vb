@@ -822,4 +822,11 @@ Partial Public Module ModuleFun
         Next
         GetMaxIndexInRow = temp1
     End Function
+
+    ''' <summary>Orders the count groups of SymVectorCount: larger counts first.</summary>
+    Private Function SymVectorCount_Compare(ByVal x As KeyValuePair(Of UInteger, List(Of String)), ByVal y As KeyValuePair(Of UInteger, List(Of String))) As Integer
+        Return y.Key.CompareTo(x.Key)
+    End Function
+
+
 End Module
