@@ -657,9 +657,9 @@ Partial Public Class ClassMatrix
                 Dim z As Complex = args(0)
                 Dim realArg As Boolean = z.Imaginary = 0
                 Select Case n.Name
-                    Case "sin" : Return If(realArg, New Complex(Plural.Sin(z.Real), 0), Complex.Sin(z))
-                    Case "cos" : Return If(realArg, New Complex(Plural.Cos(z.Real), 0), Complex.Cos(z))
-                    Case "tan" : Return If(realArg, New Complex(Plural.Tan(z.Real), 0), Complex.Tan(z))
+                    Case "sin" : Return If(realArg, New Complex(Math.Sin(z.Real), 0), Complex.Sin(z))
+                    Case "cos" : Return If(realArg, New Complex(Math.Cos(z.Real), 0), Complex.Cos(z))
+                    Case "tan" : Return If(realArg, New Complex(Math.Tan(z.Real), 0), Complex.Tan(z))
                     Case "cot" : Return 1 / Complex.Tan(z)
                     Case "sec" : Return 1 / Complex.Cos(z)
                     Case "csc" : Return 1 / Complex.Sin(z)
@@ -2645,12 +2645,12 @@ Partial Public Class ClassMatrix
                 ElseIf args.Count = 1 Then
                     Dim t As Double = args(0)
                     Select Case e.Name
-                        Case "sin" : Return Plural.Sin(t)
-                        Case "cos" : Return Plural.Cos(t)
-                        Case "tan" : Return Plural.Tan(t)
-                        Case "cot" : Return 1 / Plural.Tan(t)
-                        Case "sec" : Return 1 / Plural.Cos(t)
-                        Case "csc" : Return 1 / Plural.Sin(t)
+                        Case "sin" : Return Math.Sin(t)
+                        Case "cos" : Return Math.Cos(t)
+                        Case "tan" : Return Math.Tan(t)
+                        Case "cot" : Return 1 / Math.Tan(t)
+                        Case "sec" : Return 1 / Math.Cos(t)
+                        Case "csc" : Return 1 / Math.Sin(t)
                         Case "asin" : Return Math.Asin(t)
                         Case "acos" : Return Math.Acos(t)
                         Case "atan" : Return Math.Atan(t)

@@ -699,12 +699,12 @@ Partial Public Class FormNumber
         Dim x(,) As Double = If(args.Count > 0, args(0), Nothing)
         If args.Count = 1 Then
             Select Case name
-                Case "sin" : Return Elementwise(x, AddressOf Plural.Sin)
-                Case "cos" : Return Elementwise(x, AddressOf Plural.Cos)
-                Case "tan" : Return Elementwise(x, AddressOf Plural.Tan)
-                Case "cot" : Return Elementwise(x, Function(v) 1 / Plural.Tan(v))
-                Case "sec" : Return Elementwise(x, Function(v) 1 / Plural.Cos(v))
-                Case "csc" : Return Elementwise(x, Function(v) 1 / Plural.Sin(v))
+                Case "sin" : Return Elementwise(x, AddressOf Math.Sin)
+                Case "cos" : Return Elementwise(x, AddressOf Math.Cos)
+                Case "tan" : Return Elementwise(x, AddressOf Math.Tan)
+                Case "cot" : Return Elementwise(x, Function(v) 1 / Math.Tan(v))
+                Case "sec" : Return Elementwise(x, Function(v) 1 / Math.Cos(v))
+                Case "csc" : Return Elementwise(x, Function(v) 1 / Math.Sin(v))
                 Case "asin" : Return Elementwise(x, AddressOf Math.Asin)
                 Case "acos" : Return Elementwise(x, AddressOf Math.Acos)
                 Case "atan" : Return Elementwise(x, AddressOf Math.Atan)

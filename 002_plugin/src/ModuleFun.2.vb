@@ -183,7 +183,7 @@ Partial Public Module ModuleFun
     End Sub
 
 
-    Public Sub SaveRunEncryptionCode(ByRef s$, ByRef FPath$, ByVal flag As Byte)
+    Public Sub SaveRunEncryptionCode(ByRef s$, ByRef FPath$, Optional ByVal flag As Byte = 0)
         ' Flag 0 compacts the text first. Runs of two or more spaces or commas become one space,
         ' and everything from "//" to the end of the line is dropped.
         If flag = 0 Then
