@@ -8,6 +8,13 @@ Imports System.Text.RegularExpressions
 Partial Public Class ClassMatrix
 
 #Region "三角函数"
+    ''' <summary>The main window whose variables the file functions read and write.</summary>
+    Private Shared Function MainForm_() As FormNumber
+        Dim f As FormNumber = ModuleExportFun.GetObjForm()
+        If f Is Nothing Then f = My.Forms.FormNumber
+        Return f
+    End Function
+
     ''' <summary>2π, used by Plural.Sin/Cos/Tan to reduce large arguments in Decimal.</summary>
     Public ReadOnly PI2 As Double = 2.0 * Math.PI
 
@@ -203,7 +210,7 @@ Partial Public Class ClassMatrix
     ''' symbol, matrix and complex-number stores; Nothing skips that store.
     ''' </summary>
     Public Function Txt_Write(FilePath As String, ArrySym() As Integer, ArryMath() As Integer, ArryPlural() As Integer) As Boolean
-        Dim f As FormNumber = My.Forms.FormNumber
+        Dim f As FormNumber = MainForm_()
         Dim sb As New StringBuilder
         If ArryMath IsNot Nothing AndAlso ArryMath.Length > 0 Then
             sb.Append("matrix{").Append(vbCrLf)
@@ -2969,14 +2976,14 @@ Partial Public Class ClassMatrix
 #Region "文件读写"
     ''' <summary>Reads a variable text file (matrix{…} symbol{…} plural{…}) into the window's variables.</summary>
     Public Sub Txt_Read(ByVal path As String)
-        Dim f As FormNumber = My.Forms.FormNumber
+        Dim f As FormNumber = MainForm_()
         Dim s As String = IO.File.ReadAllText(path, GetFileEncoding(path))
         f.ReadMatrixVariable(s)
     End Sub
 
     ''' <summary>Writes the chosen variables (indices into the stores) as a binary variable file.</summary>
     Public Function SK_Write(ByVal FilePath As String, ByVal ArrySym() As Integer, ByVal ArryMath() As Integer, ByVal ArryPlural() As Integer) As Boolean
-        Dim f As FormNumber = My.Forms.FormNumber
+        Dim f As FormNumber = MainForm_()
         Dim data As New ArrayList, types As New List(Of Byte)
         If ArryMath IsNot Nothing Then
             For Each i As Integer In ArryMath
@@ -3006,7 +3013,7 @@ Partial Public Class ClassMatrix
     ''' False when the file is not such a file.
     ''' </summary>
     Public Function SK_Read(ByVal FilePath As String, ByVal names() As String, ByRef IsMatrix As Boolean) As Boolean
-        Dim f As FormNumber = My.Forms.FormNumber
+        Dim f As FormNumber = MainForm_()
         Dim want As New HashSet(Of String)
         If names IsNot Nothing Then
             For Each n As String In names

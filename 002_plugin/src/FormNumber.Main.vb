@@ -546,7 +546,7 @@ Partial Public Class FormNumber
             Else
                 Dim d As Double
                 If Not GetDoubleFromStr(var(i), d, 0, i + 1) Then Return True
-                args(i) = Convert.ChangeType(d, pt)
+                args(i) = System.Convert.ChangeType(d, pt)
             End If
         Next
         Dim r As Object
