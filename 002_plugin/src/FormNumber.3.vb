@@ -592,23 +592,30 @@ Partial Public Class FormNumber
         If IsDispConstant Or ignoreFlag Then
             RichTextBox_math1.AppendText(vbCrLf)
 
-            ' Highlighting runs in the hidden box on a copy of the RTF, and only lines k1 to k2
-            ' are copied back. Output over 10000 characters is appended without highlighting.
+            ' The text is appended and then coloured in place (function names, quoted text and //
+            ' comments); output over 10000 characters is left plain. Colouring in place keeps the
+            ' box's text intact where an RTF round trip would not (Mono).
+            Dim st As Integer = RichTextBox_math1.TextLength
+            RichTextBox_math1.SelectionStart = st
+            RichTextBox_math1.SelectionLength = 0
+            RichTextBox_math1.SelectionColor = RichTextBox_math1.ForeColor
+            RichTextBox_math1.AppendText(Contant)
             If IsHighlightF = True AndAlso Contant.Length <= 10000 Then
-
-                RichTextBox_HighlightFunction.Rtf = RichTextBox_math1.Rtf
-
-                Dim k1 As Integer
-                Dim k2 As Integer
-                k1 = RichTextBox_HighlightFunction.GetLineFromCharIndex(RichTextBox_math1.SelectionStart)
-                RichTextBox_HighlightFunction.AppendText(Contant)
-
-                k2 = RichTextBox_HighlightFunction.GetLineFromCharIndex(RichTextBox_HighlightFunction.SelectionStart)
-                HighlitRichTextBox(RichTextBox_HighlightFunction, RichTextBox_math1, k1, k2)
-                RichTextBox_math1.SelectionStart = RichTextBox_HighlightFunction.TextLength
-            Else
+                Dim regx As New Regex("//.*|""[^;""]*""|""[^;""]*|(?i)\b[a-z][a-z\d]*(?=\()")
+                For Each m As Match In regx.Matches(Contant)
+                    RichTextBox_math1.SelectionStart = st + m.Index
+                    RichTextBox_math1.SelectionLength = m.Length
+                    If m.Value.StartsWith(ChrW(34)) Then
+                        RichTextBox_math1.SelectionColor = HighlightC
+                    ElseIf m.Value.StartsWith("//") Then
+                        RichTextBox_math1.SelectionColor = HighlightN
+                    Else
+                        RichTextBox_math1.SelectionColor = HighlightF
+                    End If
+                Next
+                RichTextBox_math1.SelectionStart = RichTextBox_math1.TextLength
+                RichTextBox_math1.SelectionLength = 0
                 RichTextBox_math1.SelectionColor = RichTextBox_math1.ForeColor
-                RichTextBox_math1.AppendText(Contant)
             End If
         End If
         PopIsTrue = False

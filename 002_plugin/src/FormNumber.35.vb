@@ -368,49 +368,40 @@ tag40:
     ''' <param name="obj">语法高亮的RichTextBox</param>
     Private Sub HighlightFunction(ByRef obj As RichTextBox)
         ' IsHighlightF is cleared while the update runs, so a nested call made during it skips
-        ' highlighting. Texts of 40000 characters or more are never highlighted.
+        ' highlighting. Texts of 40000 characters or more are never highlighted. Only the caret's
+        ' line is recoloured, in place (an RTF round trip through a second box loses the text on
+        ' Mono).
         If IsHighlightF = True AndAlso obj.TextLength < 40000 Then
             IsHighlightF = False
-            '这一行用来定位当前行
-            RichTextBox_HighlightFunction.Rtf = obj.Rtf
-            ''获取当前行行号
-            Dim curLine As Integer = RichTextBox_HighlightFunction.GetLineFromCharIndex(obj.SelectionStart)
-            ''获取总行数
-            Dim totalLine As Integer = RichTextBox_HighlightFunction.Lines.Count
-            ''过滤掉标尺，换行符等影响
-            If curLine >= 0 And curLine < totalLine Then
-                '记录光标的位置，待会用得到
+            Try
                 Dim selectionStr As Integer = obj.SelectionStart
-                'm1是过滤掉换行符，标尺等后的第一个
-                Dim m1 As Integer = RichTextBox_HighlightFunction.GetFirstCharIndexFromLine(curLine)
-                Dim curText As String = RichTextBox_HighlightFunction.Lines(curLine)
-                '创建正则表达式匹配器
-                Dim reg As New Regex("//.*|""[^;""]*""|""[^;""]*|(?i)\b[a-z][a-z\d]*(?=\()")
-                RichTextBox_HighlightFunction.SelectionStart = m1
-                RichTextBox_HighlightFunction.SelectionLength = curText.Length
-                '将该行颜色切换为默认颜色
-                RichTextBox_HighlightFunction.SelectionColor = RichTextBox_math1.ForeColor
-                '将匹配到的符号设置为高亮颜色
-                Dim mc As Match
-                For Each mc In reg.Matches(curText)
-                    '将突出显示位置切换到匹配位置
-                    RichTextBox_HighlightFunction.SelectionStart = mc.Index + m1
-                    RichTextBox_HighlightFunction.SelectionLength = mc.Length
-                    If mc.Value.StartsWith("""") Then    '字符串变色
-                        RichTextBox_HighlightFunction.SelectionColor = HighlightC
-                    ElseIf mc.Value.StartsWith("//") Then    '注释变色
-                        RichTextBox_HighlightFunction.SelectionColor = HighlightN
-                    Else    '函数名变色
-                        RichTextBox_HighlightFunction.SelectionColor = HighlightF
-                    End If
-                Next
-                ' Assigning Rtf resets the caret, so the saved position is restored afterwards.
-                obj.Rtf = RichTextBox_HighlightFunction.Rtf
-                ListBox1.Focus() '切换焦点,防止obj正在打字的时候突然更新语法显示
-                obj.SelectionStart = selectionStr
-                obj.SelectionLength = 0
-                obj.Focus()
-            End If
+                Dim selectionLen As Integer = obj.SelectionLength
+                Dim curLine As Integer = obj.GetLineFromCharIndex(selectionStr)
+                Dim lines() As String = obj.Lines
+                If curLine >= 0 AndAlso curLine < lines.Length Then
+                    Dim m1 As Integer = obj.GetFirstCharIndexFromLine(curLine)
+                    Dim curText As String = lines(curLine)
+                    Dim reg As New Regex("//.*|""[^;""]*""|""[^;""]*|(?i)\b[a-z][a-z\d]*(?=\()")
+                    obj.SelectionStart = m1
+                    obj.SelectionLength = curText.Length
+                    obj.SelectionColor = RichTextBox_math1.ForeColor
+                    For Each mc As Match In reg.Matches(curText)
+                        obj.SelectionStart = mc.Index + m1
+                        obj.SelectionLength = mc.Length
+                        If mc.Value.StartsWith("""") Then    '字符串变色
+                            obj.SelectionColor = HighlightC
+                        ElseIf mc.Value.StartsWith("//") Then    '注释变色
+                            obj.SelectionColor = HighlightN
+                        Else    '函数名变色
+                            obj.SelectionColor = HighlightF
+                        End If
+                    Next
+                    obj.SelectionStart = selectionStr
+                    obj.SelectionLength = selectionLen
+                    obj.SelectionColor = RichTextBox_math1.ForeColor
+                End If
+            Catch ex As Exception
+            End Try
             IsHighlightF = True
         End If
         PopUpSk(obj)

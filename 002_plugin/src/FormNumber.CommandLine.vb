@@ -175,6 +175,10 @@ Partial Public Class FormNumber
             If GetMathIndex(fname) = -1 AndAlso GetSymIndex(fname) = -1 AndAlso GetObjIndex(fname) = -1 AndAlso Not IsBuiltinFunction(fname) Then
                 Dim plain As String = PlainArguments(args)
                 If plain IsNot Nothing Then
+                    ' one matrix argument: the decompositions and matrix commands of Run_Call_OneVar
+                    If plain <> "" AndAlso plain.IndexOf(","c) = -1 AndAlso RunOneMatrixCommand(fname, plain) Then Exit Sub
+                    ' user functions (DefineFunction folder), then the command router
+                    If plain <> "" AndAlso RunDefineFunctions(Names(0), fname, SplitArgs(plain).ToArray, e) Then Exit Sub
                     Dim nm As String = Names(0)
                     命令2补充(fname, plain, nm, e)
                     Exit Sub
@@ -186,6 +190,29 @@ Partial Public Class FormNumber
         Dim r(,) As Double = EvalMatrix(rhs)
         ShowMatrix(r, 0)
     End Sub
+
+    ''' <summary>
+    ''' Runs a one-matrix command of Run_Call_OneVar (lu, qr, inv, transpose, trace, rank, ...) on the
+    ''' matrix variable v; False when the command is not one of them (or v is no matrix).
+    ''' </summary>
+    Private Function RunOneMatrixCommand(ByVal fname As String, ByVal v As String) As Boolean
+        Dim vi As Integer = GetMathIndex(v)
+        If vi = -1 Then Return False
+        Dim arry1(,) As Double = CType(Math1(vi).K1.Clone, Double(,))
+        Dim arry2(,) As Double = New Double(0, 0) {}
+        Dim ret(,) As Double = New Double(0, 0) {}
+        Dim n As Integer = 0, j As Integer = 0, i As Integer = 0
+        Dim ok As Boolean
+        Try
+            ok = Run_Call_OneVar(arry1, arry2, n, j, i, vi, fname, vi, ret)
+        Catch ex As Exception
+            DispContant(fname & ":" & ex.Message, False)
+            Return True
+        End Try
+        If j = -10 Then Return False
+        If ok AndAlso ret IsNot Nothing Then ShowMatrix(ret, 0)
+        Return True
+    End Function
 
     ''' <summary>Shows a variable (no lhs) or copies it to lhs. False when name is no variable.</summary>
     Private Function ShowOrCopyVariable(ByVal name As String, ByVal lhs As String) As Boolean
