@@ -175,6 +175,10 @@ Partial Public Class FormNumber
             If GetMathIndex(fname) = -1 AndAlso GetSymIndex(fname) = -1 AndAlso GetObjIndex(fname) = -1 AndAlso Not IsBuiltinFunction(fname) Then
                 Dim plain As String = PlainArguments(args)
                 If plain IsNot Nothing Then
+                    ' one matrix argument: the decompositions and matrix commands of Run_Call_OneVar
+                    If plain <> "" AndAlso plain.IndexOf(","c) = -1 AndAlso RunOneMatrixCommand(fname, plain) Then Exit Sub
+                    ' user functions (DefineFunction folder), then the command router
+                    If plain <> "" AndAlso RunDefineFunctions(Names(0), fname, SplitArgs(plain).ToArray, e) Then Exit Sub
                     Dim nm As String = Names(0)
                     命令2补充(fname, plain, nm, e)
                     Exit Sub
@@ -186,6 +190,29 @@ Partial Public Class FormNumber
         Dim r(,) As Double = EvalMatrix(rhs)
         ShowMatrix(r, 0)
     End Sub
+
+    ''' <summary>
+    ''' Runs a one-matrix command of Run_Call_OneVar (lu, qr, inv, transpose, trace, rank, ...) on the
+    ''' matrix variable v; False when the command is not one of them (or v is no matrix).
+    ''' </summary>
+    Private Function RunOneMatrixCommand(ByVal fname As String, ByVal v As String) As Boolean
+        Dim vi As Integer = GetMathIndex(v)
+        If vi = -1 Then Return False
+        Dim arry1(,) As Double = CType(Math1(vi).K1.Clone, Double(,))
+        Dim arry2(,) As Double = New Double(0, 0) {}
+        Dim ret(,) As Double = New Double(0, 0) {}
+        Dim n As Integer = 0, j As Integer = 0, i As Integer = 0
+        Dim ok As Boolean
+        Try
+            ok = Run_Call_OneVar(arry1, arry2, n, j, i, vi, fname, vi, ret)
+        Catch ex As Exception
+            DispContant(fname & ":" & ex.Message, False)
+            Return True
+        End Try
+        If j = -10 Then Return False
+        If ok AndAlso ret IsNot Nothing Then ShowMatrix(ret, 0)
+        Return True
+    End Function
 
     ''' <summary>Shows a variable (no lhs) or copies it to lhs. False when name is no variable.</summary>
     Private Function ShowOrCopyVariable(ByVal name As String, ByVal lhs As String) As Boolean
@@ -699,12 +726,12 @@ Partial Public Class FormNumber
         Dim x(,) As Double = If(args.Count > 0, args(0), Nothing)
         If args.Count = 1 Then
             Select Case name
-                Case "sin" : Return Elementwise(x, AddressOf Plural.Sin)
-                Case "cos" : Return Elementwise(x, AddressOf Plural.Cos)
-                Case "tan" : Return Elementwise(x, AddressOf Plural.Tan)
-                Case "cot" : Return Elementwise(x, Function(v) 1 / Plural.Tan(v))
-                Case "sec" : Return Elementwise(x, Function(v) 1 / Plural.Cos(v))
-                Case "csc" : Return Elementwise(x, Function(v) 1 / Plural.Sin(v))
+                Case "sin" : Return Elementwise(x, AddressOf Math.Sin)
+                Case "cos" : Return Elementwise(x, AddressOf Math.Cos)
+                Case "tan" : Return Elementwise(x, AddressOf Math.Tan)
+                Case "cot" : Return Elementwise(x, Function(v) 1 / Math.Tan(v))
+                Case "sec" : Return Elementwise(x, Function(v) 1 / Math.Cos(v))
+                Case "csc" : Return Elementwise(x, Function(v) 1 / Math.Sin(v))
                 Case "asin" : Return Elementwise(x, AddressOf Math.Asin)
                 Case "acos" : Return Elementwise(x, AddressOf Math.Acos)
                 Case "atan" : Return Elementwise(x, AddressOf Math.Atan)
