@@ -768,7 +768,7 @@ Partial Public Class FormNumber
                 ElseIf pt Is GetType(String) Then
                     args(i) = GetStringFromVar(s)
                 Else
-                    args(i) = Convert.ChangeType(getSymMatrix(s), pt)
+                    args(i) = System.Convert.ChangeType(getSymMatrix(s), pt)
                 End If
             Next
             Dim inst As Object = If(mi.IsStatic, Nothing, Activator.CreateInstance(tp))
