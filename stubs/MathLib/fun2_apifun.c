@@ -23,8 +23,9 @@ enum { Abs = 0, ACos = 1, ACosh = 2, ACot = 3, ACoth = 4, ACsc = 5, ACsch = 6, A
     ATanh = 23, BernoulliNumber = 24, BesselI = 26, BesselJ = 27, BesselY = 28, Beta = 30, Ceiling = 33, Clausen = 34,
     ClausenC = 35, Atan2 = 36, ClausenS = 37, Cos = 38, Cosh = 39, CoshIntegral = 40, CosineIntegral = 41, Cot = 42,
     Coth = 43, Csc = 44, Csch = 45, BarnesG = 46, Dawson = 47, BesselK = 48, DegreeToRadian = 49, DiffAiryAi = 51,
-    DiffAiryAiZero = 52, DiffAiryBi = 53, DiffAiryBiZero = 54, Digamma = 57, DirichletEta = 59, EllipticK = 62,
-    Erf = 72, Erfc = 73, Erfi = 74, ExpIntegral = 75, ExpSign = 77, Floor = 78, FresnelC = 79, FresnelS = 80, Gamma = 81,
+    DiffAiryAiZero = 52, DiffAiryBi = 53, DiffAiryBiZero = 54, Digamma = 57, DirichletEta = 59, EllipticE = 60,
+    EllipticF = 61, EllipticK = 62, EllipticPI = 63,
+    Erf = 72, Erfc = 73, Erfi = 74, ExpIntegral = 75, ExpIntegralP = 76, ExpSign = 77, Floor = 78, FresnelC = 79, FresnelS = 80, Gamma = 81,
     GoodwinStaton = 83, HurwitzZeta = 85, Hyperfactorial = 86, Exp = 103, JacobiTheta1 = 108, JacobiTheta4 = 111,
     JacobiZeta = 112, LambertW = 113, Lg = 114, LnBarnesG = 115, LnErfi = 116, LnGamma = 117, Sign = 118, Log = 119,
     LogIntegral = 120, LogSign = 121, Mod = 123, Mul = 124, ParabolicCylinderD = 126, ParabolicCylinderU = 127,
@@ -203,6 +204,10 @@ double f2_fun1(double x, int tp)
     return creal(f2_cfun(x, tp)) + 0 * cimag(f2_cfun(x, tp)) + (cimag(f2_cfun(x, tp)) != 0 ? NAN : 0);
 }
 
+/* fun_special.c's incomplete elliptic integrals (GSL's Carlson forms; amplitude phi, parameter
+   m = k^2, characteristic n) and generalised exponential integral, shared so both paths agree */
+double math_ellipticF(double phi, double m), math_ellipticE2(double phi, double m);
+double math_ellipticPI2(double n, double m), math_expIntegralP(double p, double x);
 double f2_fun2(double a, double x, int tp)
 {
     double p[3] = { a, x, 0 };
@@ -232,6 +237,11 @@ double f2_fun2(double a, double x, int tp)
     }
     case JacobiTheta1: case JacobiTheta1 + 1: case JacobiTheta1 + 2: case JacobiTheta4: return f2_theta(tp - JacobiTheta1 + 1, x, a);
     case JacobiZeta: { double k = sqrt(x); return gsl_sf_ellint_E(a, k, GSL_PREC_DOUBLE) - gsl_sf_ellint_Ecomp(k, GSL_PREC_DOUBLE) / gsl_sf_ellint_Kcomp(k, GSL_PREC_DOUBLE) * gsl_sf_ellint_F(a, k, GSL_PREC_DOUBLE); }
+    case EllipticF: return math_ellipticF(a, x);      /* F(phi | m); one argument: phi = pi/2 */
+    case EllipticE: return math_ellipticE2(a, x);     /* E(phi | m) */
+    case EllipticPI: return math_ellipticPI2(a, x);   /* complete PI(n | m) */
+    case ExpIntegralP:                                /* E_p(x), integer order by GSL's E_n */
+        return a >= 0 && a == floor(a) && a < 1e6 ? gsl_sf_expint_En((int)a, x) : math_expIntegralP(a, x);
     case ParabolicCylinderD: return f2_pcD(a, x);
     case ParabolicCylinderU: return f2_pcD(-a - 0.5, x);
     case AngerJ: return f2_integ(k_anger, p, 0, M_PI);
