@@ -333,7 +333,7 @@ Partial Public Module ModuleFun
             para.ReferencedAssemblies.Add("System.Drawing.dll")
             ' Referencing the running executable lets scripts use the plugin namespaces imported
             ' above.
-            para.ReferencedAssemblies.Add(Application.ExecutablePath)
+            para.ReferencedAssemblies.Add(GetType(FormNumber).Assembly.Location)
             '是否有警告就报错
             para.TreatWarningsAsErrors = False
             ' An empty exePath compiles an in-memory library and runs its loader. Otherwise an

@@ -7,22 +7,20 @@ Imports TalteVio
 Public Class StartTests
     <Fact>
     Public Sub MainWindowOpensFromStartPath()
-        Dim f As New plugin.FormNumber
-        f.Show()
-        Application.DoEvents()
+        ' ProgramStartup runs the default instance, which the code reaches as FormNumber.X.
+        Dim f = Cmd.Main()
         Assert.True(f.Visible)
-        Assert.True(f.Controls.Find("RichTextBox_math1", True).Single.Visible)
-        f.Close()
+        Assert.True(f.RichTextBox_math1.Visible)
     End Sub
 
     <Fact>
     Public Sub HostOpenShowsMainWindow()
-        Dim p As New plugin.plugin
+        Dim p As New Global.plugin.plugin
         Assert.False(String.IsNullOrEmpty(p.Name()))
-        Dim before As Integer = Application.OpenForms.OfType(Of plugin.FormNumber).Count
+        Dim before As Integer = Application.OpenForms.OfType(Of Global.plugin.FormNumber).Count
         p.Open()
         Application.DoEvents()
-        Dim opened = Application.OpenForms.OfType(Of plugin.FormNumber).ToList
+        Dim opened = Application.OpenForms.OfType(Of Global.plugin.FormNumber).ToList
         Assert.Equal(before + 1, opened.Count)
         opened.Last.Close()
     End Sub

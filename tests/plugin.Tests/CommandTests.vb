@@ -1,0 +1,79 @@
+''' <summary>
+''' Commands typed at the command line, one per job, through the program's own parser and the
+''' native MathLib stand-in.
+''' </summary>
+Public Class CommandTests
+    <Fact>
+    Public Sub MatrixAssignmentAndProduct()
+        Cmd.Run("a=[1,2;3,4]")
+        Dim r = Cmd.Run("a*a")
+        Assert.Contains("7.0000", r) : Assert.Contains("22.000", r)
+    End Sub
+
+    <Fact>
+    Public Sub InverseDeterminantAndTranspose()
+        Cmd.Run("a=[1,2;3,4]")
+        Assert.Contains("-2.0000", Cmd.Run("b=inv(a)"))
+        Assert.Contains("1.5000", Cmd.Run("b"))
+        Assert.Contains("-2.0000", Cmd.Run("det(a)"))
+        Dim t = Cmd.Run("c=a'")
+        Assert.True(t.IndexOf("3.0000") < t.IndexOf("2.0000"), t)
+    End Sub
+
+    <Fact>
+    Public Sub UnknownVariableIsReported()
+        Assert.Contains("变量无法识别", Cmd.Run("qq7*2"))
+    End Sub
+
+    <Fact>
+    Public Sub ExpressionPrecedence()
+        Assert.Contains("7.0000", Cmd.Run("1+2*3"))
+    End Sub
+
+    <Theory>
+    <InlineData("gamma(5)", "24.0000")>
+    <InlineData("erf(0.5)", "0.52049987")>
+    <InlineData("asinh(1)", "0.88137358")>
+    <InlineData("expsign(1)", "1.71828182")>
+    <InlineData("hypergeometric1f1(1,2,0.5)", "1.29744254")>
+    <InlineData("lngamma(10)", "12.8018274")>
+    <InlineData("normaldf(0)", "0.5000")>
+    <InlineData("polylegendre(3,0.5)", "-0.4375")>
+    <InlineData("sphericalbessely(1,2)", "-0.35061200")>
+    <InlineData("whittakerm(1,0.5,2)", "0.73575888")>
+    <InlineData("jacobitheta2(0.5,0.1)", "2.09843654")>
+    Public Sub SpecialFunctions(line As String, expected As String)
+        Assert.Contains(expected, Cmd.Run(line))
+    End Sub
+
+    <Fact>
+    Public Sub BigIntegersAndFractions()
+        Assert.Contains("123456789123456790", Cmd.Run("bgadd(123456789123456789,1)"))
+        Assert.Contains("= 6", Cmd.Run("fractiongcd(12,18)"))
+    End Sub
+
+    <Fact>
+    Public Sub DataStatistics()
+        Assert.Contains("0.66136223", Cmd.Run("dataskewness([1,2,3,10])"))
+    End Sub
+
+    <Fact>
+    Public Sub MatrixBuilders()
+        Cmd.Run("a=[1,2;3,4]")
+        Assert.Contains("0.7500", Cmd.Run("linespace(0,1,5)"))
+        Dim r = Cmd.Run("getrow(a,1)")
+        Assert.Contains("2.0000", r) : Assert.DoesNotContain("3.0000", r)
+        Assert.Contains("4.0000", Cmd.Run("max(a)"))
+    End Sub
+
+    <Fact>
+    Public Sub QuaternionAndBitCommands()
+        Assert.Contains("5.0000", Cmd.Run("quaternionabs([1,2,2,4])"))
+        Assert.Contains("1.0000", Cmd.Run("xor(1,0)"))
+    End Sub
+
+    <Fact>
+    Public Sub SymbolicValueCompiledAtRunTime()
+        Assert.Contains("5.0000", Cmd.Run("symvalue(""x^2+1"",2)"))
+    End Sub
+End Class
