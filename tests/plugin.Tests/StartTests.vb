@@ -7,7 +7,7 @@ Imports TalteVio
 Public Class StartTests
     <Fact>
     Public Sub MainWindowOpensFromStartPath()
-        Dim f As New plugin.FormNumber
+        Dim f As New Global.plugin.FormNumber
         f.Show()
         Application.DoEvents()
         Assert.True(f.Visible)
@@ -17,12 +17,12 @@ Public Class StartTests
 
     <Fact>
     Public Sub HostOpenShowsMainWindow()
-        Dim p As New plugin.plugin
+        Dim p As New Global.plugin.plugin
         Assert.False(String.IsNullOrEmpty(p.Name()))
-        Dim before As Integer = Application.OpenForms.OfType(Of plugin.FormNumber).Count
+        Dim before As Integer = Application.OpenForms.OfType(Of Global.plugin.FormNumber).Count
         p.Open()
         Application.DoEvents()
-        Dim opened = Application.OpenForms.OfType(Of plugin.FormNumber).ToList
+        Dim opened = Application.OpenForms.OfType(Of Global.plugin.FormNumber).ToList
         Assert.Equal(before + 1, opened.Count)
         opened.Last.Close()
     End Sub
