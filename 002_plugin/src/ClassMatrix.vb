@@ -3142,6 +3142,11 @@ Partial Public Class ClassMatrix
         Return Net.WebUtility.HtmlDecode(s).Replace(ChrW(160), " "c)
     End Function
 
+    ''' <summary>A time stamp for default file names, e.g. 20240131_154500.</summary>
+    Public Function GetTimeString() As String
+        Return Now.ToString("yyyyMMdd_HHmmss")
+    End Function
+
     ''' <summary>Shows the file in the file manager (its folder).</summary>
     Public Sub GotoFileAndSelectFile(ByVal path As String)
         ModuleFun.GotoFileAndSelectFile(path)

@@ -571,4 +571,87 @@ Partial Public Class FormNumber
     End Function
 #End Region
 
+
+#Region "时间与对象"
+    ''' <summary>
+    ''' gettimeformatv (mode 1): the date and time built from year, month, day, hour, minute,
+    ''' second and millisecond (missing parts are the start of the period), shown as text.
+    ''' gettimeformati (mode 2): a date/time text (or Excel serial number) split into the row
+    ''' [year, month, day, hour, minute, second, millisecond].
+    ''' </summary>
+    Private Sub TimeFormat(ByVal y As String, ByVal mo As String, ByVal d As String, ByVal h As String, ByVal mi As String, ByVal s As String, ByVal ms As String, ByVal mode As Integer)
+        If mode = 2 Then
+            Dim t As String = getSymMatrix(y)
+            Dim dt As DateTime
+            Dim serial As Double
+            If Double.TryParse(t, serial) Then
+                Try
+                    dt = DateTime.FromOADate(serial)
+                Catch ex As Exception
+                    DispContant("超出范围的时间数值:" & t, False) : Exit Sub
+                End Try
+            ElseIf Not DateTime.TryParse(t, dt) Then
+                DispContant("错误的时间格式:" & t, False) : Exit Sub
+            End If
+            ShowMatrix(New Double(0, 6) {{dt.Year, dt.Month, dt.Day, dt.Hour, dt.Minute, dt.Second, dt.Millisecond}}, 0)
+            Exit Sub
+        End If
+        Dim parts() As String = {y, mo, d, h, mi, s, ms}
+        Dim defaults() As Double = {1, 1, 1, 0, 0, 0, 0}
+        Dim v(6) As Double
+        For k As Integer = 0 To 6
+            If Not GetDoubleFromStr(parts(k), v(k), defaults(k), k + 1) Then Exit Sub
+        Next
+        Try
+            Dim dt As New DateTime(CInt(v(0)), CInt(v(1)), CInt(v(2)), CInt(v(3)), CInt(v(4)), CInt(v(5)), CInt(v(6)))
+            ShowSym(dt.ToString("yyyy-MM-dd HH:mm:ss.fff"), 0)
+        Catch ex As Exception
+            DispContant("错误的时间:" & ex.Message, False)
+        End Try
+    End Sub
+
+    ''' <summary>Stores a symbolic matrix (or any object) as the object variable Names(i), shown when show is set.</summary>
+    Public Sub SaveSymMatrix(ByVal obj As Object, ByVal i As Integer, ByVal show As Boolean)
+        If Names Is Nothing OrElse i >= Names.Length OrElse Names(i) = "" Then Exit Sub
+        Dim k As Integer = ObjIndex(Names(i))
+        ObjVar_(k).Value = obj
+        If show Then DispObj(k, False)
+    End Sub
+
+    Private button_Close_ As Button
+    Private button_Min_ As Button
+
+    ''' <summary>The close button image that the borderless tool windows borrow (a drawn ×).</summary>
+    Public ReadOnly Property Button_Close As Button
+        Get
+            If button_Close_ Is Nothing Then button_Close_ = TitleButton(True)
+            Return button_Close_
+        End Get
+    End Property
+
+    ''' <summary>The minimize button image that the borderless tool windows borrow (a drawn —).</summary>
+    Public ReadOnly Property Button_Min As Button
+        Get
+            If button_Min_ Is Nothing Then button_Min_ = TitleButton(False)
+            Return button_Min_
+        End Get
+    End Property
+
+    Private Shared Function TitleButton(ByVal isClose As Boolean) As Button
+        Dim bmp As New Bitmap(24, 24)
+        Using g As Graphics = Graphics.FromImage(bmp)
+            g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+            Using p As New Pen(Color.DimGray, 2)
+                If isClose Then
+                    g.DrawLine(p, 6, 6, 18, 18)
+                    g.DrawLine(p, 18, 6, 6, 18)
+                Else
+                    g.DrawLine(p, 6, 16, 18, 16)
+                End If
+            End Using
+        End Using
+        Return New Button With {.BackgroundImage = bmp, .BackgroundImageLayout = ImageLayout.Center, .Size = New Size(24, 24), .Visible = False}
+    End Function
+#End Region
+
 End Class
