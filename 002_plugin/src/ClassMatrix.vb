@@ -191,7 +191,7 @@ Partial Public Class ClassMatrix
     Public Function GetTempFilePath() As String
         Dim dir As String = ""
         Try
-            dir = IO.Path.Combine(IO.Path.GetDirectoryName(Application.ExecutablePath), "Calculator", "TempFile")
+            dir = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ClassMatrix).Assembly.Location), "Calculator", "TempFile")
             IO.Directory.CreateDirectory(dir)
         Catch ex As Exception
             dir = IO.Path.GetTempPath()

@@ -716,7 +716,8 @@ Partial Public Class FormNumber
         Label_Jiantou.Left = (RichTextBox3.Width - Label_Jiantou.Width) / 2
 
         ' The path ends in a backslash so folder names can be appended directly.
-        ApplicationDirectoryName = My.Computer.FileSystem.GetFileInfo(Application.ExecutablePath).DirectoryName & "\Calculator\"
+        ' The program's own folder (also when a host program loads plugin.exe).
+        ApplicationDirectoryName = My.Computer.FileSystem.GetFileInfo(GetType(FormNumber).Assembly.Location).DirectoryName & "\Calculator\"
 
 
         Dim opti As Boolean = False

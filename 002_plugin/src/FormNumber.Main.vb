@@ -16,10 +16,11 @@ Partial Public Class FormNumber
     Private Sub Load_Main()
         If SymValue_.Count = 0 Then SymValue_.Add(New ClassSym With {.Name = ""})
         If ObjVar_.Count = 0 Then ObjVar_.Add(New ClassObj With {.Name = ""})
-        Dim baseDir As String = IO.Path.GetDirectoryName(Application.ExecutablePath)
+        Dim baseDir As String = IO.Path.GetDirectoryName(GetType(FormNumber).Assembly.Location)
         LoadNotes(keyTipMatrix_, IO.Path.Combine(baseDir, "Calculator", "Help", "矩阵运算"))
         LoadNotes(keyTipMatrix_, IO.Path.Combine(baseDir, "Data", "矩阵运算"))
         LoadNotes(keyTipPlural_, IO.Path.Combine(baseDir, "Calculator", "Help", "算式解析"))
+        LoadNoteIndex(keyTipMatrix_, IO.Path.Combine(baseDir, "Calculator", "Help", "commands.txt"))
         For Each f As String In New String() {"sin", "cos", "tan", "asin", "acos", "atan", "sinh", "cosh", "tanh", "exp", "log", "ln", "lg", "sqrt", "abs", "inv", "det", "trace", "trans"}
             If Not keyTipMatrix_.isFunKey(f) Then keyTipMatrix_.AddKey(f, True)
         Next
@@ -33,6 +34,19 @@ Partial Public Class FormNumber
                 History = ""
             End Try
         End If
+    End Sub
+
+    ''' <summary>Reads a command index (name, tab, note per line; # starts a comment) into the tips.</summary>
+    Private Shared Sub LoadNoteIndex(ByVal tip As ClassKeyTip, ByVal file As String)
+        If Not IO.File.Exists(file) Then Exit Sub
+        For Each ln As String In IO.File.ReadAllLines(file, Encoding.UTF8)
+            If ln.StartsWith("#") OrElse ln.IndexOf(ChrW(9)) < 1 Then Continue For
+            Dim k As Integer = ln.IndexOf(ChrW(9))
+            Dim name As String = ln.Substring(0, k).Trim.ToLower
+            If name = "" OrElse tip.mapNote_.ContainsKey(name) Then Continue For
+            tip.mapNote_(name) = ln.Substring(k + 1).Trim
+            tip.AddKey(name, True)
+        Next
     End Sub
 
     ''' <summary>Each file NAME.* of dir is a function; its first line is the note shown while typing.</summary>
@@ -363,17 +377,20 @@ Partial Public Class FormNumber
                 Dim f As String = dir & word & ext
                 If My.Computer.FileSystem.FileExists(f) Then
                     DispContant(My.Computer.FileSystem.ReadAllText(f, Run_Function.GetFileEncoding(f)).TrimEnd, True)
+                    RichTextBox_math1.AppendText(vbCrLf)
                     Exit Sub
                 End If
             Next
         End If
         If word <> "" AndAlso tip.mapNote_.ContainsKey(word) Then
             DispContant(tip.mapNote_(word), True)
+            RichTextBox_math1.AppendText(vbCrLf)
             Exit Sub
         End If
         Dim names As New List(Of String)(tip.mapNote_.Keys)
         names.Sort()
         DispContant(If(word = "", "", "没有" & word & "的帮助. ") & "命令: " & String.Join(", ", names), True)
+        RichTextBox_math1.AppendText(vbCrLf)
     End Sub
 
     ''' <summary>打开: runs a command file.</summary>

@@ -156,4 +156,10 @@ Public Class CommandLineTests
         Assert.Equal("2*x", f_.Run_Function.Diff("x^2", "x", True))
         Assert.Equal("2*cos(x)", f_.Run_Function.Diff("sin(x)*2", "x", True))
     End Sub
+    <Fact>
+    Public Sub CommandHelpShowsTheNote()
+        f_.ShowCommandHelp("inv", True)
+        Assert.Contains("Inv(...)", box_.Text)
+        Assert.Contains("禁用的变量名称:inv", Enter("inv=3"))
+    End Sub
 End Class
