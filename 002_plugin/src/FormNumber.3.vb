@@ -590,16 +590,19 @@ Partial Public Class FormNumber
         PopIsTrue = True
         IsNoteOK = False
         If IsDispConstant Or ignoreFlag Then
-            RichTextBox_math1.AppendText(vbCrLf)
 
             ' The text is appended and then coloured in place (function names, quoted text and //
             ' comments); output over 10000 characters is left plain. Colouring in place keeps the
             ' box's text intact where an RTF round trip would not (Mono).
-            Dim st As Integer = RichTextBox_math1.TextLength
+            ' One append for the line break and the text (see 显示矩阵).
+            Dim st As Integer = RichTextBox_math1.TextLength + vbCrLf.Length
+            RichTextBox_math1.AppendText(vbCrLf & Contant)
+            ' The appended text takes the box's colour, not that of the run it follows.
             RichTextBox_math1.SelectionStart = st
-            RichTextBox_math1.SelectionLength = 0
+            RichTextBox_math1.SelectionLength = RichTextBox_math1.TextLength - st
             RichTextBox_math1.SelectionColor = RichTextBox_math1.ForeColor
-            RichTextBox_math1.AppendText(Contant)
+            RichTextBox_math1.SelectionStart = RichTextBox_math1.TextLength
+            RichTextBox_math1.SelectionLength = 0
             If IsHighlightF = True AndAlso Contant.Length <= 10000 Then
                 Dim regx As New Regex("//.*|""[^;""]*""|""[^;""]*|(?i)\b[a-z][a-z\d]*(?=\()")
                 For Each m As Match In regx.Matches(Contant)
@@ -615,7 +618,6 @@ Partial Public Class FormNumber
                 Next
                 RichTextBox_math1.SelectionStart = RichTextBox_math1.TextLength
                 RichTextBox_math1.SelectionLength = 0
-                RichTextBox_math1.SelectionColor = RichTextBox_math1.ForeColor
             End If
         End If
         PopIsTrue = False

@@ -449,12 +449,11 @@ Partial Public Class FormNumber
 
             m -= 1
             ai -= 1
-            i = RichTextBox_math1.TextLength
-            RichTextBox_math1.AppendText(vbCrLf & Math1(number).Name)
-            RichTextBox_math1.SelectionStart = i
-            RichTextBox_math1.SelectionLength = RichTextBox_math1.TextLength - i
-            RichTextBox_math1.SelectionColor = RichTextBox_math1.ForeColor
-            s = " =" & vbCrLf & "["
+            ' The name, " =" and the values go in with the following appends only, without
+            ' selection changes in between (Mono shows text appended after a colour change of the
+            ' selection on a new line).
+            s = vbCrLf & Math1(number).Name & " =" & vbCrLf & "["
+            Dim appendStart As Integer = RichTextBox_math1.TextLength
             ii = 0
             For i = 0 To m
                 For j = 0 To ai
@@ -551,6 +550,12 @@ Partial Public Class FormNumber
             Next i
 
             RichTextBox_math1.AppendText(s)
+            ' The listing takes the box's colour, not that of the run before it.
+            RichTextBox_math1.SelectionStart = appendStart
+            RichTextBox_math1.SelectionLength = RichTextBox_math1.TextLength - appendStart
+            RichTextBox_math1.SelectionColor = RichTextBox_math1.ForeColor
+            RichTextBox_math1.SelectionStart = RichTextBox_math1.TextLength
+            RichTextBox_math1.SelectionLength = 0
             IsHighlightF = isHigh
             IsShowNote = IsNote
             PopIsTrue = isPop

@@ -25,6 +25,7 @@ Partial Public Class FormNumber
         If e.KeyCode = Keys.Enter AndAlso e.Modifiers = Keys.None Then
             e.SuppressKeyPress = True
             e.Handled = True
+            swallowEnter_ = True
             RunCaretLine(e)
         ElseIf e.KeyCode = Keys.Up AndAlso e.Modifiers = Keys.Control Then
             e.SuppressKeyPress = True
@@ -42,6 +43,14 @@ Partial Public Class FormNumber
             RichTextBox_Note.Hide()
             ListBox1.Hide()
         End If
+    End Sub
+
+    ''' <summary>Set by Enter: the key's own line break is not typed (Mono passes it on despite SuppressKeyPress).</summary>
+    Private swallowEnter_ As Boolean = False
+
+    Private Sub RichTextBox_math1_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles RichTextBox_math1.KeyPress
+        If swallowEnter_ AndAlso (e.KeyChar = ChrW(13) OrElse e.KeyChar = ChrW(10)) Then e.Handled = True
+        swallowEnter_ = False
     End Sub
 
     ''' <summary>Runs the text of the caret's line (what Enter does) and leaves the caret on a new last line.</summary>
