@@ -590,43 +590,6 @@ Partial Public Class FormNumber
 
 
 #Region "时间与对象"
-    ''' <summary>
-    ''' gettimeformatv (mode 1): the date and time built from year, month, day, hour, minute,
-    ''' second and millisecond (missing parts are the start of the period), shown as text.
-    ''' gettimeformati (mode 2): a date/time text (or Excel serial number) split into the row
-    ''' [year, month, day, hour, minute, second, millisecond].
-    ''' </summary>
-    Private Sub TimeFormat(ByVal y As String, ByVal mo As String, ByVal d As String, ByVal h As String, ByVal mi As String, ByVal s As String, ByVal ms As String, ByVal mode As Integer)
-        If mode = 2 Then
-            Dim t As String = getSymMatrix(y)
-            Dim dt As DateTime
-            Dim serial As Double
-            If Double.TryParse(t, serial) Then
-                Try
-                    dt = DateTime.FromOADate(serial)
-                Catch ex As Exception
-                    DispContant("超出范围的时间数值:" & t, False) : Exit Sub
-                End Try
-            ElseIf Not DateTime.TryParse(t, dt) Then
-                DispContant("错误的时间格式:" & t, False) : Exit Sub
-            End If
-            ShowMatrix(New Double(0, 6) {{dt.Year, dt.Month, dt.Day, dt.Hour, dt.Minute, dt.Second, dt.Millisecond}}, 0)
-            Exit Sub
-        End If
-        Dim parts() As String = {y, mo, d, h, mi, s, ms}
-        Dim defaults() As Double = {1, 1, 1, 0, 0, 0, 0}
-        Dim v(6) As Double
-        For k As Integer = 0 To 6
-            If Not GetDoubleFromStr(parts(k), v(k), defaults(k), k + 1) Then Exit Sub
-        Next
-        Try
-            Dim dt As New DateTime(CInt(v(0)), CInt(v(1)), CInt(v(2)), CInt(v(3)), CInt(v(4)), CInt(v(5)), CInt(v(6)))
-            ShowSym(dt.ToString("yyyy-MM-dd HH:mm:ss.fff"), 0)
-        Catch ex As Exception
-            DispContant("错误的时间:" & ex.Message, False)
-        End Try
-    End Sub
-
     ''' <summary>Stores a symbolic matrix (or any object) as the object variable Names(i), shown when show is set.</summary>
     Public Sub SaveSymMatrix(ByVal obj As Object, ByVal i As Integer, ByVal show As Boolean)
         If Names Is Nothing OrElse i >= Names.Length OrElse Names(i) = "" Then Exit Sub
