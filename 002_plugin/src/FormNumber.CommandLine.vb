@@ -88,6 +88,16 @@ Partial Public Class FormNumber
         line = StrConvSK(line).Replace(vbTab, " ").Trim
         line = StripComment(line)
         If line = "" Then Exit Sub
+        ' Several statements on one line: "a=1; b=a+1" runs both, the first without showing its result.
+        Dim parts As List(Of String) = SplitStatements(line)
+        If parts.Count > 1 Then
+            For k As Integer = 0 To parts.Count - 1
+                Dim st As String = parts(k).Trim
+                If st = "" Then Continue For
+                RunCommandLine(If(k < parts.Count - 1, st & ";", st), e)
+            Next
+            Exit Sub
+        End If
         IsDispConstant = True
         While line.EndsWith(";")
             IsDispConstant = False
@@ -366,6 +376,26 @@ Partial Public Class FormNumber
             If d < 0 Then Return False
         Next
         Return d = 0 AndAlso Not q
+    End Function
+
+    ''' <summary>Splits a line at the ";" that stand outside brackets and quotes (a trailing ";" stays with its statement).</summary>
+    Private Shared Function SplitStatements(ByVal s As String) As List(Of String)
+        Dim l As New List(Of String)
+        Dim d As Integer = 0, st As Integer = 0
+        Dim q As Boolean = False
+        For i As Integer = 0 To s.Length - 1
+            Dim ch As Char = s(i)
+            If ch = """"c Then q = Not q
+            If q Then Continue For
+            If ch = "("c OrElse ch = "["c OrElse ch = "{"c Then d += 1
+            If ch = ")"c OrElse ch = "]"c OrElse ch = "}"c Then d -= 1
+            If ch = ";"c AndAlso d = 0 AndAlso s.Substring(i + 1).Trim <> "" Then
+                l.Add(s.Substring(st, i - st))
+                st = i + 1
+            End If
+        Next
+        l.Add(s.Substring(st))
+        Return l
     End Function
 
     ''' <summary>Splits at top-level commas.</summary>

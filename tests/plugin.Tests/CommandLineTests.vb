@@ -57,6 +57,10 @@ Public Class CommandLineTests
         Assert.Contains("y =", r)
         Assert.Equal(7.25, Nums(r).Last)
         Assert.Equal(7.25, f_.Math1(f_.GetMathIndex("y")).K1(0, 0))
+        ' several statements on one line; the ones ending in ";" show nothing
+        Dim r2 As String = Enter("p1=3; p2=p1*2")
+        Assert.DoesNotContain("p1 =", r2)
+        Assert.Equal(6.0, Nums(r2).Last)
     End Sub
 
     <Fact>
