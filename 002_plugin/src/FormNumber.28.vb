@@ -203,22 +203,22 @@ Partial Public Class FormNumber
             Else
                 comment1 = Run_Function.Factorials_(n2, n1)
             End If
-        ElseIf IsTyp = 60 Then '求双曲正弦
-            comment1 = Run_Function.BigNumberHyperbolic(comment1, 1)
-        ElseIf IsTyp = 61 Then '求双曲余弦
-            comment1 = Run_Function.BigNumberHyperbolic(comment1, 2)
-        ElseIf IsTyp = 62 Then '求双曲正切
-            comment1 = Run_Function.BigNumberHyperbolic(comment1, 4)
-        ElseIf IsTyp = 63 Then '求双曲余割
-            comment1 = Run_Function.BigNumberHyperbolic(comment1, 8)
-        ElseIf IsTyp = 70 Then '求反双曲正弦
+        ElseIf IsTyp = 60 Then '求反双曲正弦 (bgasinh)
             comment1 = Run_Function.BigNumberHyperbolic(comment1, -1)
-        ElseIf IsTyp = 71 Then '求反双曲余弦
+        ElseIf IsTyp = 61 Then '求反双曲余弦 (bgacosh)
             comment1 = Run_Function.BigNumberHyperbolic(comment1, -2)
-        ElseIf IsTyp = 72 Then '求反双曲正切
+        ElseIf IsTyp = 62 Then '求反双曲正切 (bgatanh)
             comment1 = Run_Function.BigNumberHyperbolic(comment1, -4)
-        ElseIf IsTyp = 73 Then '求反双曲余割
+        ElseIf IsTyp = 63 Then '求反双曲余切 (bgacoth)
             comment1 = Run_Function.BigNumberHyperbolic(comment1, -8)
+        ElseIf IsTyp = 70 Then '求双曲正弦 (bgsinh)
+            comment1 = Run_Function.BigNumberHyperbolic(comment1, 1)
+        ElseIf IsTyp = 71 Then '求双曲余弦 (bgcosh)
+            comment1 = Run_Function.BigNumberHyperbolic(comment1, 2)
+        ElseIf IsTyp = 72 Then '求双曲正切 (bgtanh)
+            comment1 = Run_Function.BigNumberHyperbolic(comment1, 4)
+        ElseIf IsTyp = 73 Then '求双曲余切 (bgcoth)
+            comment1 = Run_Function.BigNumberHyperbolic(comment1, 8)
         ElseIf IsTyp = 100 Then
             comment1 = Run_Function.BigNumberExp(comment1)
         ElseIf IsTyp = 101 Then '因式分解

@@ -105,9 +105,9 @@ Public Class CommandLineTests
 
     <Fact>
     Public Sub HighPrecisionNumbers()
-        Dim r As String = f_.Run_Function.BigNumberRun("123456789012345678901234567890", "1", 0, 1)
-        Assert.Equal("123456789012345678901234567891", r)
-        Assert.Equal("3.14159265358979323846264338328", f_.Run_Function.BigNumberGetPi(29) & "")
+        Assert.Contains("ans = 1219326311370217952237463801111263526900", Enter("bgmul(12345678901234567890,98765432109876543210)"))
+        Assert.Contains("3.14159265358979323846264338328", Enter("bgconstantpi(29)"))
+        Assert.Contains("0.142857142857142857142857142857", Enter("bgdiv(1,7,30)"))
         Assert.Equal("0.33333333333333333333", f_.Run_Function.BigNumberRun("1", "3", 20, 4))
     End Sub
 
