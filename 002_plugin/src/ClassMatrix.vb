@@ -191,7 +191,7 @@ Partial Public Class ClassMatrix
     Public Function GetTempFilePath() As String
         Dim dir As String = ""
         Try
-            dir = IO.Path.Combine(IO.Path.GetDirectoryName(Application.ExecutablePath), "Calculator", "TempFile")
+            dir = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ClassMatrix).Assembly.Location), "Calculator", "TempFile")
             IO.Directory.CreateDirectory(dir)
         Catch ex As Exception
             dir = IO.Path.GetTempPath()
@@ -3140,6 +3140,11 @@ Partial Public Class ClassMatrix
         s = Regex.Replace(s, "(?i)<br\s*/?>|</p>|</div>", vbCrLf)
         s = Regex.Replace(s, "<[^>]+>", "")
         Return Net.WebUtility.HtmlDecode(s).Replace(ChrW(160), " "c)
+    End Function
+
+    ''' <summary>A time stamp for default file names, e.g. 20240131_154500.</summary>
+    Public Function GetTimeString() As String
+        Return Now.ToString("yyyyMMdd_HHmmss")
     End Function
 
     ''' <summary>Shows the file in the file manager (its folder).</summary>

@@ -16,10 +16,11 @@ Partial Public Class FormNumber
     Private Sub Load_Main()
         If SymValue_.Count = 0 Then SymValue_.Add(New ClassSym With {.Name = ""})
         If ObjVar_.Count = 0 Then ObjVar_.Add(New ClassObj With {.Name = ""})
-        Dim baseDir As String = IO.Path.GetDirectoryName(Application.ExecutablePath)
+        Dim baseDir As String = IO.Path.GetDirectoryName(GetType(FormNumber).Assembly.Location)
         LoadNotes(keyTipMatrix_, IO.Path.Combine(baseDir, "Calculator", "Help", "矩阵运算"))
         LoadNotes(keyTipMatrix_, IO.Path.Combine(baseDir, "Data", "矩阵运算"))
         LoadNotes(keyTipPlural_, IO.Path.Combine(baseDir, "Calculator", "Help", "算式解析"))
+        LoadNoteIndex(keyTipMatrix_, IO.Path.Combine(baseDir, "Calculator", "Help", "commands.txt"))
         For Each f As String In New String() {"sin", "cos", "tan", "asin", "acos", "atan", "sinh", "cosh", "tanh", "exp", "log", "ln", "lg", "sqrt", "abs", "inv", "det", "trace", "trans"}
             If Not keyTipMatrix_.isFunKey(f) Then keyTipMatrix_.AddKey(f, True)
         Next
@@ -33,6 +34,19 @@ Partial Public Class FormNumber
                 History = ""
             End Try
         End If
+    End Sub
+
+    ''' <summary>Reads a command index (name, tab, note per line; # starts a comment) into the tips.</summary>
+    Private Shared Sub LoadNoteIndex(ByVal tip As ClassKeyTip, ByVal file As String)
+        If Not IO.File.Exists(file) Then Exit Sub
+        For Each ln As String In IO.File.ReadAllLines(file, Encoding.UTF8)
+            If ln.StartsWith("#") OrElse ln.IndexOf(ChrW(9)) < 1 Then Continue For
+            Dim k As Integer = ln.IndexOf(ChrW(9))
+            Dim name As String = ln.Substring(0, k).Trim.ToLower
+            If name = "" OrElse tip.mapNote_.ContainsKey(name) Then Continue For
+            tip.mapNote_(name) = ln.Substring(k + 1).Trim
+            tip.AddKey(name, True)
+        Next
     End Sub
 
     ''' <summary>Each file NAME.* of dir is a function; its first line is the note shown while typing.</summary>
@@ -363,17 +377,20 @@ Partial Public Class FormNumber
                 Dim f As String = dir & word & ext
                 If My.Computer.FileSystem.FileExists(f) Then
                     DispContant(My.Computer.FileSystem.ReadAllText(f, Run_Function.GetFileEncoding(f)).TrimEnd, True)
+                    RichTextBox_math1.AppendText(vbCrLf)
                     Exit Sub
                 End If
             Next
         End If
         If word <> "" AndAlso tip.mapNote_.ContainsKey(word) Then
             DispContant(tip.mapNote_(word), True)
+            RichTextBox_math1.AppendText(vbCrLf)
             Exit Sub
         End If
         Dim names As New List(Of String)(tip.mapNote_.Keys)
         names.Sort()
         DispContant(If(word = "", "", "没有" & word & "的帮助. ") & "命令: " & String.Join(", ", names), True)
+        RichTextBox_math1.AppendText(vbCrLf)
     End Sub
 
     ''' <summary>打开: runs a command file.</summary>
@@ -568,6 +585,52 @@ Partial Public Class FormNumber
             ShowObject(r, 0)
         End If
         Return True
+    End Function
+#End Region
+
+
+#Region "时间与对象"
+    ''' <summary>Stores a symbolic matrix (or any object) as the object variable Names(i), shown when show is set.</summary>
+    Public Sub SaveSymMatrix(ByVal obj As Object, ByVal i As Integer, ByVal show As Boolean)
+        If Names Is Nothing OrElse i >= Names.Length OrElse Names(i) = "" Then Exit Sub
+        Dim k As Integer = ObjIndex(Names(i))
+        ObjVar_(k).Value = obj
+        If show Then DispObj(k, False)
+    End Sub
+
+    Private button_Close_ As Button
+    Private button_Min_ As Button
+
+    ''' <summary>The close button image that the borderless tool windows borrow (a drawn ×).</summary>
+    Public ReadOnly Property Button_Close As Button
+        Get
+            If button_Close_ Is Nothing Then button_Close_ = TitleButton(True)
+            Return button_Close_
+        End Get
+    End Property
+
+    ''' <summary>The minimize button image that the borderless tool windows borrow (a drawn —).</summary>
+    Public ReadOnly Property Button_Min As Button
+        Get
+            If button_Min_ Is Nothing Then button_Min_ = TitleButton(False)
+            Return button_Min_
+        End Get
+    End Property
+
+    Private Shared Function TitleButton(ByVal isClose As Boolean) As Button
+        Dim bmp As New Bitmap(24, 24)
+        Using g As Graphics = Graphics.FromImage(bmp)
+            g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+            Using p As New Pen(Color.DimGray, 2)
+                If isClose Then
+                    g.DrawLine(p, 6, 6, 18, 18)
+                    g.DrawLine(p, 18, 6, 6, 18)
+                Else
+                    g.DrawLine(p, 6, 16, 18, 16)
+                End If
+            End Using
+        End Using
+        Return New Button With {.BackgroundImage = bmp, .BackgroundImageLayout = ImageLayout.Center, .Size = New Size(24, 24), .Visible = False}
     End Function
 #End Region
 

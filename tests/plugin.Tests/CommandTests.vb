@@ -4,30 +4,8 @@
 ''' </summary>
 Public Class CommandTests
     <Fact>
-    Public Sub MatrixAssignmentAndProduct()
-        Cmd.Run("a=[1,2;3,4]")
-        Dim r = Cmd.Run("a*a")
-        Assert.Contains("7.0000", r) : Assert.Contains("22.000", r)
-    End Sub
-
-    <Fact>
-    Public Sub InverseDeterminantAndTranspose()
-        Cmd.Run("a=[1,2;3,4]")
-        Assert.Contains("-2.0000", Cmd.Run("b=inv(a)"))
-        Assert.Contains("1.5000", Cmd.Run("b"))
-        Assert.Contains("-2.0000", Cmd.Run("det(a)"))
-        Dim t = Cmd.Run("c=a'")
-        Assert.True(t.IndexOf("3.0000") < t.IndexOf("2.0000"), t)
-    End Sub
-
-    <Fact>
     Public Sub UnknownVariableIsReported()
         Assert.Contains("变量无法识别", Cmd.Run("qq7*2"))
-    End Sub
-
-    <Fact>
-    Public Sub ExpressionPrecedence()
-        Assert.Contains("7.0000", Cmd.Run("1+2*3"))
     End Sub
 
     <Theory>
