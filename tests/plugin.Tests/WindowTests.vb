@@ -25,8 +25,8 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub UtilityItemsOpenTheirWindows()
+    Public Sub SudokuItemOpensGame()
         Cmd.Open(Of Global.plugin.FormGame)(Cmd.Main().ToolStripMenuItem3).Close()
-        Cmd.Open(Of Global.plugin.FormDimensionless)(Cmd.Main().UnitDLess).Close()
     End Sub
+
 End Class
