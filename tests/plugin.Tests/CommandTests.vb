@@ -33,6 +33,23 @@ Public Class CommandTests
     <Fact>
     Public Sub DataStatistics()
         Assert.Contains("0.66136223", Cmd.Run("dataskewness([1,2,3,10])"))
+        Assert.Contains("4.0000", Cmd.Run("datamean([1,2,3,10])"))
+        Assert.Contains("2.5000", Cmd.Run("datamedian([1,2,3,10])"))
+    End Sub
+
+    <Fact>
+    Public Sub FourierTransform()
+        Dim r = Cmd.Run("fft([1;2;3;4])")
+        Assert.Contains("10.0000", r) : Assert.Contains("-2.0000", r)
+    End Sub
+
+    <Fact>
+    Public Sub SingularValuesAndConvexHull()
+        Cmd.Run("a=[1,2;3,4]")
+        Dim r = Cmd.Run("svdvalue(a)")
+        Assert.Contains("5.46498570", r) : Assert.Contains("0.36596619", r)
+        Dim h = Cmd.Run("geoconvexhull([0,0;1,0;0,1;1,1;0.5,0.5])")
+        Assert.DoesNotContain("0.5000", h)
     End Sub
 
     <Fact>
