@@ -44,6 +44,11 @@ Public Class CommandTests
     End Sub
 
     <Fact>
+    Public Sub LinearProgramOfTwoVariables()
+        Assert.Contains("12.0000", Cmd.Run("lineprog(""3*x+2*y"",""x+y<4,x+3*y<6"",""x,y"")"))
+    End Sub
+
+    <Fact>
     Public Sub SingularValuesAndConvexHull()
         Cmd.Run("a=[1,2;3,4]")
         Dim r = Cmd.Run("svdvalue(a)")
