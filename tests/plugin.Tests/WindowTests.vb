@@ -20,6 +20,11 @@ Public Class WindowTests
     End Sub
 
     <Fact>
+    Public Sub DensityItemOpensKernelDensity()
+        Cmd.Open(Of Global.plugin.FormKDE)(Cmd.Main().ToolStripMenuItem17).Close()
+    End Sub
+
+    <Fact>
     Public Sub LoanItemOpensLoanCalculator()
         Cmd.Open(Of Global.plugin.FormMoney)(Cmd.Main().贷款计算).Close()
     End Sub
