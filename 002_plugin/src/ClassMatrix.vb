@@ -718,7 +718,7 @@ Partial Public Class ClassMatrix
         Return r
     End Function
 
-    Private Shared Function MulM(a(,) As Double, b(,) As Double) As Double(,)
+    Friend Shared Function MulM(a(,) As Double, b(,) As Double) As Double(,)
         Dim ra As Integer = a.GetLength(0), ca As Integer = a.GetLength(1), cb As Integer = b.GetLength(1)
         Dim r(ra - 1, cb - 1) As Double
         For i As Integer = 0 To ra - 1
@@ -733,7 +733,7 @@ Partial Public Class ClassMatrix
         Return r
     End Function
 
-    Private Shared Function TransM(a(,) As Double) As Double(,)
+    Friend Shared Function TransM(a(,) As Double) As Double(,)
         Dim r(a.GetLength(1) - 1, a.GetLength(0) - 1) As Double
         For i As Integer = 0 To a.GetLength(0) - 1
             For j As Integer = 0 To a.GetLength(1) - 1
@@ -999,22 +999,16 @@ Partial Public Class ClassMatrix
 
     ''' <summary>Right polar decomposition A = U·P (U orthogonal, P = (AᵀA)^½ symmetric).</summary>
     Public Function Math_Matrix_RU(ByVal A(,) As Double, ByVal n As Integer, ByRef U(,) As Double, ByRef P(,) As Double) As Boolean
-        Dim Uu(,) As Double = Nothing, s() As Double = Nothing, V(,) As Double = Nothing
-        If A.GetLength(0) <> A.GetLength(1) Then Return False
-        SvdJacobi(A, Uu, s, V)
-        If s(s.Length - 1) <= 1.0E-14 * Math.Max(1, s(0)) Then Return False
-        U = MulM(Uu, TransM(V))
-        Dim sz As Integer = s.Length
-        Dim D(sz - 1, sz - 1) As Double
-        For i As Integer = 0 To sz - 1
-            D(i, i) = s(i)
-        Next
-        P = MulM(MulM(V, D), TransM(V))
-        Return True
+        Return Polar(A, U, P, False)
     End Function
 
     ''' <summary>Left polar decomposition A = P·U (P = (AAᵀ)^½ symmetric, U orthogonal): P first, U second.</summary>
     Public Function Math_Matrix_VR(ByVal A(,) As Double, ByVal n As Integer, ByRef P(,) As Double, ByRef U(,) As Double) As Boolean
+        Return Polar(A, U, P, True)
+    End Function
+
+    ''' <summary>A = Uu·S·Vᵀ gives U = Uu·Vᵀ, and P = V·S·Vᵀ (right) or Uu·S·Uuᵀ (left).</summary>
+    Private Function Polar(ByVal A(,) As Double, ByRef U(,) As Double, ByRef P(,) As Double, ByVal isLeft As Boolean) As Boolean
         Dim Uu(,) As Double = Nothing, s() As Double = Nothing, V(,) As Double = Nothing
         If A.GetLength(0) <> A.GetLength(1) Then Return False
         SvdJacobi(A, Uu, s, V)
@@ -1025,7 +1019,8 @@ Partial Public Class ClassMatrix
         For i As Integer = 0 To sz - 1
             D(i, i) = s(i)
         Next
-        P = MulM(MulM(Uu, D), TransM(Uu))
+        Dim W(,) As Double = If(isLeft, Uu, V)
+        P = MulM(MulM(W, D), TransM(W))
         Return True
     End Function
 

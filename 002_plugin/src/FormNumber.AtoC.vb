@@ -35,68 +35,6 @@ Partial Public Class FormNumber
         Return False
     End Function
     ''' <summary>
-    ''' Determinant by Gaussian elimination with partial pivoting.
-    ''' </summary>
-    Private Function G2Det(ByVal a(,) As Double) As Double
-        Dim n As Integer = a.GetLength(0)
-        Dim b(,) As Double = a.Clone
-        Dim d As Double = 1
-        For c As Integer = 0 To n - 1
-            Dim p As Integer = c
-            For r As Integer = c + 1 To n - 1
-                If Math.Abs(b(r, c)) > Math.Abs(b(p, c)) Then p = r
-            Next
-            If b(p, c) = 0 Then Return 0
-            If p <> c Then
-                For j As Integer = 0 To n - 1
-                    Dim t As Double = b(c, j) : b(c, j) = b(p, j) : b(p, j) = t
-                Next
-                d = -d
-            End If
-            d *= b(c, c)
-            For r As Integer = c + 1 To n - 1
-                Dim f As Double = b(r, c) / b(c, c)
-                For j As Integer = c To n - 1
-                    b(r, j) -= f * b(c, j)
-                Next
-            Next
-        Next
-        Return d
-    End Function
-    ''' <summary>
-    ''' Inverse by Gauss-Jordan elimination; False when the matrix is singular.
-    ''' </summary>
-    Private Function G2Inv(ByVal a(,) As Double, ByRef inv(,) As Double) As Boolean
-        Dim n As Integer = a.GetLength(0)
-        Dim b(,) As Double = a.Clone
-        ReDim inv(n - 1, n - 1)
-        For i As Integer = 0 To n - 1 : inv(i, i) = 1 : Next
-        For c As Integer = 0 To n - 1
-            Dim p As Integer = c
-            For r As Integer = c + 1 To n - 1
-                If Math.Abs(b(r, c)) > Math.Abs(b(p, c)) Then p = r
-            Next
-            If Math.Abs(b(p, c)) < 1.0E-300 Then Return False
-            For j As Integer = 0 To n - 1
-                Dim t As Double = b(c, j) : b(c, j) = b(p, j) : b(p, j) = t
-                t = inv(c, j) : inv(c, j) = inv(p, j) : inv(p, j) = t
-            Next
-            Dim f As Double = b(c, c)
-            For j As Integer = 0 To n - 1
-                b(c, j) /= f : inv(c, j) /= f
-            Next
-            For r As Integer = 0 To n - 1
-                If r <> c AndAlso b(r, c) <> 0 Then
-                    f = b(r, c)
-                    For j As Integer = 0 To n - 1
-                        b(r, j) -= f * b(c, j) : inv(r, j) -= f * inv(c, j)
-                    Next
-                End If
-            Next
-        Next
-        Return True
-    End Function
-    ''' <summary>
     ''' Eigenvalues of a symmetric matrix by the cyclic Jacobi method.
     ''' </summary>
     Private Function G2SymEig(ByVal a(,) As Double, Optional ByRef vec(,) As Double = Nothing) As Double()
@@ -137,25 +75,6 @@ Partial Public Class FormNumber
         Dim ev(n - 1) As Double
         For i As Integer = 0 To n - 1 : ev(i) = b(i, i) : Next
         Return ev
-    End Function
-    Private Function G2Mul(ByVal a(,) As Double, ByVal b(,) As Double) As Double(,)
-        Dim m As Integer = a.GetLength(0), k As Integer = a.GetLength(1), n As Integer = b.GetLength(1)
-        Dim r(m - 1, n - 1) As Double
-        For i As Integer = 0 To m - 1
-            For j As Integer = 0 To n - 1
-                Dim s As Double = 0
-                For t As Integer = 0 To k - 1 : s += a(i, t) * b(t, j) : Next
-                r(i, j) = s
-            Next
-        Next
-        Return r
-    End Function
-    Private Function G2T(ByVal a(,) As Double) As Double(,)
-        Dim r(a.GetLength(1) - 1, a.GetLength(0) - 1) As Double
-        For i As Integer = 0 To a.GetLength(0) - 1
-            For j As Integer = 0 To a.GetLength(1) - 1 : r(j, i) = a(i, j) : Next
-        Next
-        Return r
     End Function
 #End Region
 
@@ -532,7 +451,7 @@ Partial Public Class FormNumber
                             mi(p, q) = a(If(p < i, p, p + 1), If(q < j, q, q + 1))
                         Next
                     Next
-                    r(j, i) = If((i + j) Mod 2 = 0, 1, -1) * G2Det(mi)
+                    r(j, i) = If((i + j) Mod 2 = 0, 1, -1) * Determinant(mi)
                 Next
             Next
         End If
@@ -597,12 +516,12 @@ Partial Public Class FormNumber
         Dim n As Integer = a.GetLength(0)
         If n <> a.GetLength(1) AndAlso Not is2 Then DispContant("Cond只接受方阵", False) : Exit Sub
         If is2 Then
-            Dim ev() As Double = G2SymEig(G2Mul(G2T(a), a))
+            Dim ev() As Double = G2SymEig(ClassMatrix.MulM(ClassMatrix.TransM(a), a))
             Dim mx As Double = ev.Max, mn As Double = ev.Min
             ShowMatrix(If(mn <= 0, Double.PositiveInfinity, Math.Sqrt(mx / mn)), 0)
         Else
             Dim inv(,) As Double = Nothing
-            If G2Inv(a, inv) = False Then ShowMatrix(Double.PositiveInfinity, 0) : Exit Sub
+            If Run_Function.MatrixInv(a, inv) = False Then ShowMatrix(Double.PositiveInfinity, 0) : Exit Sub
             ShowMatrix(G2Norm1(a) * G2Norm1(inv), 0)
         End If
     End Sub
@@ -737,7 +656,7 @@ Partial Public Class FormNumber
                 If arry.Length > 4 Then Dim d As Double : If G2Dbl(arry(4), 5, d) = False Then Exit Sub Else outClass = d <> 0
                 ' ClassData2d keeps one sample per column (Height = variable count).
                 Dim dx As New ClassData2d, dy As New ClassData2d
-                dx.SetData(G2T(x)) : dy.SetData(G2T(y))
+                dx.SetData(ClassMatrix.TransM(x)) : dy.SetData(ClassMatrix.TransM(y))
                 t.SetData(dx, dy, isClass, outClass)
         End Select
     End Sub

@@ -869,7 +869,7 @@ Partial Public Class FormNumber
             Case 1  ' F test
                 stat = SampleVar(x) / SampleVar(y)
                 Dim d1 As Double = x.Length - 1, d2 As Double = y.Length - 1
-                Dim cdf As Double = RegIncBeta(d1 / 2, d2 / 2, d1 * stat / (d1 * stat + d2))
+                Dim cdf As Double = ClassMatrix.RegBeta(d1 / 2, d2 / 2, d1 * stat / (d1 * stat + d2))
                 p = 2 * Math.Min(cdf, 1 - cdf)
             Case 2  ' chi-square goodness of fit
                 If x.Length <> y.Length Then DispContant("两个参数长度必须相同", False) : Exit Sub
@@ -877,7 +877,7 @@ Partial Public Class FormNumber
                     If y(i) <= 0 Then DispContant("期望频数必须大于0", False) : Exit Sub
                     stat += (x(i) - y(i)) ^ 2 / y(i)
                 Next
-                p = 1 - RegLowerGamma((x.Length - 1) / 2.0, stat / 2)
+                p = 1 - ClassMatrix.RegGammaP((x.Length - 1) / 2.0, stat / 2)
             Case 5  ' z test: sample a against mean b(0) with sample std, or two samples
                 If y.Length = 1 Then
                     stat = (x.Average - y(0)) / Math.Sqrt(SampleVar(x) / x.Length)
@@ -901,75 +901,12 @@ Partial Public Class FormNumber
     End Function
 
     Private Shared Function NormalCdf(z As Double) As Double
-        Return 0.5 * (1 + ErfApprox(z / Math.Sqrt(2)))
-    End Function
-
-    Private Shared Function ErfApprox(x As Double) As Double
-        ' erf via the regularized lower incomplete gamma: erf(x) = sign(x) P(1/2, x²)
-        Return Math.Sign(x) * RegLowerGamma(0.5, x * x)
-    End Function
-
-    ''' <summary>P(a, x), regularized lower incomplete gamma (series / continued fraction).</summary>
-    Private Shared Function RegLowerGamma(a As Double, x As Double) As Double
-        If x <= 0 Then Return 0
-        Dim lg As Double = ClassMatrix.LogGammaAbs(a)
-        If x < a + 1 Then
-            Dim sum As Double = 1 / a, del As Double = sum, ap As Double = a
-            For n As Integer = 1 To 500
-                ap += 1 : del *= x / ap : sum += del
-                If Math.Abs(del) < Math.Abs(sum) * 1.0E-16 Then Exit For
-            Next
-            Return sum * Math.Exp(-x + a * Math.Log(x) - lg)
-        End If
-        Dim b As Double = x + 1 - a, c As Double = 1.0E+300, d As Double = 1 / b, h As Double = d
-        For i As Integer = 1 To 500
-            Dim an As Double = -i * (i - a)
-            b += 2
-            d = an * d + b : If Math.Abs(d) < 1.0E-300 Then d = 1.0E-300
-            c = b + an / c : If Math.Abs(c) < 1.0E-300 Then c = 1.0E-300
-            d = 1 / d
-            Dim del As Double = d * c
-            h *= del
-            If Math.Abs(del - 1) < 1.0E-16 Then Exit For
-        Next
-        Return 1 - Math.Exp(-x + a * Math.Log(x) - lg) * h
-    End Function
-
-    ''' <summary>I_x(a, b), regularized incomplete beta (continued fraction).</summary>
-    Private Shared Function RegIncBeta(a As Double, b As Double, x As Double) As Double
-        If x <= 0 Then Return 0
-        If x >= 1 Then Return 1
-        Dim bt As Double = Math.Exp(ClassMatrix.LogGammaAbs(a + b) - ClassMatrix.LogGammaAbs(a) - ClassMatrix.LogGammaAbs(b) + a * Math.Log(x) + b * Math.Log(1 - x))
-        If x < (a + 1) / (a + b + 2) Then Return bt * BetaCf(a, b, x) / a
-        Return 1 - bt * BetaCf(b, a, 1 - x) / b
-    End Function
-
-    Private Shared Function BetaCf(a As Double, b As Double, x As Double) As Double
-        Dim qab As Double = a + b, qap As Double = a + 1, qam As Double = a - 1
-        Dim c As Double = 1, d As Double = 1 - qab * x / qap
-        If Math.Abs(d) < 1.0E-300 Then d = 1.0E-300
-        d = 1 / d
-        Dim h As Double = d
-        For m As Integer = 1 To 500
-            Dim m2 As Integer = 2 * m
-            Dim aa As Double = m * (b - m) * x / ((qam + m2) * (a + m2))
-            d = 1 + aa * d : If Math.Abs(d) < 1.0E-300 Then d = 1.0E-300
-            c = 1 + aa / c : If Math.Abs(c) < 1.0E-300 Then c = 1.0E-300
-            d = 1 / d : h *= d * c
-            aa = -(a + m) * (qab + m) * x / ((a + m2) * (qap + m2))
-            d = 1 + aa * d : If Math.Abs(d) < 1.0E-300 Then d = 1.0E-300
-            c = 1 + aa / c : If Math.Abs(c) < 1.0E-300 Then c = 1.0E-300
-            d = 1 / d
-            Dim del As Double = d * c
-            h *= del
-            If Math.Abs(del - 1) < 1.0E-16 Then Exit For
-        Next
-        Return h
+        Return 0.5 * (1 + Math.Sign(z) * ClassMatrix.RegGammaP(0.5, z * z / 2))
     End Function
 
     ''' <summary>P(T &gt; t) for Student's t with df degrees of freedom.</summary>
     Private Shared Function StudentTUpper(t As Double, df As Double) As Double
-        Return 0.5 * RegIncBeta(df / 2, 0.5, df / (df + t * t))
+        Return 0.5 * ClassMatrix.RegBeta(df / 2, 0.5, df / (df + t * t))
     End Function
 
     ''' <summary>

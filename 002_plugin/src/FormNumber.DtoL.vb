@@ -139,7 +139,7 @@ Partial Public Class FormNumber
             mean /= m
             For i As Integer = 0 To m - 1 : c(i, j) = a(i, j) - mean : Next
         Next
-        Dim cov(,) As Double = G2Mul(G2T(c), c)
+        Dim cov(,) As Double = ClassMatrix.MulM(ClassMatrix.TransM(c), c)
         For i As Integer = 0 To p - 1
             For j As Integer = 0 To p - 1 : cov(i, j) /= (m - 1) : Next
         Next
@@ -151,7 +151,7 @@ Partial Public Class FormNumber
             lam(j) = ev(order(j))
             For i As Integer = 0 To p - 1 : w(i, j) = vec(i, order(j)) : Next
         Next
-        ShowMatrix(G2Mul(c, w), name)
+        ShowMatrix(ClassMatrix.MulM(c, w), name)
         ShowMatrix(lam, 1)
         ShowMatrix(w, 2)
     End Sub

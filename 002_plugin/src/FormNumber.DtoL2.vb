@@ -58,15 +58,15 @@ Partial Public Class FormNumber
                 a(i, 2 * k) = Math.Sin(k * w * x(i))
             Next
         Next
-        Dim at(,) As Double = G2T(a), inv(,) As Double = Nothing
-        If G2Inv(G2Mul(at, a), inv) = False Then Return False
-        Dim p(,) As Double = G2Mul(inv, G2Mul(at, yv))
+        Dim at(,) As Double = ClassMatrix.TransM(a), inv(,) As Double = Nothing
+        If Run_Function.MatrixInv(ClassMatrix.MulM(at, a), inv) = False Then Return False
+        Dim p(,) As Double = ClassMatrix.MulM(inv, ClassMatrix.MulM(at, yv))
         ReDim c(n, 1)
         c(0, 0) = p(0, 0)
         For k As Integer = 1 To n
             c(k, 0) = p(2 * k - 1, 0) : c(k, 1) = p(2 * k, 0)
         Next
-        Dim f(,) As Double = G2Mul(a, p)
+        Dim f(,) As Double = ClassMatrix.MulM(a, p)
         sse = 0
         For i As Integer = 0 To m - 1 : sse += (f(i, 0) - y(i)) ^ 2 : Next
         Return True
@@ -722,8 +722,8 @@ Partial Public Class FormNumber
         Next
         If cnt < 3 Then DispContant("有效数据点至少需要3个", False) : Exit Sub
         Dim inv(,) As Double = Nothing
-        If G2Inv(s, inv) = False Then DispContant("方程奇异,无法拟合", False) : Exit Sub
-        Dim p(,) As Double = G2Mul(inv, rv)
+        If Run_Function.MatrixInv(s, inv) = False Then DispContant("方程奇异,无法拟合", False) : Exit Sub
+        Dim p(,) As Double = ClassMatrix.MulM(inv, rv)
         If p(2, 0) >= 0 Then DispContant("数据不满足高斯分布", False) : Exit Sub
         Dim b As Double = -p(1, 0) / (2 * p(2, 0))
         Dim c As Double = Math.Sqrt(-1 / (2 * p(2, 0)))

@@ -8,7 +8,7 @@
 #include <strings.h>
 #include <stdio.h>
 /* Handles given to the program come from ml_handle (fun.c registers them for api_FreeHandle);
-   fun3_pdf.c holds a weak fallback so this part also links alone. */
+*/
 void *ml_handle(size_t size, void (*fin)(void *));
 #define NEW3(T, fin) ((T *)ml_handle(sizeof(T), (void (*)(void *))(fin)))
 static inline double *dup3(const double *p, int n)

@@ -43,12 +43,12 @@ API double cart_Predict(cart_t *t, const double *x)
   return p ? (p->isClass ? p->cls : p->v) : NAN;
 }
 /* the data come as two Data2D handles of fun.c (rows = samples, columns = variables) */
-extern int32_t api_Data2D_GetRowNum(void *) __attribute__((weak));
-extern int32_t api_Data2D_GetColNum(void *) __attribute__((weak));
-extern void api_Data2D_GetValue(void *, double *) __attribute__((weak));
+extern int32_t api_Data2D_GetRowNum(void *);
+extern int32_t api_Data2D_GetColNum(void *);
+extern void api_Data2D_GetValue(void *, double *);
 API int32_t cart_SetData(cart_t *t, void *x, void *y, const double *isClass, int32_t outClass)
 {
-  if (!api_Data2D_GetRowNum || !x || !y) return 0;
+  if (!x || !y) return 0;
   int m = api_Data2D_GetRowNum(x), n = api_Data2D_GetColNum(x);
   if (m < 1 || n < 1 || api_Data2D_GetRowNum(y) * api_Data2D_GetColNum(y) < m) return 0;
   free(t->x); free(t->y); t->x = malloc(sizeof(double) * m * n); t->y = malloc(sizeof(double) * api_Data2D_GetRowNum(y) * api_Data2D_GetColNum(y));

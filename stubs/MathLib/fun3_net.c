@@ -222,9 +222,9 @@ API void action_OptNetSet_SetDataByArray(act_t *a, const double *d, int32_t m, i
 { t &= 3; free(a->data[t]); a->data[t] = dup3(d, m * n); a->rows[t] = m; a->cols[t] = n; }
 API void action_OptNetSet_SetDataByData2D(act_t *a, void *d, uint8_t t)
 {
-  extern int32_t api_Data2D_GetRowNum(void *) __attribute__((weak)); extern int32_t api_Data2D_GetColNum(void *) __attribute__((weak));
-  extern void api_Data2D_GetValue(void *, double *) __attribute__((weak));
-  if (!api_Data2D_GetRowNum || !d) return;
+  extern int32_t api_Data2D_GetRowNum(void *); extern int32_t api_Data2D_GetColNum(void *);
+  extern void api_Data2D_GetValue(void *, double *);
+  if (!d) return;
   int m = api_Data2D_GetRowNum(d), n = api_Data2D_GetColNum(d); double *v = malloc(sizeof(double) * (m * n + 1));
   api_Data2D_GetValue(d, v); action_OptNetSet_SetDataByArray(a, v, m, n, t); free(v);
 }

@@ -9,7 +9,6 @@
 #include <gsl/gsl_cdf.h>
 #include <gsl/gsl_multimin.h>
 
-__attribute__((weak)) void *ml_handle(size_t size, void (*fin)(void *)) { return calloc(1, size); }
 
 /* ---- distributions ---- */
 typedef struct { const char *name, *latex; int np; unsigned pos; } dist_t; /* pos: bit k = param k > 0 */
