@@ -36,3 +36,36 @@ Friend Module Cmd
         Return opened.Last
     End Function
 End Module
+
+''' <summary>
+''' Answers the modal windows (message boxes, dialogs) that a job opens, as a user closes them:
+''' while alive, each one that shows is recorded in Texts (title, then message) and handed to answer,
+''' which acts on it and returns True when it closed it itself; else it is closed. Dispose it after
+''' the job, so that no test waits on a window nobody answers.
+''' </summary>
+Friend Class Dialogs
+    Implements IDisposable
+
+    Private ReadOnly timer_ As New Timer With {.Interval = 100}
+    Private ReadOnly answer_ As Func(Of Form, Boolean)
+    Public ReadOnly Texts As New List(Of String)
+
+    Public Sub New(Optional answer As Func(Of Form, Boolean) = Nothing)
+        answer_ = answer
+        AddHandler timer_.Tick, AddressOf Tick
+        timer_.Start()
+    End Sub
+
+    Private Sub Tick(sender As Object, e As EventArgs)
+        For Each f In Application.OpenForms.Cast(Of Form).ToList
+            If Not f.Modal OrElse Not f.Visible Then Continue For
+            Dim message = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            Texts.Add(f.Text & ": " & If(message Is Nothing, "", CStr(message.GetValue(f))))
+            If answer_ Is Nothing OrElse Not answer_(f) Then f.Close()
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        timer_.Dispose()
+    End Sub
+End Class
