@@ -23,6 +23,8 @@ Public Class FormCapture
         ' The form is hidden before Run, so that WindowFromPoint, which skips hidden windows,
         ' finds the window underneath.
         MyClass.Hide()
+        ' Under Mono the hiding reaches the X server only when messages are next handled.
+        Application.DoEvents()
         MyClass.FormBorderStyle = FormBorderStyle.Sizable
         PictureBox_.Hide()
         MyClass.Left = left_

@@ -17,7 +17,8 @@ Public Class FormCertificate
     Private pen_ As Pen = New Pen(Brushes.Red, 1.6)
     Private mouseX_ As Integer = 0
     Private mouseY_ As Integer = 0
-    Private time_ As Integer = Environment.TickCount
+    ' Starts expired, so that the picture shows as soon as the window loads.
+    Private time_ As Integer = Environment.TickCount - 64
     ''' <summary>
     ''' vecSize must be filled before SelectedIndex is set, because that raises the size handler,
     ''' which indexes vecSize.

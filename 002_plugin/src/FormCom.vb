@@ -3,6 +3,16 @@ Imports System.Text
 Public Class FormCom
 
     Dim vCom_ As New IO.Ports.SerialPort
+    ' Mono never raises DataReceived, so waiting bytes are also fetched on this timer's tick.
+    Dim WithEvents vPoll_ As New Timer With {.Interval = 50, .Enabled = True}
+
+    Private Sub vPoll__Tick(sender As Object, e As EventArgs) Handles vPoll_.Tick
+        If vCom_.IsOpen AndAlso vCom_.BytesToRead > 0 Then comm_DataReceived(vCom_, Nothing)
+    End Sub
+
+    Private Sub FormCom_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        vPoll_.Stop()
+    End Sub
 
     Private Sub FormCom_Load(sender As Object, e As EventArgs) Handles Me.Load
         For Each com_name In IO.Ports.SerialPort.GetPortNames()

@@ -103,8 +103,6 @@ Partial Public Class FormNumber
                     Else
                         DispContant("FzCut只接受2个参数", False)
                     End If
-                Case "fem2dtool"
-                    My.Forms.FormFEM2D.Show()
                 Case Else
                     ' Only names in this group that match no case reach this line. IsRun tells the
                     ' caller that nothing handled the command.
@@ -1079,6 +1077,8 @@ Partial Public Class FormNumber
                     Case Else
                         DispContant("FourApp只接受2、3、5个参数", False)
                 End Select
+            Case "fem2dtool"
+                My.Forms.FormFEM2D.Show()
             Case Else
                 IsRun = True
         End Select

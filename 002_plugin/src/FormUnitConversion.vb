@@ -83,7 +83,7 @@ Public Class FormUnitConversion
     End Sub
 
     Private Function ReadText() As Boolean
-        Dim file_path As String = My.Computer.FileSystem.GetFileInfo(Application.ExecutablePath).DirectoryName & "\Calculator\Unit.ini"
+        Dim file_path As String = FormNumber.ApplicationDirectoryName & "Unit.ini"
 
         If Not My.Computer.FileSystem.FileExists(file_path) Then
             MessageBox.Show("文件读取失败: " & file_path)
@@ -465,7 +465,7 @@ Public Class FormUnitConversion
             TextBox_obj(i).Visible = False
 
         Next
-        Dim file_path As String = My.Computer.FileSystem.GetFileInfo(Application.ExecutablePath).DirectoryName & "\Calculator\Unit.ini"
+        Dim file_path As String = FormNumber.ApplicationDirectoryName & "Unit.ini"
         If Not My.Computer.FileSystem.FileExists(file_path) Then
             ' Creates an empty file at the same path ReadText uses, so the editor has something to
             ' open.

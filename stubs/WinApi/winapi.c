@@ -4,7 +4,9 @@
  *    nothing.
  *  - winmm mciSendStringA: a plain stand-in for the MCI media player (a whole playback device).
  *    It keeps the devices the commands open (alias, file, mode, position by the clock, volume)
- *    and reads a WAV file's length from its header, but sends no sound to a speaker. */
+ *    and reads a WAV file's length from its header, but sends no sound to a speaker.
+ *  - user32 WindowFromPoint, EnumChildWindows, GetWindowTextA, GetClassNameA, IsWindowVisible:
+ *    real window finding over the X server (libX11 loaded with dlopen). */
 #include <dlfcn.h>
 #include <stdio.h>
 #include <stdlib.h>
@@ -214,4 +216,110 @@ int mciSendStringA(const char *cmd, char *ret, int retLen, int hwnd)
         return MCIERR_UNRECOGNIZED_COMMAND;
     }
     return 0;
+}
+
+/* ---------- window finding over the X server (the 窗口捕获 window) ----------
+ * A window handle is the X window id. WindowFromPoint descends from the root to the deepest
+ * mapped window under the screen point; EnumChildWindows calls back for each child of a window
+ * (XQueryTree order), stopping when the callback returns 0; the title is WM_NAME and the class
+ * WM_CLASS's class part; a window is visible when it is viewable. Without an X server they find
+ * nothing. */
+typedef int (*XTranslate_t)(void *, unsigned long, unsigned long, int, int, int *, int *, unsigned long *);
+typedef int (*XQueryTree_t)(void *, unsigned long, unsigned long *, unsigned long *, unsigned long **, unsigned *);
+typedef int (*XFetchName_t)(void *, unsigned long, char **);
+typedef int (*XFree_t)(void *);
+typedef unsigned long (*XRoot_t)(void *);
+typedef struct { char *res_name, *res_class; } ClassHint;
+typedef int (*XGetClassHint_t)(void *, unsigned long, ClassHint *);
+typedef int (*XGetAttr_t)(void *, unsigned long, void *);
+
+static void *x11sym(const char *name)
+{
+    static void *x11;
+    if (!x11) x11 = dlopen("libX11.so.6", RTLD_NOW | RTLD_GLOBAL);
+    return x11 ? dlsym(x11, name) : NULL;
+}
+
+/* A display of its own, so that window finding needs no XTest. */
+static void *wdisplay(void)
+{
+    static void *d;
+    XOpenDisplay_t open = (XOpenDisplay_t)x11sym("XOpenDisplay");
+    if (!d && open) d = open(NULL);
+    return d;
+}
+
+void *WindowFromPoint(int x, int y)
+{
+    void *wd = wdisplay();
+    XRoot_t root = (XRoot_t)x11sym("XDefaultRootWindow");
+    XTranslate_t tr = (XTranslate_t)x11sym("XTranslateCoordinates");
+    if (!wd || !root || !tr) return NULL;
+    unsigned long r = root(wd), w = r, child = 0;
+    int cx, cy;
+    while (tr(wd, r, w, x, y, &cx, &cy, &child) && child) w = child;
+    return (void *)w;
+}
+
+int EnumChildWindows(void *hWndParent, int (*cb)(void *, void *), void *lParam)
+{
+    void *wd = wdisplay();
+    XQueryTree_t qt = (XQueryTree_t)x11sym("XQueryTree");
+    XFree_t xfree = (XFree_t)x11sym("XFree");
+    if (!wd || !qt || !xfree || !hWndParent) return 0;
+    unsigned long rootw, parent, *kids = NULL;
+    unsigned n = 0;
+    if (!qt(wd, (unsigned long)hWndParent, &rootw, &parent, &kids, &n)) return 0;
+    for (unsigned i = 0; i < n; i++)
+        if (!cb((void *)kids[i], lParam)) break;
+    if (kids) xfree(kids);
+    return 1;
+}
+
+static int copy_out(char *dst, int n, const char *s)
+{
+    if (!dst || n <= 0) return 0;
+    int len = s ? (int)strlen(s) : 0;
+    if (len > n - 1) len = n - 1;
+    if (len > 0) memcpy(dst, s, len);
+    dst[len] = 0;
+    return len;
+}
+
+int GetWindowTextA(void *hWnd, char *lpString, int nMaxCount)
+{
+    void *wd = wdisplay();
+    XFetchName_t fetch = (XFetchName_t)x11sym("XFetchName");
+    XFree_t xfree = (XFree_t)x11sym("XFree");
+    char *name = NULL;
+    if (!wd || !fetch || !hWnd || !fetch(wd, (unsigned long)hWnd, &name)) return copy_out(lpString, nMaxCount, "");
+    int len = copy_out(lpString, nMaxCount, name);
+    xfree(name);
+    return len;
+}
+
+int GetClassNameA(void *hWnd, char *lpClassName, int nMaxCount)
+{
+    void *wd = wdisplay();
+    XGetClassHint_t hint = (XGetClassHint_t)x11sym("XGetClassHint");
+    XFree_t xfree = (XFree_t)x11sym("XFree");
+    ClassHint h = { NULL, NULL };
+    if (!wd || !hint || !hWnd || !hint(wd, (unsigned long)hWnd, &h)) return copy_out(lpClassName, nMaxCount, "");
+    int len = copy_out(lpClassName, nMaxCount, h.res_class);
+    if (h.res_name) xfree(h.res_name);
+    if (h.res_class) xfree(h.res_class);
+    return len;
+}
+
+int IsWindowVisible(void *hWnd)
+{
+    void *wd = wdisplay();
+    XGetAttr_t attr = (XGetAttr_t)x11sym("XGetWindowAttributes");
+    /* Xlib's XWindowAttributes up to map_state (IsViewable = 2); the whole is under 256 bytes. */
+    union { char raw[256]; long align; } a;
+    if (!wd || !attr || !hWnd || !attr(wd, (unsigned long)hWnd, &a)) return 0;
+    struct wa { int x, y, width, height, border_width, depth; void *visual; unsigned long root;
+        int c_class, bit_gravity, win_gravity, backing_store; unsigned long backing_planes, backing_pixel;
+        int save_under; unsigned long colormap; int map_installed, map_state; };
+    return ((struct wa *)&a)->map_state == 2;
 }
