@@ -574,12 +574,18 @@ Partial Public Class FormNumber
         If G2Dbl(xs, 1, x) = False Then Exit Sub
         If GetIntFromVar(ns, n, 2, 1, 1000) = False Then Exit Sub
         Dim t As New List(Of Double)
+        ' The expansion ends once its convergent h/k gives x back: the remainders beyond carry
+        ' only rounding error. A last term 1 joins the one before it ([..., a, 1] = [..., a + 1]).
+        Dim x0 As Double = x, h0 As Double = 1, h1 As Double = 0, k0 As Double = 0, k1 As Double = 1, ended As Boolean = False
         For i As Integer = 1 To n
             Dim a As Double = Math.Floor(x)
             t.Add(a)
-            If Math.Abs(x - a) < 1.0E-12 Then Exit For
+            Dim h As Double = a * h0 + h1, k As Double = a * k0 + k1
+            h1 = h0 : h0 = h : k1 = k0 : k0 = k
+            If Math.Abs(h / k - x0) <= 4.0E-16 * Math.Max(1, Math.Abs(x0)) OrElse Math.Abs(x - a) < 1.0E-12 Then ended = True : Exit For
             x = 1 / (x - a)
         Next
+        If ended AndAlso t.Count >= 2 AndAlso t(t.Count - 1) = 1 Then t(t.Count - 2) += 1 : t.RemoveAt(t.Count - 1)
         Dim r(0, t.Count - 1) As Double
         For i As Integer = 0 To t.Count - 1 : r(0, i) = t(i) : Next
         ShowMatrix(r, 0)

@@ -58,7 +58,8 @@ Partial Public Class FormNumber
         RichTextBox_Note.Hide()
         ListBox1.Hide()
         Dim lines() As String = RichTextBox_math1.Lines
-        Dim row As Integer = RichTextBox_math1.GetLineFromCharIndex(RichTextBox_math1.SelectionStart)
+        ' The logical line (Lines) that holds the caret: GetLineFromCharIndex counts wrapped lines.
+        Dim row As Integer = RichTextBox_math1.Text.Substring(0, Math.Min(RichTextBox_math1.SelectionStart, RichTextBox_math1.TextLength)).Count(Function(c) c = ChrW(10))
         Dim line As String = ""
         If lines.Length > 0 AndAlso row >= 0 AndAlso row < lines.Length Then line = lines(row)
         RichTextBox_math1.SelectionStart = RichTextBox_math1.TextLength
@@ -427,18 +428,22 @@ Partial Public Class FormNumber
         If args.Trim = "" Then Return ""
         Dim parts As List(Of String) = SplitArgs(args)
         Dim outp As New List(Of String)
+        ' every value first: EvalMatrix deletes the temporaries when it ends
+        Dim vals As New Dictionary(Of Integer, Double(,))
         For Each p As String In parts
             If p = "" OrElse Regex.IsMatch(p, "^(""[^""]*""|[<>=]+|-?[a-z\d\._]*)$") Then
                 outp.Add(p)
             Else
-                Dim v(,) As Double
                 Try
-                    v = EvalMatrix(p)
+                    vals(outp.Count) = EvalMatrix(p)
                 Catch ex As CmdError
                     Return Nothing
                 End Try
-                outp.Add(NewTempMatrix(v))
+                outp.Add("")
             End If
+        Next
+        For Each kv As KeyValuePair(Of Integer, Double(,)) In vals
+            outp(kv.Key) = NewTempMatrix(kv.Value)
         Next
         Return String.Join(",", outp)
     End Function

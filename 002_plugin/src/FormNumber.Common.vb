@@ -368,7 +368,7 @@ Partial Public Class FormNumber
                     Exit Sub
                 End If
                 ReDim ret(r - 1, r - 1)
-                Hamiltonian(k, r - 1, ret)
+                If Hamiltonian(k, r, ret) <> 0 Then DispContant("Hamilton只接受对称矩阵", False) : Exit Sub
                 ShowMatrix(ret, 0)
             Case CalFunType_E.Hankel_E
                 ReDim ret(0, 0)
@@ -510,16 +510,12 @@ Partial Public Class FormNumber
 #Region "多参数特殊函数"
     ''' <summary>
     ''' A special function of n arguments taken element by element (a scalar argument is used for
-    ''' every element): two-argument functions go to the native apiFun_calcFun2, three- and
-    ''' four-argument ones (elliptic integrals, Mittag-Leffler, Bulirsch) are evaluated here.
+    ''' every element), each evaluated here by its worker (elliptic integrals, Jacobi elliptic
+    ''' functions, Heumann lambda, regularised incomplete gamma, polygamma, Mittag-Leffler, Bulirsch).
     ''' </summary>
     Public Sub mulVarFun(ByRef arry() As String, ByVal n As Integer, ByVal tp As APIFunType_E)
         If arry.Length <> n Then
             DispContant(tp.ToString.Replace("_E", "") & "只接受" & n & "个参数", False)
-            Exit Sub
-        End If
-        If n = 2 Then
-            TwoParamFun(arry(0), arry(1), tp)
             Exit Sub
         End If
         Dim ms() As Matrix = GetAllMatrixData(arry)
@@ -544,6 +540,18 @@ Partial Public Class FormNumber
                     v(q) = If(ms(q).K1.Length = 1, ms(q).K1(0, 0), ms(q).K1(i, j))
                 Next
                 Select Case tp
+                    Case APIFunType_E.EllipticRC_E : ret(i, j) = ModuleExportFun.EllipticRC(v(0), v(1))
+                    Case APIFunType_E.EllipticRE_E : ret(i, j) = ModuleExportFun.EllipticRE(v(0), v(1))
+                    Case APIFunType_E.EllipticRK_E : ret(i, j) = ModuleExportFun.EllipticRK(v(0), v(1))
+                    Case APIFunType_E.BulirschEl1_E : ret(i, j) = ModuleExportFun.EllipticBulirschEl1(v(0), v(1))
+                    Case APIFunType_E.HeumannLambda_E : ret(i, j) = ModuleExportFun.HeumannLambda(v(0), v(1))
+                    Case APIFunType_E.JacobianAmp_E : ret(i, j) = ModuleExportFun.JacobianAmp(v(0), v(1))
+                    Case APIFunType_E.JacobianSn_E : ret(i, j) = ModuleExportFun.JacobianSn(v(0), v(1))
+                    Case APIFunType_E.JacobianCn_E : ret(i, j) = ModuleExportFun.JacobianCn(v(0), v(1))
+                    Case APIFunType_E.JacobianDn_E : ret(i, j) = ModuleExportFun.JacobianDn(v(0), v(1))
+                    Case APIFunType_E.RIncompleteGammaLower_E : ret(i, j) = ModuleExportFun.RLowerIncompleteGamma(v(0), v(1))
+                    Case APIFunType_E.RIncompleteGammaUpper_E : ret(i, j) = ModuleExportFun.RUpperIncompleteGamma(v(0), v(1))
+                    Case APIFunType_E.PolyGamma_E : ret(i, j) = ModuleExportFun.PolyGamma(v(0), v(1))
                     Case APIFunType_E.EllipticPI_E : ret(i, j) = ModuleExportFun.EllipticPI(v(0), v(1), v(2))
                     Case APIFunType_E.EllipticRF_E : ret(i, j) = ModuleExportFun.EllipticRF(v(0), v(1), v(2))
                     Case APIFunType_E.EllipticRJ_E : ret(i, j) = ModuleExportFun.EllipticRJ(v(0), v(1), v(2), v(3))
