@@ -191,8 +191,8 @@ static esr_t *mkres(es_t *e, const double *T, const int *col, const int *den, in
 /* greedy choice of varNum terms, each a column in the numerator or (at most 0, 1, 2 of them by
    the search type) in the denominator */
 static void esearch(es_t *e, const double *y, int varNum, int type, int yt)
-{
-  e->stop = 0; clearres(e);
+{ /* a job's handle is searched once: a stop that came before its thread began still holds */
+  clearres(e);
   if (!y || e->n < 2 || e->k < 1) return;
   int n = e->n, s = type == 1 ? 1 : type == 2 ? 2 : 0, m = varNum < 1 ? 1 : varNum > 2 * e->k ? 2 * e->k : varNum;
   if (1 + m > n) m = n - 1;
