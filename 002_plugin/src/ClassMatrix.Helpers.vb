@@ -211,8 +211,8 @@ Partial Public Class ClassMatrix
         Next
     End Sub
 
-    ''' <summary>Holt's linear smoothing: alpha for the level, beta for the trend, from level l0 and trend b0.</summary>
-    Public Sub DataForecastExpSmooth2(ByRef xx() As Double, ByRef xy() As Double, ByVal beta As Double, ByVal alpha As Double, ByVal b0 As Double, ByVal l0 As Double, ByVal n As Integer)
+    ''' <summary>Holt's linear smoothing from level l0 with factor alpha and trend b0 with factor beta (each initial value before its factor, as the callers pass them).</summary>
+    Public Sub DataForecastExpSmooth2(ByRef xx() As Double, ByRef xy() As Double, ByVal l0 As Double, ByVal alpha As Double, ByVal b0 As Double, ByVal beta As Double, ByVal n As Integer)
         Dim l As Double = l0, b As Double = b0
         For t As Integer = 0 To xx.Length - 1
             xy(t) = l + b
@@ -227,7 +227,7 @@ Partial Public Class ClassMatrix
         Next
     End Sub
 
-    Private Sub HoltWinters(ByRef xx() As Double, ByRef xy() As Double, ByVal beta As Double, ByVal alpha As Double, ByVal l0 As Double, ByVal gamma As Double, ByVal s0 As Double, ByVal b0 As Double, ByVal period As Integer, ByVal n As Integer, ByVal isMul As Boolean)
+    Private Sub HoltWinters(ByRef xx() As Double, ByRef xy() As Double, ByVal l0 As Double, ByVal alpha As Double, ByVal b0 As Double, ByVal beta As Double, ByVal s0 As Double, ByVal gamma As Double, ByVal period As Integer, ByVal n As Integer, ByVal isMul As Boolean)
         Dim l As Double = l0, b As Double = b0
         Dim s(period - 1) As Double
         For i As Integer = 0 To period - 1
@@ -256,13 +256,13 @@ Partial Public Class ClassMatrix
     End Sub
 
     ''' <summary>Additive Holt-Winters: alpha level, beta trend, gamma season; initial level l0, trend b0, season s0.</summary>
-    Public Sub DataForecastExpSmooth_Add(ByRef xx() As Double, ByRef xy() As Double, ByVal beta As Double, ByVal alpha As Double, ByVal l0 As Double, ByVal gamma As Double, ByVal s0 As Double, ByVal b0 As Double, ByVal period As Integer, ByVal n As Integer)
-        HoltWinters(xx, xy, beta, alpha, l0, gamma, s0, b0, period, n, False)
+    Public Sub DataForecastExpSmooth_Add(ByRef xx() As Double, ByRef xy() As Double, ByVal l0 As Double, ByVal alpha As Double, ByVal b0 As Double, ByVal beta As Double, ByVal s0 As Double, ByVal gamma As Double, ByVal period As Integer, ByVal n As Integer)
+        HoltWinters(xx, xy, l0, alpha, b0, beta, s0, gamma, period, n, False)
     End Sub
 
     ''' <summary>Multiplicative Holt-Winters, same parameters as the additive form.</summary>
-    Public Sub DataForecastExpSmooth_Mul(ByRef xx() As Double, ByRef xy() As Double, ByVal beta As Double, ByVal alpha As Double, ByVal l0 As Double, ByVal gamma As Double, ByVal s0 As Double, ByVal b0 As Double, ByVal period As Integer, ByVal n As Integer)
-        HoltWinters(xx, xy, beta, alpha, l0, gamma, s0, b0, period, n, True)
+    Public Sub DataForecastExpSmooth_Mul(ByRef xx() As Double, ByRef xy() As Double, ByVal l0 As Double, ByVal alpha As Double, ByVal b0 As Double, ByVal beta As Double, ByVal s0 As Double, ByVal gamma As Double, ByVal period As Integer, ByVal n As Integer)
+        HoltWinters(xx, xy, l0, alpha, b0, beta, s0, gamma, period, n, True)
     End Sub
 #End Region
 

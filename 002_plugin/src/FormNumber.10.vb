@@ -949,8 +949,8 @@ Partial Public Class FormNumber
 				Case "normalintervalstd"
 					Select Case n
 						Case 1
-							' normalintervalstd and normalintervalstdtwo both use mode 2. They
-							' differ only in whether the 2nd parameter is empty or arry(1).
+							' Mode 2 is one series' standard deviation; normalintervalstdtwo uses mode
+							' 32, the ratio of two series' variances.
 							NormalInterval(arry(0), "", "0.95", "", "", 2)
 						Case 2
 							NormalInterval(arry(0), "", arry(1), "", "", 2)
@@ -960,9 +960,9 @@ Partial Public Class FormNumber
 				Case "normalintervalstdtwo"
 					Select Case n
 						Case 2
-							NormalInterval(arry(0), arry(1), "0.95", "", "", 2)
+							NormalInterval(arry(0), arry(1), "0.95", "", "", 32)
 						Case 3
-							NormalInterval(arry(0), arry(1), arry(2), "", "", 2)
+							NormalInterval(arry(0), arry(1), arry(2), "", "", 32)
 						Case Else
 							DispContant("NormalIntervalStdTwo只接受2-3个参数", False)
 					End Select

@@ -1231,7 +1231,7 @@ Partial Public Class FormNumber
                     End If
                 Case "slam_so3_jr"
                     If n = 1 Then
-                        SLAMFun(arry(0), ModuleFun2.SLAMFunType_E.SLAM_SE3_Jr_E)
+                        SLAMFun(arry(0), ModuleFun2.SLAMFunType_E.SLAM_SO3_Jr_E)
                     Else
                         DispContant("SLAM_SO3_Jr只接受1个参数", False)
                     End If

@@ -352,7 +352,7 @@ Partial Public Class FormNumber
     Public Sub ShowMatrixByCol(ByRef v As Double(), ByVal i As Integer)
         If Names.Length <= i Then Exit Sub
         Dim n As Integer = v.Length - 1
-        Dim j As Integer = GetMathIndex(Names(i))
+        Dim j As Integer = MathIndex(Names(i))
         With Me.Math1(j)
             ' The vector becomes a single column with one row per element.
             .m = n + 1
@@ -367,7 +367,7 @@ Partial Public Class FormNumber
     Public Sub ShowMatrixByCol(ByRef v() As Integer, ByVal i As Integer)
         If Names.Length <= i Then Exit Sub
         Dim n As Integer = v.Length - 1
-        Dim j As Integer = GetMathIndex(Names(i))
+        Dim j As Integer = MathIndex(Names(i))
         With Me.Math1(j)
             .m = n + 1
             ReDim .K1(n, 0)
@@ -381,7 +381,7 @@ Partial Public Class FormNumber
     Public Sub ShowMatrixByRow(ByRef v As Double(), ByVal i As Integer)
         If Names.Length <= i Then Exit Sub
         Dim n As Integer = v.Length - 1
-        Dim j As Integer = GetMathIndex(Names(i))
+        Dim j As Integer = MathIndex(Names(i))
         With Me.Math1(j)
             ' The vector becomes a single row with one column per element.
             .m = 1
@@ -396,7 +396,7 @@ Partial Public Class FormNumber
     Public Sub ShowMatrixByRow(ByRef v() As Integer, ByVal i As Integer)
         If Names.Length <= i Then Exit Sub
         Dim n As Integer = v.Length - 1
-        Dim j As Integer = GetMathIndex(Names(i))
+        Dim j As Integer = MathIndex(Names(i))
         With Me.Math1(j)
             .m = 1
             ReDim .K1(0, n)

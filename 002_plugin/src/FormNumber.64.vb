@@ -170,7 +170,11 @@ Partial Public Class FormNumber
                     '目标不为空
                     If My.Computer.FileSystem.DirectoryExists(src) Then
                         '目标是文件夹
-                        llen = SymValue_(Tr_Num).ArryValue.count - 1
+                        ' A literal archive name is one archive, as in the branch above.
+                        If Tr_Num = -1 Then
+                            If My.Computer.FileSystem.FileExists(rar) AndAlso Run_Function.WinRAR(winrarPath, src, rar, False) Then K = 1
+                        End If
+                        llen = If(Tr_Num = -1, -1, SymValue_(Tr_Num).ArryValue.count - 1)
                         I = 0
                         Do While I <= llen
                             '遍历

@@ -57,9 +57,9 @@ Partial Public Class FormNumber
     Public Sub RunCaretLine(Optional ByVal e As KeyEventArgs = Nothing)
         RichTextBox_Note.Hide()
         ListBox1.Hide()
-        Dim lines() As String = RichTextBox_math1.Lines
-        ' The logical line (Lines) that holds the caret: GetLineFromCharIndex counts wrapped lines.
-        Dim row As Integer = RichTextBox_math1.Text.Substring(0, Math.Min(RichTextBox_math1.SelectionStart, RichTextBox_math1.TextLength)).Count(Function(c) c = ChrW(10))
+        ' The text's own line that holds the caret: GetLineFromCharIndex counts wrapped lines.
+        Dim lines() As String = RichTextBox_math1.Text.Replace(vbCr, "").Split(ChrW(10))
+        Dim row As Integer = RichTextBox_math1.Text.Substring(0, Math.Min(RichTextBox_math1.SelectionStart, RichTextBox_math1.TextLength)).Split(ChrW(10)).Length - 1
         Dim line As String = ""
         If lines.Length > 0 AndAlso row >= 0 AndAlso row < lines.Length Then line = lines(row)
         RichTextBox_math1.SelectionStart = RichTextBox_math1.TextLength

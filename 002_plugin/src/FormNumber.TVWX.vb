@@ -69,7 +69,7 @@ Partial Public Class FormNumber
                 Dim text As String
                 Dim ix As Integer = GetSymIndex(s)
                 If ix <> -1 Then
-                    text = String.Join(vbCrLf, SymValue_(ix).ArryValue.ToArray())
+                    text = String.Join(vbCrLf, CType(SymValue_(ix).ArryValue.ToArray(GetType(String)), String()))
                 Else
                     ix = GetMathIndex(s)
                     If ix <> -1 Then
@@ -108,8 +108,9 @@ Partial Public Class FormNumber
     End Sub
 
     ''' <summary>
-    ''' Runs each text item of arry(0) (a symbol variable or one text) as an expression and keeps
-    ''' the numbers in a column matrix; an item whose result is no number takes arry(1).
+    ''' Evaluates each text item of arry(0) (a symbol variable or one text) as an expression of the
+    ''' command line and keeps the numbers in a column matrix; an item whose result is no number
+    ''' takes arry(1).
     ''' </summary>
     Private Sub ToNumberRun(ByRef arry() As String, ByVal name As String)
         Dim def As Double
@@ -125,14 +126,12 @@ Partial Public Class FormNumber
         End If
         Dim y(items.Count - 1) As Double
         For i As Integer = 0 To items.Count - 1
-            Dim ok As Boolean = False
-            Dim r As String = ""
+            Dim k(,) As Double = Nothing
             Try
-                r = RunCode(items(i), ok)
+                k = EvalMatrix(LowerOutsideQuotes(items(i)))
             Catch ex As Exception
-                ok = False
             End Try
-            If Double.TryParse(r, y(i)) = False AndAlso GetDoubleFromVar(r, y(i)) = False Then y(i) = def
+            If k IsNot Nothing AndAlso k.Length = 1 Then y(i) = k(0, 0) Else y(i) = def
         Next
         ShowMatrix(y, 0)
     End Sub

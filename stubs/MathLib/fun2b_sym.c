@@ -2,8 +2,9 @@
    ClassSymMatrix, ClassOptTool and the symbolic-matrix commands). Not a whole computer-algebra
    system: a small expression tree in C. Nodes are numbers, named symbols (one global node per
    name, holding a value, NaN until assigned), sums, products, powers, quotients and the standard
-   functions; they are built with light folding (constants, 0 and 1), evaluated, differentiated,
-   substituted, expanded as a Taylor polynomial, and printed as text or LaTeX. Every handle is a
+   functions; they are built with light folding (constants, 0 and 1, like terms, like factors
+   and factors that cancel in a quotient), evaluated, differentiated, substituted, expanded as a
+   Taylor polynomial, and printed as text or LaTeX. Every handle is a
    matrix of such trees (a scalar is 1x1). A short recursive-descent parser reads the expression
    texts passed to sym_replaceSym. Integration, ODEs and integral equations are numerical (GSL
    quadrature, RK4, Nystroem). Nodes are never freed (they are shared between matrices). */
@@ -39,6 +40,52 @@ static node *sym(const char *s)
 static int isn(const node *p, double v) { return p->t == NUM && p->v == v; }
 static double ev(node *p);
 static int hassym(node *p) { if (p->t == SYM) return 1; for (int i = 0; i < p->n; i++) if (hassym(p->a[i])) return 1; return 0; }
+/* same tree (the terms of a sum and the factors of a product in any order) */
+static int eq(node *p, node *q)
+{
+    if (p == q) return 1;
+    if (p->t != q->t || p->n != q->n) return 0;
+    if (p->t == NUM) return p->v == q->v;
+    if (p->t == SYM) return 0;
+    if (p->t != ADD && p->t != MUL) { for (int i = 0; i < p->n; i++) if (!eq(p->a[i], q->a[i])) return 0; return 1; }
+    char *used = calloc(q->n, 1); int ok = 1;
+    for (int i = 0; i < p->n && ok; i++) {
+        ok = 0;
+        for (int j = 0; j < q->n; j++) if (!used[j] && eq(p->a[i], q->a[j])) { used[j] = 1; ok = 1; break; }
+    }
+    free(used);
+    return ok;
+}
+static node *mk(int t, int n, node **a);
+/* like terms of a sum (c*r + d*r = (c+d)*r) and like factors of a product (r^p * r^q = r^(p+q)):
+   b[0..m) are the non-constant items, c the constant; returns the new count */
+static int like(int t, node **b, int m, double *c)
+{
+    node **r = malloc(sizeof(node *) * 2 * (m + 1)), **e = r + m + 1;
+    double *w = malloc(sizeof(double) * (m + 1));
+    for (int i = 0; i < m; i++) {
+        node *x = b[i]; r[i] = x; e[i] = NULL; w[i] = 1;
+        if (t == ADD && x->t == MUL && x->a[0]->t == NUM) { w[i] = x->a[0]->v; r[i] = x->n == 2 ? x->a[1] : mk(MUL, x->n - 1, x->a + 1); }
+        if (t == MUL) { if (x->t == POW) { r[i] = x->a[0]; e[i] = x->a[1]; } else e[i] = num(1); }
+    }
+    int k = 0;
+    for (int i = 0; i < m; i++) {
+        if (!b[i]) continue;
+        node *x = b[i]; int same = 0;
+        for (int j = i + 1; j < m; j++) {
+            if (!b[j] || !eq(r[i], r[j])) continue;
+            if (t == ADD) w[i] += w[j]; else e[i] = mk(ADD, 2, (node *[]){e[i], e[j]});
+            b[j] = NULL; same = 1;
+        }
+        if (same) {
+            if (t == ADD) x = w[i] == 0 ? NULL : w[i] == 1 ? r[i] : mk(MUL, 2, (node *[]){num(w[i]), r[i]});
+            else { x = mk(POW, 2, (node *[]){r[i], e[i]}); if (x->t == NUM) { *c *= x->v; x = NULL; } }
+        }
+        if (x) b[k++] = x;
+    }
+    free(r); free(w);
+    return k;
+}
 /* build with folding */
 static node *mk(int t, int n, node **a)
 {
@@ -51,6 +98,8 @@ static node *mk(int t, int n, node **a)
             else if (x->t == NUM) c = t == ADD ? c + x->v : c * x->v;
             else { if (m >= cap) b = realloc(b, sizeof(node *) * (cap *= 2)); b[m++] = x; }
         }
+        if (t == MUL && c == 0) { free(b); return num(0); }
+        m = like(t, b, m, &c);
         if (t == MUL && c == 0) { free(b); return num(0); }
         int keep = t == ADD ? c != 0 : c != 1;
         if (m == 0) { free(b); return num(c); }
@@ -65,7 +114,28 @@ static node *mk(int t, int n, node **a)
     }
     if (t == SUB) { node *b[2] = {a[0], mk(MUL, 2, (node *[]){num(-1), a[1]})}; return mk(ADD, 2, b); }
     if (t == POW) { if (isn(a[1], 1)) return a[0]; if (isn(a[1], 0)) return num(1); if (isn(a[0], 1)) return num(1); }
-    if (t == DIV) { if (isn(a[1], 1)) return a[0]; if (isn(a[0], 0)) return num(0); }
+    if (t == DIV) {
+        if (isn(a[1], 1)) return a[0];
+        if (isn(a[0], 0)) return num(0);
+        if (eq(a[0], a[1])) return num(1);
+        /* like factors above and below the line cancel: x^2*y/x = x*y */
+        int nf = a[0]->t == MUL ? a[0]->n : 1, ng = a[1]->t == MUL ? a[1]->n : 1, cut = 0;
+        node **f = malloc(sizeof(node *) * (nf + ng)), **g = f + nf;
+        for (int i = 0; i < nf; i++) f[i] = a[0]->t == MUL ? a[0]->a[i] : a[0];
+        for (int j = 0; j < ng; j++) g[j] = a[1]->t == MUL ? a[1]->a[j] : a[1];
+        for (int j = 0; j < ng; j++) {
+            node *gb = g[j]->t == POW ? g[j]->a[0] : g[j], *ge = g[j]->t == POW ? g[j]->a[1] : num(1);
+            if (gb->t == NUM) continue;
+            for (int i = 0; i < nf; i++) {
+                node *fb = f[i]->t == POW ? f[i]->a[0] : f[i], *fe = f[i]->t == POW ? f[i]->a[1] : num(1);
+                if (!eq(fb, gb)) continue;
+                f[i] = mk(POW, 2, (node *[]){fb, mk(SUB, 2, (node *[]){fe, ge})}); g[j] = num(1); cut = 1;
+                break;
+            }
+        }
+        if (cut) { node *r = mk(DIV, 2, (node *[]){mk(MUL, nf, f), mk(MUL, ng, g)}); free(f); return r; }
+        free(f);
+    }
     node *r = nw(t, n);
     for (int i = 0; i < n; i++) r->a[i] = a[i];
     int allc = t != DIFF;
@@ -230,6 +300,7 @@ static void pr(sb *b, node *p, int tex)
     {
         int s0 = p->n > 1 && isn(p->a[0], -1);
         if (s0) put(b, "-");
+        else if (p->n > 1 && p->a[0]->t == NUM && p->a[0]->v < 0) { snprintf(t, sizeof t, "-%.15g", -p->a[0]->v); put(b, t); s0 = 1; put(b, tex ? " \\cdot " : "*"); }
         for (int i = s0; i < p->n; i++) { if (i > s0) put(b, tex ? " \\cdot " : "*"); prp(b, p->a[i], tex, 2); }
         return;
     }
