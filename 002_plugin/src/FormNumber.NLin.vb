@@ -69,9 +69,9 @@ Partial Public Class FormNumber
         Return False
     End Function
 
-    ''' <summary>Names of a comma list (a symbol gives its text).</summary>
+    ''' <summary>Names of a comma list (a symbol gives its text; a matrix of the same name does not).</summary>
     Private Function NLinNames(ByVal s As String) As String()
-        Return getSymMatrix(s).Split(","c).Select(Function(t) t.Trim).Where(Function(t) t <> "").ToArray
+        Return If(GetSymIndex(s) <> -1, getSymMatrix(s), s).Split(","c).Select(Function(t) t.Trim).Where(Function(t) t <> "").ToArray
     End Function
 
     ''' <summary>
@@ -410,7 +410,7 @@ Partial Public Class FormNumber
 
     ''' <summary>
     ''' nlinsolve (type 1: equations f23 in x2) and nlinprog (type 2: minimise f24 under the
-    ''' conditions f23, each "g&lt;=h", "g&gt;=h" or "g=h", by a penalty), starting at x4 within
+    ''' conditions f23, each "g&lt;=h" (or "g&lt;h"), "g&gt;=h" (or "g&gt;h") or "g=h", by a penalty), starting at x4 within
     ''' [x6, x5]; x3 is the number of birds. low (22) is a floor below which the objective counts as reached.
     ''' </summary>
     Private Sub nlinOpt(ByVal p1 As String, ByVal x As String, ByVal nbird As String, ByVal x0 As String, ByVal xmax As String, ByVal xmin As String,
@@ -421,21 +421,21 @@ Partial Public Class FormNumber
             NLinSolveBy(cond, x, x0, nbird, "", "", "", "", "", "", "", xmax, xmin, "pso+lm", False, False, False)
             Exit Sub
         End If
-        Dim c() As String = IntergalArry(getSymMatrix(cond))
+        Dim c() As String = Regex.Split(getSymMatrix(cond), ",(?![^(]*\))").Where(Function(t) t.Trim <> "").ToArray
         Dim fl As Double
         If Not NLinNum(low, -1.0E+200, 22, fl) Then Exit Sub
         Dim pen As New Text.StringBuilder("(" & getSymMatrix(minf) & ")")
         For Each s As String In c
-            Dim m As Match = Regex.Match(s, "^(.*?)(<=|>=|=)(.*)$")
+            Dim m As Match = Regex.Match(s, "^(.*?)(<=|>=|=|<|>)(.*)$")
             If Not m.Success Then DispContant("约束条件有误:" & s, False) : Exit Sub
             Dim g As String = "((" & m.Groups(1).Value & ")-(" & m.Groups(3).Value & "))"
             Select Case m.Groups(2).Value
-                Case "<=" : pen.Append("+1e9*Math.Max(0," & g & ")^2")
-                Case ">=" : pen.Append("+1e9*Math.Max(0,-" & g & ")^2")
+                Case "<=", "<" : pen.Append("+1e9*Math.Max(0," & g & ")^2")
+                Case ">=", ">" : pen.Append("+1e9*Math.Max(0,-" & g & ")^2")
                 Case Else : pen.Append("+1e9*" & g & "^2")
             End Select
         Next
-        Dim target As String = "Math.Max(" & fl.ToString("R") & "," & pen.ToString & ")"
+        Dim target As String = ("Math.Max(" & fl.ToString("R") & "," & pen.ToString & ")").ToLower
         NLinSolveBy(target, x, x0, nbird, "", "", "", "", "", "", "", xmax, xmin, "pso", True, False, False)
     End Sub
 
@@ -605,10 +605,10 @@ Partial Public Class FormNumber
                          Dim a = vals(i), b = vals(j)
                          Dim cand As New List(Of KeyValuePair(Of Double, String))
                          If i < j Then cand.Add(New KeyValuePair(Of Double, String)(a + b, "(" & ex(i) & "+" & ex(j) & ")"))
-                         If i < j Then cand.Add(New KeyValuePair(Of Double, String)(a * b, ex(i) & "*" & ex(j)))
+                         If i < j Then cand.Add(New KeyValuePair(Of Double, String)(a * b, "(" & ex(i) & "*" & ex(j) & ")"))
                          cand.Add(New KeyValuePair(Of Double, String)(a - b, "(" & ex(i) & "-" & ex(j) & ")"))
-                         If b <> 0 Then cand.Add(New KeyValuePair(Of Double, String)(a / b, ex(i) & "/" & ex(j)))
-                         If usePow Then cand.Add(New KeyValuePair(Of Double, String)(a ^ b, ex(i) & "^" & ex(j)))
+                         If b <> 0 Then cand.Add(New KeyValuePair(Of Double, String)(a / b, "(" & ex(i) & "/" & ex(j) & ")"))
+                         If usePow Then cand.Add(New KeyValuePair(Of Double, String)(a ^ b, "(" & ex(i) & "^" & ex(j) & ")"))
                          For Each c In cand
                              If Double.IsNaN(c.Key) OrElse Double.IsInfinity(c.Key) Then Continue For
                              Dim nv As New List(Of Double), ne As New List(Of String)

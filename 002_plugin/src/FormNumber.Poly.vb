@@ -310,6 +310,7 @@ Partial Public Class FormNumber
     Private Sub PluralRun(ByVal context As String, ByVal name As String)
         Dim f As String = Regex.Replace(context, "^\s*pluralrun\s*\((.*)\)\s*;?\s*$", "$1", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         If f.Contains("=") Then f = f.Substring(f.LastIndexOf("=") + 1)
+        f = getSymMatrix(f.Trim.Trim(""""c))
         Dim fun As NLinFun_D = NLinCompile({f}, {}, {}, True)
         If fun Is Nothing Then Exit Sub
         Dim r(1) As Double

@@ -304,12 +304,39 @@ Partial Public Class FormNumber
         If r Is Nothing Then Return
         If TypeOf r Is String Then
             ShowSym(CStr(r), 0)
+        ElseIf TypeOf r Is Boolean Then
+            ShowMatrix(CBool(r), 0)
         ElseIf IsNumeric(r) Then
             ShowMatrix(CDbl(r), 0)
         Else
             ShowObject(r, 0)
         End If
     End Sub
+
+    ''' <summary>
+    ''' CreateObject of the COM commands: a class of the loaded assemblies whose ProgId attribute or
+    ''' full name is progId (so a stand-in class plugs in by its ProgId), else the system's COM object.
+    ''' </summary>
+    Private Shared Function CreateObject(ByVal progId As String) As Object
+        For Each a As Reflection.Assembly In AppDomain.CurrentDomain.GetAssemblies
+            Dim t As Type = a.GetType(progId, False, True)
+            If t IsNot Nothing Then Return Activator.CreateInstance(t)
+        Next
+        For Each a As Reflection.Assembly In AppDomain.CurrentDomain.GetAssemblies
+            If a.IsDynamic Then Continue For
+            Dim ts() As Type
+            Try
+                ts = a.GetExportedTypes
+            Catch ex As Exception
+                Continue For
+            End Try
+            For Each t As Type In ts
+                Dim pa = TryCast(Attribute.GetCustomAttribute(t, GetType(Runtime.InteropServices.ProgIdAttribute)), Runtime.InteropServices.ProgIdAttribute)
+                If pa IsNot Nothing AndAlso String.Equals(pa.Value, progId, StringComparison.OrdinalIgnoreCase) Then Return Activator.CreateInstance(t)
+            Next
+        Next
+        Return Interaction.CreateObject(progId)
+    End Function
 
     ''' <summary>runcomfunction(progid,method,args...): creates the object by its ProgId and calls the method.</summary>
     Private Sub RunCOMFunction(ByRef arry() As String)

@@ -204,7 +204,7 @@ Partial Public Class FormNumber
             For j As Integer = 0 To d - 1 : t(i) -= scl * R(i, j) * c0(j) : Next
         Next
         ShowMatrix(R, 0)
-        ShowMatrixByCol(t, 1)
+        ShowMatrix(t, 1)
         If sc <> 0 Then ShowMatrix(scl, 2)
     End Sub
 End Class

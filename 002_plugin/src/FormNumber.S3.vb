@@ -227,15 +227,14 @@ Partial Public Class FormNumber
                 Dim rk() As Double = resid(ap)
                 For i As Integer = 0 To r0.Length - 1 : J(i, k) = (rk(i) - r0(i)) / dk : Next
             Next
-            Dim B(m - 1, m) As Double
+            Dim B(m - 1, m - 1) As Double, d(m - 1) As Double
             For p As Integer = 0 To m - 1
                 For q As Integer = 0 To m - 1
                     For i As Integer = 0 To r0.Length - 1 : B(p, q) += J(i, p) * J(i, q) : Next
                 Next
                 B(p, p) *= 1 + lam
-                For i As Integer = 0 To r0.Length - 1 : B(p, m) -= J(i, p) * r0(i) : Next
+                For i As Integer = 0 To r0.Length - 1 : d(p) -= J(i, p) * r0(i) : Next
             Next
-            Dim d() As Double = Nothing
             If NLinSolveLinear(B, d) = False Then Exit For
             Dim an() As Double = a.Select(Function(v, i) v + d(i)).ToArray
             Dim rn() As Double = resid(an), en As Double = sq(rn)

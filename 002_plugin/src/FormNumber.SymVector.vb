@@ -8,7 +8,7 @@ Partial Public Class FormNumber
     Private Function SymItems(ByVal s As String) As List(Of String)
         Dim i As Integer = GetSymIndex(s)
         If i = -1 Then Return New List(Of String) From {s}
-        Return SymValue_(i).ArryValue.Cast(Of Object).Select(Function(o) CStr(o)).ToList
+        Return CType(SymValue_(i), ClassSym).ArryValue.Cast(Of Object).Select(Function(o) CStr(o)).ToList
     End Function
 
     ''' <summary>symvectorcreate(a,b,...): a symbol vector of the items (symbols are spread out).</summary>

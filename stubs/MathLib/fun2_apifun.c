@@ -9,6 +9,7 @@
 #include <gsl/gsl_integration.h>
 #include <gsl/gsl_randist.h>
 #include <gsl/gsl_rng.h>
+#include <time.h>
 
 int f2_cmpd(const void *a, const void *b) { double x = *(const double *)a, y = *(const double *)b; return (x > y) - (x < y); }
 double f2_median(double *x, int n)
@@ -285,4 +286,22 @@ API void apiFun_SortForIndex(double *x, int32_t n, uint8_t ascend, int32_t *outI
     for (int i = 0; i < n; i++) outIndex[i] = i;
     f2_sortkey = x; f2_sortdir = ascend ? 1 : -1;
     qsort(outIndex, n, sizeof(int32_t), f2_cmpi);
+}
+
+/* n random numbers of the distribution tp with the parameters a, b: normal (mean a, standard
+   deviation b), Cauchy (location a, scale b), uniform on [a, b), log-normal (mu a, sigma b),
+   gamma (shape a, scale b); GSL's generator, seeded once from the clock. */
+API void apiFun_randFun(double a, double b, double *z, int32_t n, uint8_t tp)
+{
+    static gsl_rng *r;
+    if (!r) { r = gsl_rng_alloc(gsl_rng_mt19937); gsl_rng_set(r, (unsigned long)time(NULL)); }
+    for (int i = 0; i < n; i++)
+        switch (tp) {
+        case RandNorm: z[i] = a + gsl_ran_gaussian(r, b); break;
+        case RandCauchy: z[i] = a + gsl_ran_cauchy(r, b); break;
+        case RandUniform: z[i] = gsl_ran_flat(r, a, b); break;
+        case RandLogNorm: z[i] = gsl_ran_lognormal(r, a, b); break;
+        case RandGamma: z[i] = gsl_ran_gamma(r, a, b); break;
+        default: z[i] = NAN;
+        }
 }

@@ -734,11 +734,6 @@ API double sym_integralEquByFredholm(void *fh, void *gh, double a, double b, dou
     return res;
 }
 /* z = f(u) for n uniform random u in [a, b], f the APIFunType one-argument function */
-API void apiFun_randFun(double a, double b, double *z, int32_t n, uint8_t tp)
-{
-    for (int i = 0; i < n; i++) z[i] = f2_fun1(a + (b - a) * ((double)rand() / RAND_MAX), tp);
-}
-
 /* ---- quadratic programming over symbolic constraints (ClassOptTool): maximise the expression
    h (or find a feasible point) subject to linear constraints e_i (<=, >=, =, <, >) 0; the
    symbols receive the solution. GLPK solves the linear programs; a concave quadratic objective
