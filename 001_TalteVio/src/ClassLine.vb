@@ -25,9 +25,9 @@ Public Class ClassLine
     Public DataPoint_FillColor As SolidBrush = New SolidBrush(Color.Blue)
     Public X_Is_Incremental As Boolean = True
     Public X_IsMonotone As Boolean = False
-    Public y() As Double
+    Public y() As Double = {}
 
-    Private x_() As Double
+    Private x_() As Double = {}
     Public Property x As Double()
         Get
             Return x_

@@ -660,9 +660,9 @@ Partial Public Class FormNumber
                     For i As Integer = 0 To Math.Min(f.Length, isClass.Length) - 1 : isClass(i) = f(i) <> 0 : Next
                 End If
                 If arry.Length > 4 Then Dim d As Double : If G2Dbl(arry(4), 5, d) = False Then Exit Sub Else outClass = d <> 0
-                ' ClassData2d keeps one sample per column (Height = variable count).
-                Dim dx As New ClassData2d, dy As New ClassData2d
-                dx.SetData(ClassMatrix.TransM(x)) : dy.SetData(ClassMatrix.TransM(y))
+                ' ClassData2d keeps one sample per row (Height = variable count).
+                Dim dx As New ClassData2d(x.GetLength(0), x.GetLength(1)), dy As New ClassData2d(y.GetLength(0), y.GetLength(1))
+                dx.SetData(x) : dy.SetData(y)
                 t.SetData(dx, dy, isClass, outClass)
         End Select
     End Sub

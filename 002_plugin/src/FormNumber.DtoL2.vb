@@ -11,7 +11,7 @@ Partial Public Class FormNumber
     Private Function G2bEval(ByVal f As String, ByVal var As String, ByVal xs() As Double, ByRef y() As Double) As Boolean
         Dim p As Integer = GetSymIndex(f)
         If p <> -1 Then f = SymValue_(p).ArryValue.Item(0)
-        var = getSymMatrix(var).Trim
+        var = If(GetSymIndex(var) <> -1, getSymMatrix(var), var).Trim ' a matrix of the same name is no variable name
         If var = "" Then var = "x"
         Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
         Dim sb As New System.Text.StringBuilder

@@ -143,14 +143,15 @@ Partial Public Class FormNumber
             DispContant("文件不存在:" & f, False)
             Exit Sub
         End If
-        Try
-            Dim player As New System.Media.SoundPlayer(f)
-            player.Load()
-            player.Play()
+        ' played through the program's MCI player (winmm), as the other music commands are
+        Dim ret As New System.Text.StringBuilder(256)
+        Dim err As Integer = mciSendStringA("open """ & f & """ alias musicwav", ret, 256, 0)
+        If err = 0 Then err = mciSendStringA("play musicwav", ret, 256, 0)
+        If err = 0 Then
             ShowMatrix(1, 0)
-        Catch ex As Exception
-            DispContant("WAV文件播放失败:" & ex.Message, False)
-        End Try
+        Else
+            DispContant("WAV文件播放失败:" & err.ToString, False)
+        End If
     End Sub
 
     ''' <summary>

@@ -403,13 +403,15 @@ Partial Public Class FormNumber
                 If bps = 1 Then w.Write(CByte(Math.Round((s + 1) * 127.5))) Else w.Write(CShort(Math.Round(s * 32767)))
             Next
         End Using
-        Try
-            Dim sp As New System.Media.SoundPlayer(f)
-            sp.Play()
+        ' played through the program's MCI player (winmm), as the music commands are
+        Dim ret As New System.Text.StringBuilder(256)
+        Dim err As Integer = mciSendStringA("open """ & f & """ alias playvolice", ret, 256, 0)
+        If err = 0 Then err = mciSendStringA("play playvolice", ret, 256, 0)
+        If err = 0 Then
             DispContant("正在播放:" & f, False)
-        Catch ex As Exception
-            DispContant("声音文件已生成:" & f & ",播放失败:" & ex.Message, False)
-        End Try
+        Else
+            DispContant("声音文件已生成:" & f & ",播放失败:" & err.ToString, False)
+        End If
     End Sub
 
     ''' <summary>python(file or code[,args...]): runs the script with the machine's Python and shows what it prints.</summary>

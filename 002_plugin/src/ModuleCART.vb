@@ -213,6 +213,7 @@ Module ModuleCART
         Public Function Train() As Boolean
             If isTrain_ Or Not setData_ Then Return False
             Dim t As New System.Threading.Thread(AddressOf RunTree)
+            isTrain_ = True
             t.Start()
             Return True
         End Function

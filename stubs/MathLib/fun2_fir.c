@@ -8,13 +8,13 @@
 #include <gsl/gsl_sf_bessel.h>
 
 typedef struct {
-    double fs, f, flo, fhi, wp[8]; int nwp, type, win, order, fir, nh, na, nb;
+    double fs, f, flo, fhi, wp[8], norm; int nwp, type, win, order, fir, nh, na, nb;
     double *h, *a, *b;                       /* FIR taps h; IIR b (numerator), a (denominator) */
     double *S, *D; int ns, ncs;               /* line-solver samples (rows of src/dst) */
     double *sw, *sh; int nsamp, up, down; double imw;
 } f2_fir;
 
-API void *fir_Create(void) { f2_fir *p = calloc(1, sizeof(f2_fir)); p->fs = 1; p->f = 0.25; p->flo = 0.1; p->fhi = 0.3; p->win = 10; p->fir = 1; p->order = 31; p->wp[0] = 0.5; return p; }
+API void *fir_Create(void) { f2_fir *p = calloc(1, sizeof(f2_fir)); p->fs = 1; p->f = 0.25; p->flo = 0.1; p->fhi = 0.3; p->win = 10; p->fir = 1; p->order = 31; p->wp[0] = 0.5; p->norm = 1; return p; }
 API void *filter_Create(void) { return fir_Create(); }
 API void fir_setSamplingFrequency(void *p, double f) { ((f2_fir *)p)->fs = f; }
 API void fir_setLimitFrequency(void *p, double f) { ((f2_fir *)p)->f = f; }
@@ -52,13 +52,19 @@ API uint8_t fir_judgeCoefficient(void *p)
     gsl_poly_complex_workspace_free(w); free(z); free(c);
     return ok;
 }
-API void fir_norm(void *p, double norm)
+/* the gain of the taps in the middle of the pass band (low-pass and band-stop: 0 Hz, high-pass:
+   half the sampling frequency, band-pass: the centre of the band) is scaled to norm; 1e300 and
+   above: not scaled. The norm stays set for the next design. */
+static void f2_norm(f2_fir *q)
 {
-    f2_fir *q = p;
-    double s = 0;
-    for (int i = 0; i < q->nh; i++) s += q->h[i];
-    if (s != 0) for (int i = 0; i < q->nh; i++) q->h[i] *= norm / s;
+    if (q->norm >= 1e300 || !q->nh) return;
+    double fs = q->fs > 0 ? q->fs : 1, w = q->type == 1 ? M_PI : q->type == 2 ? M_PI * (q->flo + q->fhi) / fs : 0;
+    double complex g = 0;
+    for (int i = 0; i < q->nh; i++) g += q->h[i] * cexp(-I * w * i);
+    double s = cabs(g);
+    if (s != 0) for (int i = 0; i < q->nh; i++) q->h[i] *= q->norm / s;
 }
+API void fir_norm(void *p, double norm) { f2_fir *q = p; q->norm = norm; f2_norm(q); }
 
 static double f2_win(f2_fir *q, int i, int N)
 {
@@ -84,6 +90,7 @@ static double f2_win(f2_fir *q, int i, int N)
     case 21: return 1 - fabs(2 * c) * (N - 1.0) / N;
     case 22: { double al = a > 0 ? a : 0.5; if (x < al / 2) return 0.5 * (1 - cos(2 * M_PI * x / al)); if (x > 1 - al / 2) return 0.5 * (1 - cos(2 * M_PI * (1 - x) / al)); return 1; }
     case 24: return 1 - 4 * c * c;
+    case 255: return 1;                                   /* no window */
     }
     return 0.54 - 0.46 * cos(t);
 }
@@ -106,6 +113,7 @@ API void fir_solveByWindow(void *p)
         }
         q->h[i] = v * f2_win(q, i, N);
     }
+    f2_norm(q);
 #undef SINC
 }
 API uint8_t fir_filter(void *p, double *x, double *y, int32_t n)

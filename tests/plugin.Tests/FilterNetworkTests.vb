@@ -1,0 +1,234 @@
+''' <summary>
+''' The filter window (滤波器设计), the network, SVM and CART commands and the 2D mesh window (网格调试),
+''' driven as a user does from the main window.
+''' </summary>
+Public Class FilterNetworkTests
+
+    ''' <summary>Waits (at most 10 s) until the filter window's drawing thread has finished.</summary>
+    Private Shared Sub WaitDrawn(f As Global.plugin.FormFIR)
+        Dim busy = GetType(Global.plugin.FormFIR).GetField("vIsDraw_", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Dim sw = Diagnostics.Stopwatch.StartNew
+        Do
+            Application.DoEvents()
+            If Not CBool(busy.GetValue(f)) Then Exit Do
+            Assert.True(sw.ElapsedMilliseconds < 10000, "the filter window kept drawing")
+            Threading.Thread.Sleep(10)
+        Loop
+    End Sub
+
+    Private Shared Function Filtered(f As Global.plugin.FormFIR) As Double()
+        WaitDrawn(f)
+        Return f.DrawCurve1.Lines(1).y
+    End Function
+
+    ''' <summary>Runs a command until its answer holds the text (at most 10 s).</summary>
+    Private Shared Sub WaitFor(line As String, text As String)
+        Dim sw = Diagnostics.Stopwatch.StartNew
+        While Not Cmd.Run(line).Contains(text)
+            Assert.True(sw.ElapsedMilliseconds < 10000, line & " did not give " & text)
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+
+    <Fact>
+    Public Sub FirFiltersPassAndStopTheirBands()
+        ' 1 + cos(pi i): a constant and the highest frequency, sampled at 1000 Hz.
+        Cmd.Run("firx=ones(80,1)*[2,0]")
+        Dim f = Cmd.Open(Of Global.plugin.FormFIR)(Cmd.Main().ToolStripButton_FIR)
+        Try
+            f.ComboBox_Var.SelectedItem = "firx"
+            f.ComboBox_WindowType.SelectedIndex = 1                     ' Blackman
+            f.NumericUpDown_SampleF.Value = 1000
+            f.NumericUpDown_LimitF.Value = 250
+            f.NumericUpDown_LimitLow.Value = 200
+            f.NumericUpDown_LimitHigh.Value = 300
+            f.NumericUpDown_FilterNum.Value = 60                        ' 61 taps, delay 30
+            ' The pass band's gain is normalised to 1: the low-pass keeps the constant, the
+            ' high-pass the alternation, the band-pass (200-300 Hz) neither, the band-stop both.
+            Dim expected = {New Double() {1, 1}, New Double() {1, -1}, New Double() {0, 0}, New Double() {2, 0}}
+            For t = 0 To 3
+                f.ComboBox_FilterType.SelectedIndex = t
+                Using d As New Dialogs()
+                    f.Button_windowFun.PerformClick()
+                    Dim y = Filtered(f)
+                    Assert.Equal(160, y.Length)
+                    Assert.Equal(expected(t)(0), y(100), 2)
+                    Assert.Equal(expected(t)(1), y(101), 2)
+                    Assert.Contains("完成: 计算完成", d.Texts)
+                End Using
+            Next
+            ' A window parameter that is no number is refused when the filter is designed.
+            f.TextBox_window_a1.Text = "x"
+            Using d As New Dialogs()
+                f.Button_windowFun.PerformClick()
+                Application.DoEvents()
+                Assert.Contains("出错: 参数a1有误", d.Texts)
+            End Using
+        Finally
+            WaitDrawn(f)
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SmoothingFiltersOfATypedSignal()
+        Cmd.Run("smx=[0;0;0;6;0;0;0;3;3;3]")
+        Dim f = Cmd.Open(Of Global.plugin.FormFIR)(Cmd.Main().ToolStripButton_FIR)
+        Try
+            f.ComboBox_dispVar.SelectedItem = "smx"
+            f.NumericUpDown_meanNum.Value = 3
+            f.NumericUpDown_MedianNum.Value = 3
+            f.TextBox_SGFilter_a.Text = "1"
+            f.NumericUpDown_SGFilter_n.Value = 2
+            f.NumericUpDown_SGFilter_m.Value = 2
+            f.TextBox_Whittaker_r.Text = "10"
+            f.TextBox_EKF_a.Text = "1" : f.TextBox_EKF_b.Text = "0" : f.TextBox_EKF_h.Text = "1"
+            f.TextBox_EKF_q.Text = "0" : f.TextBox_EKF_r.Text = "1"
+            f.NumericUpDown_NLMSFilter_WSize.Value = 3
+            f.NumericUpDown_NLMSFilter_Iter.Value = 1
+            f.TextBox_NLMS_mu.Text = "1"
+
+            f.ComboBox_Method.SelectedIndex = 7                         ' 均值滤波: mean of 3
+            Assert.Equal(2.0, Filtered(f)(3), 9) : Assert.Equal(3.0, Filtered(f)(8), 9)
+            f.ComboBox_Method.SelectedIndex = 6                         ' 中值滤波: the spike goes
+            Assert.Equal(0.0, Filtered(f)(3), 9) : Assert.Equal(3.0, Filtered(f)(8), 9)
+            f.ComboBox_Method.SelectedIndex = 3                         ' SG: 5-point quadratic, 17/35 of the centre
+            Assert.Equal(6.0 * 17 / 35, Filtered(f)(3), 9)
+            f.ComboBox_Method.SelectedIndex = 15                        ' Whittaker keeps the sum, lowers the spike
+            Assert.Equal(15.0, Filtered(f).Sum(), 9) : Assert.True(Filtered(f)(3) < 3)
+            f.ComboBox_Method.SelectedIndex = 12                        ' Kalman, q = 0: running mean with the prior x0
+            Assert.Equal(6.0 / 5, Filtered(f)(3), 9) : Assert.Equal(15.0 / 11, Filtered(f)(9), 9)
+            f.ComboBox_Method.SelectedIndex = 2                         ' NLMS one-step predictor, one weight
+            Assert.Equal(New Double() {0, 0, 0, 0, 0, 0, 0, 0, 0, 3}, Filtered(f).Select(Function(v) Math.Round(v, 9)))
+
+            ' A convolution kernel that is no number is refused.
+            Using d As New Dialogs()
+                f.ComboBox_Method.SelectedIndex = 8
+                f.RichTextBox_Conv.Text = "1,x"
+                Application.DoEvents()
+                Assert.Contains(": 卷积系数有误", d.Texts)
+            End Using
+        Finally
+            WaitDrawn(f)
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NetworkTrainsOnTypedDataAndPredicts()
+        Cmd.Run("nin=netcreatelayer("""",1)")
+        Cmd.Run("nout=netcreateconnectlayer(nin,""copy"",1)")
+        Cmd.Run("nw=netcreatework()")
+        Assert.Contains("1.0000", Cmd.Run("networkinit(nw,nin,nout)"))
+        Cmd.Run("nso=netcreatesolver(""adam"",0.2)")
+        Cmd.Run("nop=netcreateoptimier()")
+        Cmd.Run("netoptsetwork(nop,nw)")
+        Cmd.Run("netoptsetsolver(nop,nso)")
+        ' y = 2x + 1 learnt by one weight and one bias.
+        Cmd.Run("nx=[0;1;2;3]")
+        Cmd.Run("ny=[1;3;5;7]")
+        Cmd.Run("netoptsettraindata(nop,nx,ny)")
+        Cmd.Run("netoptsetitercount(nop,300)")
+        Assert.Contains("1.0000", Cmd.Run("netoptsolve(nop)"))
+        WaitFor("netoptisrun(nop)", "0.0000")
+        Dim r = Cmd.Run("networkpredict(nw,[4;5])")
+        Assert.Contains("8.99", r) : Assert.Contains("10.99", r)
+        Assert.Contains("第2个参数与第1个参数维度不匹配", Cmd.Run("networkpredict(nw,[1,2])"))
+    End Sub
+
+    <Fact>
+    Public Sub SvmSeparatesTwoClasses()
+        Cmd.Run("svx=[0,0;1,0;0,1;3,3;4,3;3,4]")
+        Cmd.Run("svy=[-1;-1;-1;1;1;1]")
+        Cmd.Run("svo=svmcreate(""line"")")
+        Assert.Contains("SVM尚未训练", Cmd.Run("svmpredict(svo,[1,1])"))
+        Cmd.Run("svmsetdata(svo,svy,svx)")
+        Assert.Contains("1.0000", Cmd.Run("svmsolve(svo)"))
+        ' The widest margin lies on x + y = 3.5 between (1,0), (0,1) and (3,3): w = (0.4, 0.4),
+        ' b = -1.4, so f(0.5,0.5) = -1 and f(3.5,3.5) = 1.4.
+        Dim w = Cmd.Run("svmgetparam(svo)")
+        Assert.Contains("0.400", w) : Assert.Contains("0.399", w)
+        Dim f = Cmd.Run("svmpredict(svo,[0.5,0.5;3.5,3.5])")
+        Assert.Contains("-1.0000", f) : Assert.Contains("1.4000", f)
+        ' A Gaussian kernel also separates them.
+        Cmd.Run("svg=svmcreate(""gauss"")")
+        Cmd.Run("svmsetdata(svg,svy,svx)")
+        Assert.Contains("1.0000", Cmd.Run("svmsolve(svg)"))
+        Dim c = Cmd.Run("svmpredict(svg,[0.2,0.3;3.6,3.2],1)")
+        Assert.Matches("-1\.0+\s+1\.0+", c)
+    End Sub
+
+    <Fact>
+    Public Sub CartClassifiesASmallSet()
+        Cmd.Run("ctx=[0,0;1,0;0,1;3,3;4,3;3,4]")
+        Cmd.Run("cty=[0;0;0;1;1;1]")
+        Cmd.Run("ctt=cartcreate()")
+        Cmd.Run("cartsetdata(ctt,ctx,cty,[0,0],1)")
+        Assert.Contains("2.0000", Cmd.Run("cartgetinputsize(ctt)"))
+        Assert.Contains("1.0000", Cmd.Run("carttrain(ctt)"))
+        WaitFor("cartistrain(ctt)", "0.0000")
+        ' The first feature splits the set at x <= 1.
+        Dim r = Cmd.Run("cartpredict(ctt,[0.5,0.5;3.5,3.5;4,0])")
+        Assert.Matches("0\.0+\s+1\.0+\s+1\.0+", r)
+        Assert.Contains("第1个参数不是CART对象", Cmd.Run("cartpredict(ctx,[1,2])"))
+    End Sub
+
+    ''' <summary>Answers a file dialog with the path, as a user types it and presses Open.</summary>
+    Private Shared Function OpenPath(path As String) As Func(Of Form, Boolean)
+        Return Function(dlg As Form)
+                   Dim all As New List(Of Control)
+                   Dim walk As Action(Of Control) = Sub(c)
+                                                        all.Add(c)
+                                                        For Each s As Control In c.Controls : walk(s) : Next
+                                                    End Sub
+                   walk(dlg)
+                   Dim name = all.OfType(Of ComboBox).FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                   If name Is Nothing Then Return False
+                   name.Text = path
+                   all.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+                   Return True
+               End Function
+    End Function
+
+    <Fact>
+    Public Sub Mesh2DLoadsAMeshAndFindsTheNearestNode()
+        Dim nodes = IO.Path.Combine(IO.Path.GetTempPath(), "mesh2d_nodes.txt")
+        Dim elems = IO.Path.Combine(IO.Path.GetTempPath(), "mesh2d_elements.txt")
+        IO.File.WriteAllText(nodes, "node" & vbLf & "4" & vbLf & "1, 0, 0" & vbLf & "2, 10, 0" & vbLf & "3, 10, 10" & vbLf & "4, 0, 10" & vbLf)
+        IO.File.WriteAllText(elems, "element" & vbLf & "2" & vbLf & "1, 1, 2, 3" & vbLf & "2, 1, 3, 4" & vbLf)
+        Dim f = Cmd.Open(Of Global.plugin.FormMesh2D)(Cmd.Main().ToolStripMenuItem11)
+        Try
+            Using d As New Dialogs()
+                f.导入三角形单元ToolStripMenuItem.PerformClick()
+                Assert.Contains("出错: 请先导入节点", d.Texts)
+            End Using
+            Using d As New Dialogs(OpenPath(nodes))
+                f.导入节点ToolStripMenuItem1.PerformClick()
+                Assert.Contains("成功: 导入节点成功", d.Texts)
+            End Using
+            Using d As New Dialogs(OpenPath(elems))
+                f.导入三角形单元ToolStripMenuItem.PerformClick()
+                Assert.Contains("成功: 导入单元成功", d.Texts)
+            End Using
+            Assert.NotNull(f.PictureBox_image.Image)
+            ' The title shows the mesh point under the cursor; two points give the picture's scale.
+            Dim move = GetType(Control).GetMethod("OnMouseMove", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            Dim at = Function(x As Integer, y As Integer) As Double()
+                         move.Invoke(f.PictureBox_image, {New MouseEventArgs(MouseButtons.None, 0, x, y, 0)})
+                         Return f.Text.Split(","c).Select(Function(s) Double.Parse(s)).ToArray()
+                     End Function
+            Dim p0 = at(0, 0), p1 = at(100, 100)
+            Dim kx = (p1(0) - p0(0)) / 100, ky = (p1(1) - p0(1)) / 100
+            ' A point a tenth of a unit from node 3 (10, 10).
+            at(CInt((9.9 - p0(0)) / kx), CInt((10 - p0(1)) / ky))
+            Using d As New Dialogs()
+                f.获取当前节点IDToolStripMenuItem.PerformClick()
+                Assert.Single(d.Texts)
+                Assert.StartsWith(": 最近ID为3, 距离:", d.Texts(0))
+                Assert.Equal(0.1, Double.Parse(d.Texts(0).Split(":"c).Last()), 1)
+            End Using
+        Finally
+            f.Close()
+        End Try
+    End Sub
+End Class
