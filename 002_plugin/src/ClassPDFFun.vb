@@ -219,7 +219,7 @@ Public Class ClassPDFFun
     ''' <param name="h">指针地址</param>
     ''' <remarks></remarks>
     Public Sub SetPtr(ByVal h As ULong)
-        vPtr_ = CType(h, IntPtr)
+        vPtr_ = New IntPtr(CLng(h))
     End Sub
 
     ''' <summary>

@@ -135,7 +135,7 @@ Public Class ClassPDFManger
         Dim n As Integer = vecPDF_.Length - 1
         Dim pdfPtrArr(n) As ULong
 
-        For k = 0 To n : pdfPtrArr(k) = CType(vecPDF_(k).GetPtr, ULong) : Next
+        For k = 0 To n : pdfPtrArr(k) = CType(vecPDF_(k).GetPtr.ToInt64, ULong) : Next
         pdfManger_optimizer(handle_, pdfPtrArr(0), pdfPtrArr.Length, solveType(0), solveType.Length, nBirdNum, iterNum, threadNum, stopError)
 
     End Sub

@@ -229,14 +229,24 @@ Public Class ClassStock
             Case GetStockDataType_E.XinLang1_E
                 ' With div 1 the values are stored as received. With div 100 the divided fields
                 ' shrink, so 1234 becomes 12.34.
-                GetAllStockRealTimeDataByXinLang(m_link_86, 1)
+                Return GetAllStockRealTimeDataByXinLang(m_link_86, 1)
             Case GetStockDataType_E.XinLang2_E
-                GetAllStockRealTimeDataByXinLang(m_link_221, 100)
+                Return GetAllStockRealTimeDataByXinLang(m_link_221, 100)
         End Select
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' The link with its scheme and host replaced by My.Settings.StockServer when that is set.
+    ''' </summary>
+    Private Function StockLink(ByVal link As String) As String
+        Dim server As String = My.Settings.StockServer
+        If server = "" Then Return link
+        Return server.TrimEnd("/"c) & New Uri(link).PathAndQuery
     End Function
 
     Private Function GetAllStockRealTimeDataByXinLang(ByVal link As String, ByVal div As Double) As Boolean
-        Dim s As String = GetDataFromWeb(link)
+        Dim s As String = GetDataFromWeb(StockLink(link))
         If s = "" Then
             Return False
         End If
@@ -266,7 +276,7 @@ Public Class ClassStock
         url = url.Replace("@2", DateToString(startTime))
         url = url.Replace("@3", DateToString(endTime))
         url = url.Replace("@1", StockCodeToString())
-        Dim s As String = GetDataFromWeb(url)
+        Dim s As String = GetDataFromWeb(StockLink(url))
         If s = "" Then
             Return False
         End If

@@ -378,7 +378,7 @@ nn0:
             Exit Sub
         End If
 
-        x = getSymMatrix(x)
+        x = String.Join(",", NLinNames(x))
         x0 = GetSymMatrix2(x0)
         w_Max = getSymMatrix(w_Max)
         w_Min = getSymMatrix(w_Min)
@@ -543,7 +543,7 @@ nn0:
             Exit Sub
         End If
 
-        x = getSymMatrix(x)
+        x = String.Join(",", NLinNames(x))
         a0 = GetSymMatrix2(a0)
         w_Max = getSymMatrix(w_Max)
         w_Min = getSymMatrix(w_Min)
@@ -557,7 +557,7 @@ nn0:
         v_min = getSymMatrix(v_min)
         Randn = getSymMatrix(Randn)
         X2 = getSymMatrix(X2)
-        a = getSymMatrix(a)
+        a = String.Join(",", NLinNames(a))
         If Randn = "" Then
             Randn = System.Environment.TickCount.ToString
         End If

@@ -384,7 +384,7 @@ Partial Public Class FormNumber
         NB = rx.Length
         ShowMatrix(CDbl(temp1(NB)), 0)
         If Names.Length > 1 Then
-            L_ = Mat_Func.K1(0, 0)
+            L_ = CDbl(temp1(NB))
             k = MathIndex(Names(1))
             Mat_Func = Math1(k)
             Mat_Func.m = 1

@@ -58,7 +58,7 @@ Partial Public Class FormNumber
         m = GetMathIndex(ModeLVar)
         If m <> -1 Then
             tempMath = Me.Math1(m)
-            If tempMath.K1.Length = 5 Or tempMath.m = 1 Then
+            If tempMath.K1.Length = 5 And tempMath.m = 1 Then
                 GoTo l1
             End If
         End If

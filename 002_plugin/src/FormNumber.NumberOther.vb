@@ -40,7 +40,7 @@ Partial Public Class FormNumber
             DispContant("文件丢失:" & nlinSolveGAPath, False)
             Return
         End If
-        x = getSymMatrix(x)
+        x = String.Join(",", NLinNames(x))
         N_DNA = getSymMatrix(N_DNA)
         LoopN = getSymMatrix(LoopN)
 
@@ -266,7 +266,7 @@ Partial Public Class FormNumber
         End If
 
 
-        x = getSymMatrix(x)
+        x = String.Join(",", NLinNames(x))
         N_DNA = getSymMatrix(N_DNA)
         LoopN = getSymMatrix(LoopN)
 
@@ -280,7 +280,7 @@ Partial Public Class FormNumber
         pc = getSymMatrix(pc)
         d = GetSymMatrix2(d)
         dw = getSymMatrix(dw)
-        a = getSymMatrix(a)
+        a = String.Join(",", NLinNames(a))
 
         Arrya = a.Split(","c)
 

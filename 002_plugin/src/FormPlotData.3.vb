@@ -846,7 +846,7 @@ label_fail:
 
     Private Sub FormPlotData_DragEnter(sender As Object, e As DragEventArgs) Handles Me.DragEnter
         ' Only the first dropped path is opened, and it happens at DragEnter.
-        OpenFile(e.Data.GetData(DataFormats.FileDrop)(0))
+        OpenFile(CStr(e.Data.GetData(DataFormats.FileDrop)(0)))
     End Sub
 
     Private Sub 颜色ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 颜色ToolStripMenuItem.Click

@@ -322,6 +322,9 @@ Public Class ClassKDE
         vHande_ = pdfManger_createKDEFun(tp)
     End Sub
     Public Sub Init(ByRef x As Matrix, ByRef cdf As Matrix)
+        ' The automatic kernel on the points x; the error call against their CDF values sets them.
+        Init(KDEType_E.Auto_E)
+        CalcCDFSumError(x.K1, cdf.K1)
     End Sub
 
     Public Sub Dispose()

@@ -1,7 +1,7 @@
 /* Stand-in for the maker's native MathLib.dll: element-wise functions of ModuleFun2.vb
    (apiFun_*: sort, copy, one- and two-argument real functions, complex functions), handed on
    to libm and GSL's special functions. Functions no served package offers and that are not
-   written here (DHT, Airy Gi/Hi and their derivatives, Dirichlet beta, parabolic cylinder V)
+   written here (DHT, Airy Gi/Hi and their derivatives, parabolic cylinder V)
    give NaN. */
 #include "fun2.h"
 #include <gsl/gsl_sf.h>
@@ -24,7 +24,7 @@ enum { Abs = 0, ACos = 1, ACosh = 2, ACot = 3, ACoth = 4, ACsc = 5, ACsch = 6, A
     ATanh = 23, BernoulliNumber = 24, BesselI = 26, BesselJ = 27, BesselY = 28, Beta = 30, Ceiling = 33, Clausen = 34,
     ClausenC = 35, Atan2 = 36, ClausenS = 37, Cos = 38, Cosh = 39, CoshIntegral = 40, CosineIntegral = 41, Cot = 42,
     Coth = 43, Csc = 44, Csch = 45, BarnesG = 46, Dawson = 47, BesselK = 48, DegreeToRadian = 49, DiffAiryAi = 51,
-    DiffAiryAiZero = 52, DiffAiryBi = 53, DiffAiryBiZero = 54, Digamma = 57, DirichletEta = 59, EllipticE = 60,
+    DiffAiryAiZero = 52, DiffAiryBi = 53, DiffAiryBiZero = 54, Digamma = 57, DirichletBeta = 58, DirichletEta = 59, EllipticE = 60,
     EllipticF = 61, EllipticK = 62, EllipticPI = 63,
     Erf = 72, Erfc = 73, Erfi = 74, ExpIntegral = 75, ExpIntegralP = 76, ExpSign = 77, Floor = 78, FresnelC = 79, FresnelS = 80, Gamma = 81,
     GoodwinStaton = 83, HurwitzZeta = 85, Hyperfactorial = 86, Exp = 103, JacobiTheta1 = 108, JacobiTheta4 = 111,
@@ -149,6 +149,7 @@ static double f2_pcD(double nu, double z)  /* D_nu(z) = 2^(nu/2) e^(-z^2/4) U(-n
     return pow(2, nu / 2) * exp(-z * z / 4) * gsl_sf_hyperg_U(-nu / 2, 0.5, z * z / 2);
 }
 
+double math_dirichletBeta(double s);      /* fun_special.c */
 double f2_fun1(double x, int tp)
 {
     static int once;
@@ -184,6 +185,7 @@ double f2_fun1(double x, int tp)
     case SinhIntegral: return gsl_sf_Shi(x);
     case Dawson: return gsl_sf_dawson(x);
     case Digamma: return gsl_sf_psi(x);
+    case DirichletBeta: return math_dirichletBeta(x);
     case DirichletEta: return gsl_sf_eta(x);
     case Zeta: return gsl_sf_zeta(x);
     case EllipticK: return gsl_sf_ellint_Kcomp(sqrt(x), GSL_PREC_DOUBLE);   /* parameter m = k^2 */

@@ -220,14 +220,16 @@ static void kde_fin(kde_t *k) { free(k->c); free(k->expr); }
 API void *pdfManger_createKDEFun(uint8_t tp)
 {
   if (tp > 7 && tp != 100) return NULL;
-  kde_t *k = NEW3(kde_t, kde_fin); k->type = tp ? tp : 1; k->r = 1; return k;
+  kde_t *k = NEW3(kde_t, kde_fin); k->type = tp ? tp : 1; return k;
 }
-static double kde_h(const kde_t *k)
+static double kde_h(const kde_t *k)   /* the width set, the data range over the ratio set, else Silverman's rule */
 {
   if (k->byW) return k->w;
-  double mu = 0, v = 0; for (int i = 0; i < k->n; i++) mu += k->c[i] / k->n;
+  double mu = 0, v = 0, lo = INFINITY, hi = -INFINITY;
+  for (int i = 0; i < k->n; i++) { mu += k->c[i] / k->n; if (k->c[i] < lo) lo = k->c[i]; if (k->c[i] > hi) hi = k->c[i]; }
+  if (k->r > 0 && hi > lo) return (hi - lo) / k->r;
   for (int i = 0; i < k->n; i++) v += (k->c[i] - mu) * (k->c[i] - mu) / (k->n > 1 ? k->n - 1 : 1);
-  double h = 1.06 * sqrt(v) * pow(k->n, -0.2); return (h > 0 ? h : 1) * k->r;   /* Silverman's rule */
+  double h = 1.06 * sqrt(v) * pow(k->n, -0.2); return h > 0 ? h : 1;
 }
 static double kern(int t, double u, int cdf)   /* kernel K(u) and its integral */
 {

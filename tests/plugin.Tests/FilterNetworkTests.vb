@@ -48,6 +48,8 @@ Public Class FilterNetworkTests
             Dim expected = {New Double() {1, 1}, New Double() {1, -1}, New Double() {0, 0}, New Double() {2, 0}}
             For t = 0 To 3
                 f.ComboBox_FilterType.SelectedIndex = t
+                ' a drawing still running from the changes above would drop the click's own one
+                WaitDrawn(f)
                 Using d As New Dialogs()
                     f.Button_windowFun.PerformClick()
                     Dim y = Filtered(f)

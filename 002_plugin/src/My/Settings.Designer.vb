@@ -43,6 +43,22 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        ''' <summary>
+        ''' Origin (scheme://host:port) that the stock window (ClassStock) fetches from in place of
+        ''' the addresses written in its code; empty keeps the code's own addresses.
+        ''' </summary>
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public Property StockServer() As String
+            Get
+                Return CType(Me("StockServer"),String)
+            End Get
+            Set
+                Me("StockServer") = value
+            End Set
+        End Property
     End Class
 End Namespace
 
