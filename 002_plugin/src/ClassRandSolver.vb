@@ -306,6 +306,8 @@ Public Class ClassRandSolver
                 Threading.Thread.Sleep(16)
             Loop
             Do While vRun_ = True
+                ' The progress thread may be showing a line through this (the window's) thread.
+                Application.DoEvents()
                 Threading.Thread.Sleep(16)
             Loop
             vStop_ = tm
@@ -585,7 +587,11 @@ Public Class ClassRandSolver
 
         GC.Collect()
         '--------------------------------------
-        If vDoneFunPtr IsNot Nothing Then vDoneFunPtr.Invoke()
+        ' This runs on the solver's thread; the done function works on windows, so it runs on the
+        ' result window's thread.
+        If vDoneFunPtr IsNot Nothing Then
+            If vResultBox IsNot Nothing Then vResultBox.Invoke(vDoneFunPtr) Else vDoneFunPtr.Invoke()
+        End If
 
         vFunDoneNum_ = 0
 

@@ -110,7 +110,7 @@ Public Class FormSpecialFit
         ' events raised while filling the editor return early. ColorFun must not run before LoadVB
         ' has set reg_All.
         IsColor = True
-        Dim sFile As String = My.Computer.FileSystem.GetFileInfo(Application.ExecutablePath).DirectoryName
+        Dim sFile As String = My.Computer.FileSystem.GetFileInfo(GetType(FormNumber).Assembly.Location).DirectoryName
         sFile += "\Calculator\OptFun"
         For Each s As String In My.Computer.FileSystem.GetFiles(sFile)
             If s.ToLower.EndsWith(".vb") = True Then
@@ -144,7 +144,7 @@ Public Class FormSpecialFit
         keyWord = FormNumber.keyTipVB_
     End Sub
     Private Sub ComboBox_Fun_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox_Fun.SelectedIndexChanged
-        Dim s As String = My.Computer.FileSystem.GetFileInfo(Application.ExecutablePath).DirectoryName
+        Dim s As String = My.Computer.FileSystem.GetFileInfo(GetType(FormNumber).Assembly.Location).DirectoryName
         ' Rebuilds the path from the listed name: the OptFun folder, the item, and ".vb".
         s += "\Calculator\OptFun\" + ComboBox_Fun.SelectedItem + ".vb"
         If My.Computer.FileSystem.FileExists(s) = False Then
@@ -202,7 +202,7 @@ Public Class FormSpecialFit
     End Sub
 
     Private Sub 打开ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 打开ToolStripMenuItem.Click
-        Dim sFile As String = My.Computer.FileSystem.GetFileInfo(Application.ExecutablePath).DirectoryName
+        Dim sFile As String = My.Computer.FileSystem.GetFileInfo(GetType(FormNumber).Assembly.Location).DirectoryName
         sFile += "\Calculator\OptFun"
 
         Dim O As New OpenFileDialog
@@ -221,7 +221,7 @@ Public Class FormSpecialFit
     End Sub
 
     Private Sub 另存ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 另存ToolStripMenuItem.Click
-        Dim sFile As String = My.Computer.FileSystem.GetFileInfo(Application.ExecutablePath).DirectoryName
+        Dim sFile As String = My.Computer.FileSystem.GetFileInfo(GetType(FormNumber).Assembly.Location).DirectoryName
         sFile += "\Calculator\OptFun"
 
         Dim O As New SaveFileDialog

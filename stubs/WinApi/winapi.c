@@ -6,13 +6,20 @@
  *    It keeps the devices the commands open (alias, file, mode, position by the clock, volume)
  *    and reads a WAV file's length from its header, but sends no sound to a speaker.
  *  - user32 WindowFromPoint, EnumChildWindows, GetWindowTextA, GetClassNameA, IsWindowVisible:
- *    real window finding over the X server (libX11 loaded with dlopen). */
+ *    real window finding over the X server (libX11 loaded with dlopen).
+ *  - user32 LockWindowUpdate: a plain stand-in; X11 has no such lock, the window keeps redrawing.
+ *  - kernel32 LoadLibraryA, GetProcAddress, FreeLibrary: a user's own library loaded with dlopen. */
 #include <dlfcn.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
 #include <strings.h>
 #include <time.h>
+
+int LockWindowUpdate(int hwnd) { return 1; }
+void *LoadLibraryA(const char *path) { return dlopen(path, RTLD_NOW); }
+void *GetProcAddress(void *h, const char *name) { return h ? dlsym(h, name) : NULL; }
+int FreeLibrary(void *h) { return h && dlclose(h) == 0; }
 
 /* ---------- mouse_event over XTest ---------- */
 typedef void *(*XOpenDisplay_t)(const char *);
