@@ -90,6 +90,8 @@ Public Class FilterNetworkTests
             f.NumericUpDown_NLMSFilter_Iter.Value = 1
             f.TextBox_NLMS_mu.Text = "1"
 
+            ' a drawing still running from the settings above would drop the next change's own one
+            WaitDrawn(f)
             f.ComboBox_Method.SelectedIndex = 7                         ' 均值滤波: mean of 3
             Assert.Equal(2.0, Filtered(f)(3), 9) : Assert.Equal(3.0, Filtered(f)(8), 9)
             f.ComboBox_Method.SelectedIndex = 6                         ' 中值滤波: the spike goes
@@ -106,8 +108,9 @@ Public Class FilterNetworkTests
             ' A convolution kernel that is no number is refused.
             Using d As New Dialogs()
                 f.ComboBox_Method.SelectedIndex = 8
+                WaitDrawn(f)
                 f.RichTextBox_Conv.Text = "1,x"
-                Application.DoEvents()
+                WaitDrawn(f)
                 Assert.Contains(": 卷积系数有误", d.Texts)
             End Using
         Finally
