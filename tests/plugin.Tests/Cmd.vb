@@ -56,12 +56,17 @@ Friend Class Dialogs
         timer_.Start()
     End Sub
 
+    Private ReadOnly seen_ As New HashSet(Of Form)
+
     Private Sub Tick(sender As Object, e As EventArgs)
         For Each f In Application.OpenForms.Cast(Of Form).ToList
-            If Not f.Modal OrElse Not f.Visible Then Continue For
+            If Not f.Modal OrElse Not f.Visible OrElse Not seen_.Add(f) Then Continue For
             Dim message = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
             Texts.Add(f.Text & ": " & If(message Is Nothing, "", CStr(message.GetValue(f))))
-            If answer_ Is Nothing OrElse Not answer_(f) Then f.Close()
+            ' Answered from the window's own message loop, not inside this tick: a window that the
+            ' answer opens in turn is then seen by the next tick (a timer does not tick inside its
+            ' own handler).
+            f.BeginInvoke(New Action(Sub() If answer_ Is Nothing OrElse Not answer_(f) Then f.Close()))
         Next
     End Sub
 

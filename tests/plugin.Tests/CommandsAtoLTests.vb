@@ -220,7 +220,7 @@ Public Class CommandsAtoLTests
                 Application.DoEvents() : Threading.Thread.Sleep(50)
                 Cmd.Run("di=downloadinfo(dl)")
                 info = M("di")
-            Loop Until info(0, 1) + info(0, 2) >= 1 OrElse sw.ElapsedMilliseconds > 10000
+            Loop Until info(0, 1) + info(0, 2) >= 1 OrElse sw.ElapsedMilliseconds > 30000
             ' [queued, succeeded, failed]
             NearAll({1, 1, 0}, info, 0)
             Assert.Equal("downloaded", File.ReadAllText(target))

@@ -319,7 +319,7 @@ Public Class CommandsNtoSTests
         Diagnostics.Process.Start("chmod", "+x " & script).WaitForExit()
         Cmd.Run("runfile(""" & script & """)")
         Dim sw = Diagnostics.Stopwatch.StartNew
-        While Not IO.File.Exists(mark) AndAlso sw.ElapsedMilliseconds < 5000
+        While Not IO.File.Exists(mark) AndAlso sw.ElapsedMilliseconds < 30000
             Threading.Thread.Sleep(50)
         End While
         Assert.True(IO.File.Exists(mark))

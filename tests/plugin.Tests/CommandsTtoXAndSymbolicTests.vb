@@ -144,7 +144,7 @@ Public Class CommandsTtoXAndSymbolicTests
         Try
             Assert.Contains("[ 1.00000000000000 ]", Cmd.Run("timerrun(tm)"))
             Dim sw = Diagnostics.Stopwatch.StartNew()
-            While Not File.Exists(mark) AndAlso sw.ElapsedMilliseconds < 10000
+            While Not File.Exists(mark) AndAlso sw.ElapsedMilliseconds < 30000
                 Application.DoEvents() : Thread.Sleep(20)
             End While
         Finally

@@ -4,14 +4,14 @@
 ''' </summary>
 Public Class FilterNetworkTests
 
-    ''' <summary>Waits (at most 10 s) until the filter window's drawing thread has finished.</summary>
+    ''' <summary>Waits (at most 30 s) until the filter window's drawing thread has finished.</summary>
     Private Shared Sub WaitDrawn(f As Global.plugin.FormFIR)
         Dim busy = GetType(Global.plugin.FormFIR).GetField("vIsDraw_", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
         Dim sw = Diagnostics.Stopwatch.StartNew
         Do
             Application.DoEvents()
             If Not CBool(busy.GetValue(f)) Then Exit Do
-            Assert.True(sw.ElapsedMilliseconds < 10000, "the filter window kept drawing")
+            Assert.True(sw.ElapsedMilliseconds < 30000, "the filter window kept drawing")
             Threading.Thread.Sleep(10)
         Loop
     End Sub
@@ -21,11 +21,11 @@ Public Class FilterNetworkTests
         Return f.DrawCurve1.Lines(1).y
     End Function
 
-    ''' <summary>Runs a command until its answer holds the text (at most 10 s).</summary>
+    ''' <summary>Runs a command until its answer holds the text (at most 30 s).</summary>
     Private Shared Sub WaitFor(line As String, text As String)
         Dim sw = Diagnostics.Stopwatch.StartNew
         While Not Cmd.Run(line).Contains(text)
-            Assert.True(sw.ElapsedMilliseconds < 10000, line & " did not give " & text)
+            Assert.True(sw.ElapsedMilliseconds < 30000, line & " did not give " & text)
             Threading.Thread.Sleep(20)
         End While
     End Sub

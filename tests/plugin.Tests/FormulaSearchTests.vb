@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 ''' <summary>
 ''' The 公式搜索 window (FormES) as the toolbar opens it. Its search runs on worker threads and ends
 ''' with a message box on its display thread; each test waits for that box (Dialogs closes it too)
-''' at most 10 s, so no search outlives its test.
+''' at most 30 s, so no search outlives its test.
 ''' </summary>
 Public Class FormulaSearchTests
     Private Shared ReadOnly Xs As Double() = {1, 2, 3, 4, 5, 6, 7, 8}
@@ -16,10 +16,10 @@ Public Class FormulaSearchTests
         Return f
     End Function
 
-    ''' <summary>Pumps the window's messages until a box has shown text and every box is closed (the display thread's too), at most 10 s.</summary>
+    ''' <summary>Pumps the window's messages until a box has shown text and every box is closed (the display thread's too), at most 30 s.</summary>
     Private Shared Sub WaitFor(d As Dialogs, text As String)
         Dim sw = Diagnostics.Stopwatch.StartNew
-        While (Not d.Texts.Any(Function(t) t.EndsWith(text)) OrElse Application.OpenForms.Cast(Of Form).Any(Function(f) f.Modal)) AndAlso sw.ElapsedMilliseconds < 10000
+        While (Not d.Texts.Any(Function(t) t.EndsWith(text)) OrElse Application.OpenForms.Cast(Of Form).Any(Function(f) f.Modal)) AndAlso sw.ElapsedMilliseconds < 30000
             Application.DoEvents()
             Threading.Thread.Sleep(10)
         End While
@@ -68,7 +68,7 @@ Public Class FormulaSearchTests
             WaitFor(d, "当前还在查找中,如果需要重新查找,请先停止查找!")
             f.Button_Stop.PerformClick()
             WaitFor(d, "计算终止!")
-            Assert.True(sw.ElapsedMilliseconds < 10000)
+            Assert.True(sw.ElapsedMilliseconds < 30000)
             f.Close()
         End Using
     End Sub

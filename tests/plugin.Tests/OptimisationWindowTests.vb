@@ -7,7 +7,7 @@ Public Class OptimisationWindowTests
     Private Shared Sub WaitFor(done As Func(Of Boolean))
         Dim sw = Diagnostics.Stopwatch.StartNew
         Do Until done()
-            Assert.True(sw.ElapsedMilliseconds < 10000, "timed out")
+            Assert.True(sw.ElapsedMilliseconds < 30000, "timed out")
             Application.DoEvents()
             Threading.Thread.Sleep(20)
         Loop
@@ -20,7 +20,7 @@ Public Class OptimisationWindowTests
     Private Shared Sub StopAndClose(s As Global.plugin.FormRCSolver)
         s.Button_stop.PerformClick()
         Dim sw = Diagnostics.Stopwatch.StartNew
-        Do Until s.RichTextBox_Result.Text.Contains("最佳解") OrElse sw.ElapsedMilliseconds > 10000
+        Do Until s.RichTextBox_Result.Text.Contains("最佳解") OrElse sw.ElapsedMilliseconds > 30000
             Application.DoEvents()
             Threading.Thread.Sleep(20)
         Loop

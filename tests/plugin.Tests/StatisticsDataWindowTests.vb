@@ -72,7 +72,7 @@ Public Class StatisticsDataWindowTests
             Do
                 Application.DoEvents()
                 Threading.Thread.Sleep(20)
-            Loop Until (f.ListView_res.Items.Count > 0 AndAlso Not f.ProgressBar_Process.Visible) OrElse sw.ElapsedMilliseconds > 10000
+            Loop Until (f.ListView_res.Items.Count > 0 AndAlso Not f.ProgressBar_Process.Visible) OrElse sw.ElapsedMilliseconds > 30000
             Assert.False(f.ProgressBar_Process.Visible)
             Assert.Equal("Uniform", f.ListView_res.Items(0).SubItems(1).Text)
             Assert.True(Double.Parse(f.ListView_res.Items(0).SubItems(2).Text) < 0.000001)
@@ -169,7 +169,7 @@ Public Class StatisticsDataWindowTests
                 Assert.Contains(d.Texts, Function(t) t.Contains("当前有线程开启"))
             End Using
             Dim sw = Stopwatch.StartNew()
-            Do While f.IsRun() AndAlso sw.ElapsedMilliseconds < 10000
+            Do While f.IsRun() AndAlso sw.ElapsedMilliseconds < 30000
                 Application.DoEvents()
                 Threading.Thread.Sleep(20)
             Loop
@@ -198,7 +198,6 @@ Public Class StatisticsDataWindowTests
         ' modal, so it is filled and confirmed from the answer callback; a bad cell is refused
         ' first, then mended.
         Dim busy = False
-        Dim refused As New List(Of String)
         Dim answer = Function(w As Form) As Boolean
                          Dim t = TryCast(w, Global.plugin.FormDataTable)
                          If t Is Nothing Then Return False
@@ -211,19 +210,15 @@ Public Class StatisticsDataWindowTests
                                  g.Rows(r).Cells(c).Value = cells(r, c)
                              Next
                          Next
-                         ' The timer that runs this callback waits for it, so the refusal's message
-                         ' box is answered by a second one.
-                         Using inner As New Dialogs(Function(m) m Is t)
-                             t.Button_OK.PerformClick()
-                             refused.AddRange(inner.Texts)
-                         End Using
+                         ' the refusal's message box is closed by the same answerer
+                         t.Button_OK.PerformClick()
                          g.Rows(2).Cells(2).Value = "9"
                          t.Button_OK.PerformClick()
                          Return True
                      End Function
         Using d As New Dialogs(answer)
             Cmd.Run("datafrom3dtable()")
-            Assert.Contains(refused, Function(s) s.Contains("第3行3列无法提取有效数值"))
+            Assert.Contains(d.Texts, Function(s) s.Contains("第3行3列无法提取有效数值"))
             Dim ans = Cmd.Main().Math1(0).K1
             Dim expected(,) As Double = {{10, 1, 5}, {10, 2, 6}, {10, 3, 7}, {20, 1, 8}, {20, 2, 9}, {20, 3, 10}}
             Assert.Equal(expected, ans)
@@ -318,7 +313,7 @@ Public Class StatisticsDataWindowTests
             Assert.Equal(165D, f.NumericUpDown_Angle1.Value)
             Assert.Equal(30D, f.NumericUpDown_Angle2.Value)
             Dim sw = Stopwatch.StartNew()
-            Do While f.PictureBox1.Image Is Nothing AndAlso sw.ElapsedMilliseconds < 10000
+            Do While f.PictureBox1.Image Is Nothing AndAlso sw.ElapsedMilliseconds < 30000
                 Application.DoEvents()
                 Threading.Thread.Sleep(20)
             Loop

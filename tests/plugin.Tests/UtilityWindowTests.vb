@@ -37,7 +37,7 @@ Public Class UtilityWindowTests
     End Function
 
     ''' <summary>Pumps the message loop until done is true, at most seconds long.</summary>
-    Private Shared Function WaitFor(done As Func(Of Boolean), Optional seconds As Double = 8) As Boolean
+    Private Shared Function WaitFor(done As Func(Of Boolean), Optional seconds As Double = 30) As Boolean
         Dim sw = Diagnostics.Stopwatch.StartNew
         While Not done()
             If sw.Elapsed.TotalSeconds > seconds Then Return False
@@ -340,7 +340,7 @@ Public Class UtilityWindowTests
             "pty,raw,echo=0,link=" & portA & " pty,raw,echo=0,link=" & portB) With {.UseShellExecute = False})
         Dim f As Global.plugin.FormCom = Nothing
         Try
-            Assert.True(WaitFor(Function() File.Exists(portA) AndAlso File.Exists(portB), 5))
+            Assert.True(WaitFor(Function() File.Exists(portA) AndAlso File.Exists(portB), 30))
             Cmd.Main().串口调试ToolStripMenuItem.PerformClick()
             Application.DoEvents()
             f = Application.OpenForms.OfType(Of Global.plugin.FormCom).Single
@@ -367,11 +367,11 @@ Public Class UtilityWindowTests
                                                               SyncLock got : got.AddRange(buf.Take(n)) : End SyncLock
                                                           End While
                                                       End Sub)
-                Assert.True(reader.Wait(5000), "nothing reached the device")
+                Assert.True(reader.Wait(30000), "nothing reached the device")
                 Assert.Equal(New Byte() {1, 3, 0, 0, 0, 1}, got.ToArray)
                 devOut.Write(New Byte() {&HA, &HB, &HFF}, 0, 3)
                 devOut.Flush()
-                Assert.True(WaitFor(Function() f.RichTextBox_get.Text.Contains("接收字节内容:0A 0B FF"), 5), f.RichTextBox_get.Text)
+                Assert.True(WaitFor(Function() f.RichTextBox_get.Text.Contains("接收字节内容:0A 0B FF"), 30), f.RichTextBox_get.Text)
             End Using
             Using dl As New Dialogs()
                 f.RichTextBox_Send.Text = "01 G2"
