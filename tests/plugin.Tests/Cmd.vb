@@ -26,6 +26,14 @@ Friend Module Cmd
         Return box.Text.Substring(Math.Min(before, box.TextLength))
     End Function
 
+    ''' <summary>The values of the matrix variable name, as the main window holds them.</summary>
+    Friend Function Matrix(name As String) As Double(,)
+        Dim f = Main()
+        Dim i As Integer = f.GetMathIndex(name)
+        Assert.True(i >= 0, "no matrix " & name)
+        Return f.Math1(i).K1
+    End Function
+
     ''' <summary>Clicks a toolbar button or menu item of the main window and returns the window it opened.</summary>
     Friend Function Open(Of T As Form)(item As ToolStripItem) As T
         Dim before = Application.OpenForms.OfType(Of T).Count

@@ -8,13 +8,6 @@ Imports System.Net.Sockets
 ''' closed forms or md5sum/sha256sum of the same bytes).
 ''' </summary>
 Public Class CommandsAtoLTests
-    Private Shared Function M(name As String) As Double(,)
-        Dim f = Cmd.Main()
-        Dim i As Integer = f.GetMathIndex(name)
-        Assert.True(i >= 0, "no matrix " & name)
-        Return f.Math1(i).K1
-    End Function
-
     Private Shared Sub Near(expected As Double, actual As Double, Optional tol As Double = 0.000000001)
         Assert.True(Math.Abs(expected - actual) <= tol * Math.Max(1, Math.Abs(expected)), $"expected {expected}, got {actual}")
     End Sub
@@ -36,19 +29,19 @@ Public Class CommandsAtoLTests
     <Fact>
     Public Sub MatrixAlgebra()
         Cmd.Run("ma=[1,2;3,4]")
-        Cmd.Run("r1=adj(ma)") : NearAll({4, -2, -3, 1}, M("r1"))
+        Cmd.Run("r1=adj(ma)") : NearAll({4, -2, -3, 1}, Cmd.Matrix("r1"))
         ' 1-norm: ||A||1 = 6, ||A^-1||1 = 3.5; 2-norm: ratio of the singular values
-        Cmd.Run("r2=cond(ma)") : Near(21, M("r2")(0, 0))
-        Cmd.Run("r3=cond2(ma)") : Near(Math.Sqrt((15 + Math.Sqrt(221)) / (15 - Math.Sqrt(221))), M("r3")(0, 0))
-        Cmd.Run("r4=colmul(ma)") : NearAll({3, 8}, M("r4"))
-        Cmd.Run("r5=convolution(ma,ma)") : NearAll({1, 4, 4, 6, 20, 16, 9, 24, 16}, M("r5"))
+        Cmd.Run("r2=cond(ma)") : Near(21, Cmd.Matrix("r2")(0, 0))
+        Cmd.Run("r3=cond2(ma)") : Near(Math.Sqrt((15 + Math.Sqrt(221)) / (15 - Math.Sqrt(221))), Cmd.Matrix("r3")(0, 0))
+        Cmd.Run("r4=colmul(ma)") : NearAll({3, 8}, Cmd.Matrix("r4"))
+        Cmd.Run("r5=convolution(ma,ma)") : NearAll({1, 4, 4, 6, 20, 16, 9, 24, 16}, Cmd.Matrix("r5"))
         ' central differences of x^2 are exact: 2x
-        Cmd.Run("r6=datadiff([1,4,9,16,25])") : NearAll({2, 4, 6, 8, 10}, M("r6"))
-        Cmd.Run("r7=difffirstorder(""x^2"",3)") : Near(6, M("r7")(0, 0), 0.000001)
+        Cmd.Run("r6=datadiff([1,4,9,16,25])") : NearAll({2, 4, 6, 8, 10}, Cmd.Matrix("r6"))
+        Cmd.Run("r7=difffirstorder(""x^2"",3)") : Near(6, Cmd.Matrix("r7")(0, 0), 0.000001)
         ' PCA: the first component of points near the line y = 2x carries almost all the variance
         Cmd.Run("[r8,r9]=datapca([1,2;2,4;3,6.5;4,8])")
-        NearAll({-3.4663326328201576, -1.2304377723797826, 1.4554184566989723, 3.2413519485009683}, GetCol(M("r8"), 0, True))
-        NearAll({8.718014790401295, 0.011151876265370397}, M("r9"))
+        NearAll({-3.4663326328201576, -1.2304377723797826, 1.4554184566989723, 3.2413519485009683}, GetCol(Cmd.Matrix("r8"), 0, True))
+        NearAll({8.718014790401295, 0.011151876265370397}, Cmd.Matrix("r9"))
         Assert.Contains("Adj只接受方阵", Cmd.Run("adj([1,2,3])"))
     End Sub
 
@@ -74,9 +67,9 @@ Public Class CommandsAtoLTests
     <Fact>
     Public Sub ContinuedFractions()
         ' 3.245 = 649/200 = [3; 4, 12, 4]; 0.5 = [0; 2]; pi starts [3; 7, 15, 1, 292]
-        Cmd.Run("c1=continuefraction(3.245)") : NearAll({3, 4, 12, 4}, M("c1"), 0)
-        Cmd.Run("c2=continuefraction(0.5)") : NearAll({0, 2}, M("c2"), 0)
-        Cmd.Run("c3=continuefraction(3.14159265358979,5)") : NearAll({3, 7, 15, 1, 292}, M("c3"), 0)
+        Cmd.Run("c1=continuefraction(3.245)") : NearAll({3, 4, 12, 4}, Cmd.Matrix("c1"), 0)
+        Cmd.Run("c2=continuefraction(0.5)") : NearAll({0, 2}, Cmd.Matrix("c2"), 0)
+        Cmd.Run("c3=continuefraction(3.14159265358979,5)") : NearAll({3, 7, 15, 1, 292}, Cmd.Matrix("c3"), 0)
         Assert.Contains("第2变量范围有误", Cmd.Run("continuefraction(3.245,0)"))
     End Sub
 
@@ -84,20 +77,20 @@ Public Class CommandsAtoLTests
     Public Sub DataNoiseSimilaritySmoothingWavelets()
         Cmd.Run("dp=[1,2,3,4]") : Cmd.Run("dq=[2,4,6,9]")
         ' Pearson r of (1,2,3,4) and (2,4,6,9): sxy = 11.5, sxx = 5, syy = 26.75
-        Cmd.Run("s1=datasimilarityr(dp,dq)") : Near(11.5 / Math.Sqrt(5 * 26.75), M("s1")(0, 0))
+        Cmd.Run("s1=datasimilarityr(dp,dq)") : Near(11.5 / Math.Sqrt(5 * 26.75), Cmd.Matrix("s1")(0, 0))
         Cmd.Run("du=[1,0]") : Cmd.Run("dv=[1,1]")
-        Cmd.Run("s2=datasimilaritycos(du,dv)") : Near(1 / Math.Sqrt(2), M("s2")(0, 0))
+        Cmd.Run("s2=datasimilaritycos(du,dv)") : Near(1 / Math.Sqrt(2), Cmd.Matrix("s2")(0, 0))
         Cmd.Run("dr=[1,3,2,4]")
         ' ranks 1,2,3,4 against 1,3,2,4: 1 - 6*2/(4*15) = 0.8
-        Cmd.Run("s3=datasimilarityspearman(dp,dr)") : Near(0.8, M("s3")(0, 0))
+        Cmd.Run("s3=datasimilarityspearman(dp,dr)") : Near(0.8, Cmd.Matrix("s3")(0, 0))
         ' no noise asked for: the data come back as they are
-        Cmd.Run("s4=dataaddnoise(dp,0)") : NearAll({1, 2, 3, 4}, M("s4"))
+        Cmd.Run("s4=dataaddnoise(dp,0)") : NearAll({1, 2, 3, 4}, Cmd.Matrix("s4"))
         ' Whittaker with second differences: (I + D'D) z = y
-        Cmd.Run("s5=datasmoothwhittaker1d([1,5,2,6,3],1)") : NearAll({1.875, 3.25, 3.75, 4.25, 3.875}, M("s5"))
+        Cmd.Run("s5=datasmoothwhittaker1d([1,5,2,6,3],1)") : NearAll({1.875, 3.25, 3.75, 4.25, 3.875}, Cmd.Matrix("s5"))
         ' Haar: level 1 [(1+3)/r2, (5+7)/r2, (1-3)/r2, (5-7)/r2], level 2 [8, -4, ...]
         Dim r2 = Math.Sqrt(2)
-        Cmd.Run("s6=dwthaar([1,3,5,7])") : NearAll({4 / r2, 12 / r2, -2 / r2, -2 / r2}, M("s6"))
-        Cmd.Run("s7=dwthaar([1,3,5,7],2)") : NearAll({8, -4, -2 / r2, -2 / r2}, M("s7"))
+        Cmd.Run("s6=dwthaar([1,3,5,7])") : NearAll({4 / r2, 12 / r2, -2 / r2, -2 / r2}, Cmd.Matrix("s6"))
+        Cmd.Run("s7=dwthaar([1,3,5,7],2)") : NearAll({8, -4, -2 / r2, -2 / r2}, Cmd.Matrix("s7"))
         Assert.Contains("第2个参数不能小于0", Cmd.Run("dataaddnoise(dp,-1)"))
     End Sub
 
@@ -107,7 +100,7 @@ Public Class CommandsAtoLTests
         Assert.Contains("= 5", Cmd.Run($"callfunction(""{asm}"",""System.Math"",""Max"",3,5)"))
         ' the program's own main window, found by its class name
         Cmd.Run("hw=apifindwindow(""FormNumber"","""")")
-        Assert.Equal(CDbl(Cmd.Main().Handle.ToInt64), M("hw")(0, 0))
+        Assert.Equal(CDbl(Cmd.Main().Handle.ToInt64), Cmd.Matrix("hw")(0, 0))
         Assert.Contains("找不到函数Nosuch", Cmd.Run($"callfunction(""{asm}"",""System.Math"",""Nosuch"",3,5)"))
     End Sub
 
@@ -146,8 +139,8 @@ Public Class CommandsAtoLTests
     Public Sub TimeCommands()
         Assert.Contains("= 2020-01-02 03:04:05", Cmd.Run("gettimestr(""yyyy-MM-dd HH:mm:ss"",5,4,3,2,1,2020)"))
         ' one month after 2020-01-31 is the last day of February of a leap year
-        Cmd.Run("t1=gettimeformatv(""2020-01-31"",0,1)") : NearAll({2020, 2, 29, 0, 0, 0}, M("t1"), 0)
-        Cmd.Run("t2=gettimeformati(""1970-01-02"")") : Near(86400, M("t2")(0, 0), 0)
+        Cmd.Run("t1=gettimeformatv(""2020-01-31"",0,1)") : NearAll({2020, 2, 29, 0, 0, 0}, Cmd.Matrix("t1"), 0)
+        Cmd.Run("t2=gettimeformati(""1970-01-02"")") : Near(86400, Cmd.Matrix("t2")(0, 0), 0)
         Dim d = TempDir()
         Try
             Dim fl = Path.Combine(d, "t.txt")
@@ -219,7 +212,7 @@ Public Class CommandsAtoLTests
             Do
                 Application.DoEvents() : Threading.Thread.Sleep(50)
                 Cmd.Run("di=downloadinfo(dl)")
-                info = M("di")
+                info = Cmd.Matrix("di")
             Loop Until info(0, 1) + info(0, 2) >= 1 OrElse sw.ElapsedMilliseconds > 30000
             ' [queued, succeeded, failed]
             NearAll({1, 1, 0}, info, 0)
@@ -237,11 +230,11 @@ Public Class CommandsAtoLTests
     Public Sub EllipticFunctionsOfTwoArguments()
         ' modulus 0: sn = sin, cn = cos; modulus 1: sn = tanh, dn = sech; R_C(1, 2) = pi/4
         Cmd.Run("ju=[0.1,0.5,1]")
-        Cmd.Run("j1=jacobiansn(ju,0)") : NearAll({Math.Sin(0.1), Math.Sin(0.5), Math.Sin(1)}, M("j1"))
-        Cmd.Run("j2=jacobiancn(ju,0)") : NearAll({Math.Cos(0.1), Math.Cos(0.5), Math.Cos(1)}, M("j2"))
-        Cmd.Run("j3=jacobiansn(0.5,1)") : Near(Math.Tanh(0.5), M("j3")(0, 0))
-        Cmd.Run("j4=jacobiandn(0.5,1)") : Near(1 / Math.Cosh(0.5), M("j4")(0, 0))
-        Cmd.Run("j5=ellipticrc(1,2)") : Near(Math.PI / 4, M("j5")(0, 0))
+        Cmd.Run("j1=jacobiansn(ju,0)") : NearAll({Math.Sin(0.1), Math.Sin(0.5), Math.Sin(1)}, Cmd.Matrix("j1"))
+        Cmd.Run("j2=jacobiancn(ju,0)") : NearAll({Math.Cos(0.1), Math.Cos(0.5), Math.Cos(1)}, Cmd.Matrix("j2"))
+        Cmd.Run("j3=jacobiansn(0.5,1)") : Near(Math.Tanh(0.5), Cmd.Matrix("j3")(0, 0))
+        Cmd.Run("j4=jacobiandn(0.5,1)") : Near(1 / Math.Cosh(0.5), Cmd.Matrix("j4")(0, 0))
+        Cmd.Run("j5=ellipticrc(1,2)") : Near(Math.PI / 4, Cmd.Matrix("j5")(0, 0))
         Assert.Contains("JacobianSn只接受2个参数", Cmd.Run("jacobiansn(0.5)"))
     End Sub
 
@@ -254,13 +247,13 @@ Public Class CommandsAtoLTests
             Dim a = Path.Combine(d, "a.txt"), b = Path.Combine(d, "b.txt"), w = Path.Combine(d, "w.txt")
             File.WriteAllText(a, "x1" & vbLf & "x2" & vbLf)
             File.WriteAllText(b, "y1" & vbLf & "y2" & vbLf)
-            Cmd.Run($"e1=fileisexit(""{a}"")") : Near(1, M("e1")(0, 0), 0)
-            Cmd.Run($"e2=fileisexit(""{d}/none.txt"")") : Near(0, M("e2")(0, 0), 0)
+            Cmd.Run($"e1=fileisexit(""{a}"")") : Near(1, Cmd.Matrix("e1")(0, 0), 0)
+            Cmd.Run($"e2=fileisexit(""{d}/none.txt"")") : Near(0, Cmd.Matrix("e2")(0, 0), 0)
             Dim r = Cmd.Run($"fr=fileread(""{a}"")")
             Assert.Contains("x1", r) : Assert.Contains("x2", r)
             Cmd.Run("fw=[1,2.5;3,4]")
             Cmd.Run($"filewrite(fw,""{w}"")")
-            Cmd.Run($"fd=filedata(""{w}"")") : NearAll({1, 3, 2.5, 4}, Transposed(M("fd")), 0)
+            Cmd.Run($"fd=filedata(""{w}"")") : NearAll({1, 3, 2.5, 4}, Transposed(Cmd.Matrix("fd")), 0)
             Cmd.Run($"filetxtmerge(""{a};{b}"",""{d}/m.txt"")")
             Assert.Equal({"x1", "x2", "y1", "y2"}, File.ReadAllLines(Path.Combine(d, "m.txt")))
             Cmd.Run($"fileinterlace(""{a};{b}"",""{d}/i.txt"")")
@@ -286,7 +279,7 @@ Public Class CommandsAtoLTests
         Assert.Contains("= 2", Cmd.Run("fractiondiv(fa1,fa2)"))
         Assert.Contains("= 1 / 27", Cmd.Run("fractionpow(fa1,3)"))
         Assert.Contains("= 0.33333333333333333333", Cmd.Run("fractiontofloat(fa1,20)"))
-        Cmd.Run("fc=fractioncompare(fa1,fa2)") : Near(1, M("fc")(0, 0), 0)
+        Cmd.Run("fc=fractioncompare(fa1,fa2)") : Near(1, Cmd.Matrix("fc")(0, 0), 0)
         Assert.Contains("第2个参数有误", Cmd.Run("fractioncreate(1,0)"))
     End Sub
 
@@ -294,12 +287,12 @@ Public Class CommandsAtoLTests
     Public Sub FourierSeriesAndFitting()
         ' x on [0, 2pi] = pi - 2 sin x - sin 2x - ...
         Cmd.Run("fo=fourapp(""x"",2)")
-        NearAll({Math.PI, 0, 0, -2, 0, -1}, M("fo"), 0.00000001)
+        NearAll({Math.PI, 0, 0, -2, 0, -1}, Cmd.Matrix("fo"), 0.00000001)
         ' 7 equally spaced points over one period: the least-squares fit is the discrete transform
         Dim ys = {3.0, 4, 2, 1, 5, 2, 3}
         Cmd.Run("fx=[0,1,2,3,4,5,6]") : Cmd.Run("fy=[3,4,2,1,5,2,3]")
         Cmd.Run("ff=fourierfit(fx,fy,7,2)")
-        Dim c = M("ff")
+        Dim c = Cmd.Matrix("ff")
         For k = 0 To 2
             Dim a = Enumerable.Range(0, 7).Sum(Function(i) ys(i) * Math.Cos(2 * Math.PI * k * i / 7)) * If(k = 0, 1, 2) / 7
             Dim b = Enumerable.Range(0, 7).Sum(Function(i) ys(i) * Math.Sin(2 * Math.PI * k * i / 7)) * 2 / 7
@@ -309,8 +302,8 @@ Public Class CommandsAtoLTests
         Cmd.Run("gx=linespace(0,9,19)")
         Cmd.Run("gy=1+2*sin(2*pi*gx/5)")
         Cmd.Run("[gc,gt]=fourierfitga(gx,gy,1,4,6,7,30,200,1e-20)")
-        Near(5, M("gt")(0, 0), 0.000001)
-        Near(1, M("gc")(0, 0), 0.000001) : Near(2, M("gc")(1, 1), 0.000001)
+        Near(5, Cmd.Matrix("gt")(0, 0), 0.000001)
+        Near(1, Cmd.Matrix("gc")(0, 0), 0.000001) : Near(2, Cmd.Matrix("gc")(1, 1), 0.000001)
         Assert.Contains("第3个参数必须大于0", Cmd.Run("fourierfit(fx,fy,0,2)"))
     End Sub
 
@@ -319,7 +312,7 @@ Public Class CommandsAtoLTests
         ' Sierpinski maps: each point is half the one before plus (0,0), (0.5,0) or (0.25,0.5)
         Cmd.Run("ifm=[0.5,0,0,0.5,0,0,1;0.5,0,0,0.5,0.5,0,1;0.5,0,0,0.5,0.25,0.5,1]")
         Cmd.Run("[ix,iy]=fractalifs(ifm,200,0,0)")
-        Dim x = M("ix"), y = M("iy")
+        Dim x = Cmd.Matrix("ix"), y = Cmd.Matrix("iy")
         Assert.Equal(200, x.Length)
         Dim used As New HashSet(Of String)
         For i = 1 To 199
@@ -335,14 +328,14 @@ Public Class CommandsAtoLTests
     <Fact>
     Public Sub FuzzySets()
         Cmd.Run("za=[0.2,0.8;0.5,0.3]") : Cmd.Run("zb=[0.6,0.4;0.1,0.9]")
-        Cmd.Run("z1=fzunion(za,zb)") : NearAll({0.6, 0.8, 0.5, 0.9}, M("z1"))
-        Cmd.Run("z2=fzinter(za,zb)") : NearAll({0.2, 0.4, 0.1, 0.3}, M("z2"))
+        Cmd.Run("z1=fzunion(za,zb)") : NearAll({0.6, 0.8, 0.5, 0.9}, Cmd.Matrix("z1"))
+        Cmd.Run("z2=fzinter(za,zb)") : NearAll({0.2, 0.4, 0.1, 0.3}, Cmd.Matrix("z2"))
         ' max-min composition
-        Cmd.Run("z3=fzmul(za,zb)") : NearAll({0.2, 0.8, 0.5, 0.4}, M("z3"))
-        Cmd.Run("z4=fzpro(za)") : NearAll({0.8, 0.2, 0.5, 0.7}, M("z4"))
+        Cmd.Run("z3=fzmul(za,zb)") : NearAll({0.2, 0.8, 0.5, 0.4}, Cmd.Matrix("z3"))
+        Cmd.Run("z4=fzpro(za)") : NearAll({0.8, 0.2, 0.5, 0.7}, Cmd.Matrix("z4"))
         ' linear fuzziness 2/n sum |a - nearest crisp| = 2/4 * (0.2 + 0.5 + 0.2 + 0.3)
-        Cmd.Run("z5=fzamb(za)") : Near(0.6, M("z5")(0, 0))
-        Cmd.Run("z6=fzcut([0.2,0.5,0.9],0.5)") : NearAll({0, 1, 1}, M("z6"), 0)
+        Cmd.Run("z5=fzamb(za)") : Near(0.6, Cmd.Matrix("z5")(0, 0))
+        Cmd.Run("z6=fzcut([0.2,0.5,0.9],0.5)") : NearAll({0, 1, 1}, Cmd.Matrix("z6"), 0)
         Assert.Contains("第2个参数必须在[0,1]之间", Cmd.Run("fzcut([0.2,0.5,0.9],2)"))
     End Sub
 
@@ -350,7 +343,7 @@ Public Class CommandsAtoLTests
     Public Sub GreyForecast()
         ' GM(1,1) worked out by least squares on x(k) = -a z(k) + b: a = -0.048486..., b = 3.029426...
         Cmd.Run("gf=forecastgray([2.87,3.28,3.34,3.62,3.75])")
-        NearAll({2.87, 3.246654692815764, 3.4079513731805045, 3.5772614154695224, 3.7549829305998212, 3.941533807991323}, M("gf"))
+        NearAll({2.87, 3.246654692815764, 3.4079513731805045, 3.5772614154695224, 3.7549829305998212, 3.941533807991323}, Cmd.Matrix("gf"))
         Assert.Contains("数据至少需要4个点", Cmd.Run("forecastgray([1,2])"))
     End Sub
 
@@ -373,10 +366,10 @@ Public Class CommandsAtoLTests
     Public Sub GaussianFit()
         Cmd.Run("gsx=[-2,-1,0,1,2]")
         Cmd.Run("gsy=exp(-gsx.^2/2)")
-        Cmd.Run("g1=gaussfit(gsx,gsy)") : NearAll({1, 0, 1}, M("g1"), 0.0000001)
+        Cmd.Run("g1=gaussfit(gsx,gsy)") : NearAll({1, 0, 1}, Cmd.Matrix("g1"), 0.0000001)
         ' a = 3, b = 1, c = 0.5
         Cmd.Run("gsz=3*exp(-(gsx-1).^2/0.5)")
-        Cmd.Run("g2=gaussfit(gsx,gsz)") : NearAll({3, 1, 0.5}, M("g2"), 0.0000001)
+        Cmd.Run("g2=gaussfit(gsx,gsz)") : NearAll({3, 1, 0.5}, Cmd.Matrix("g2"), 0.0000001)
         Assert.Contains("第1,2个参数维度不一致", Cmd.Run("gaussfit(gsx,[1,2,3])"))
     End Sub
 
@@ -384,44 +377,44 @@ Public Class CommandsAtoLTests
     Public Sub Geometry()
         ' the x axis and the line through (0,1,1) along y: skew, one apart in z
         Cmd.Run("l1=[0,0,0;1,0,0]") : Cmd.Run("l2=[0,1,1;0,2,1]")
-        Cmd.Run("gd=geolinedistance(l1,l2)") : Near(1, M("gd")(0, 0))
+        Cmd.Run("gd=geolinedistance(l1,l2)") : Near(1, Cmd.Matrix("gd")(0, 0))
         ' parallel plane lines y = 0 and y = 3
         Cmd.Run("l3=[0,0;1,0]") : Cmd.Run("l4=[0,3;2,3]")
-        Cmd.Run("gd2=geolinedistance(l3,l4)") : Near(3, M("gd2")(0, 0))
+        Cmd.Run("gd2=geolinedistance(l3,l4)") : Near(3, Cmd.Matrix("gd2")(0, 0))
         Cmd.Run("sp=[0,0;1,0;0,1;5,5]") : Cmd.Run("qp=[0.9,0.1;4,4]")
         Cmd.Run("[gi,gn]=geonearestpointtosurf(sp,qp)")
-        NearAll({2, 4}, M("gi"), 0) : NearAll({Math.Sqrt(0.02), Math.Sqrt(2)}, M("gn"))
+        NearAll({2, 4}, Cmd.Matrix("gi"), 0) : NearAll({Math.Sqrt(0.02), Math.Sqrt(2)}, Cmd.Matrix("gn"))
         Cmd.Run("[px,py]=getregularpolygonxy(4,2,1,1)")
-        NearAll({3, 1, -1, 1}, M("px"), 0.000000000001) : NearAll({1, 3, 1, -1}, M("py"), 0.000000000001)
+        NearAll({3, 1, -1, 1}, Cmd.Matrix("px"), 0.000000000001) : NearAll({1, 3, 1, -1}, Cmd.Matrix("py"), 0.000000000001)
         Assert.Contains("第2个参数必须为2x2或2x3的矩阵", Cmd.Run("geolinedistance(l1,[1,2,3])"))
     End Sub
 
     <Fact>
     Public Sub DataByRowOrColumn()
         Cmd.Run("gb=[1,2,3;4,5,6;7,8,9]")
-        Cmd.Run("b1=getdatabycol(gb,2)") : NearAll({2, 5, 8}, M("b1"), 0)
-        Cmd.Run("b2=getdatabyrow(gb,3)") : NearAll({7, 8, 9}, M("b2"), 0)
-        Cmd.Run("b3=getvalue(gb,2,3)") : Near(6, M("b3")(0, 0), 0)
-        Cmd.Run("b4=getmaxindexinrow([1,5,2;7,0,3])") : NearAll({2, 1}, M("b4"), 0)
+        Cmd.Run("b1=getdatabycol(gb,2)") : NearAll({2, 5, 8}, Cmd.Matrix("b1"), 0)
+        Cmd.Run("b2=getdatabyrow(gb,3)") : NearAll({7, 8, 9}, Cmd.Matrix("b2"), 0)
+        Cmd.Run("b3=getvalue(gb,2,3)") : Near(6, Cmd.Matrix("b3")(0, 0), 0)
+        Cmd.Run("b4=getmaxindexinrow([1,5,2;7,0,3])") : NearAll({2, 1}, Cmd.Matrix("b4"), 0)
         ' runs of rows where column 1 holds a number
         Cmd.Run("gn=[1,10;2,20;nan,0;4,40]")
         Cmd.Run("[b5,b6,b7]=getdataincol(gn,1,2)")
-        NearAll({1, 2, 4, 4}, M("b5"), 0) : NearAll({1, 10, 2, 20}, M("b6"), 0) : NearAll({4, 40}, M("b7"), 0)
+        NearAll({1, 2, 4, 4}, Cmd.Matrix("b5"), 0) : NearAll({1, 10, 2, 20}, Cmd.Matrix("b6"), 0) : NearAll({4, 40}, Cmd.Matrix("b7"), 0)
         Assert.Contains("第2变量范围有误", Cmd.Run("getdatabyrow(gb,4)"))
     End Sub
 
     <Fact>
     Public Sub SpecialMatrices()
         ' J K with J = [0 -1; 1 0]
-        Cmd.Run("h1=hamilton([2,1;1,2])") : NearAll({-1, -2, 2, 1}, M("h1"), 0)
-        Cmd.Run("h2=hankel([1,2,3])") : NearAll({1, 2, 3, 2, 3, 0, 3, 0, 0}, M("h2"), 0)
+        Cmd.Run("h1=hamilton([2,1;1,2])") : NearAll({-1, -2, 2, 1}, Cmd.Matrix("h1"), 0)
+        Cmd.Run("h2=hankel([1,2,3])") : NearAll({1, 2, 3, 2, 3, 0, 3, 0, 0}, Cmd.Matrix("h2"), 0)
         ' Householder reduction of a symmetric matrix: tridiagonal, same trace and determinant
         Cmd.Run("h3=hess([4,1,2;1,3,0;2,0,5])")
-        Dim h = M("h3")
+        Dim h = Cmd.Matrix("h3")
         Near(0, h(2, 0), 0.000000000001) : Near(0, h(0, 2), 0.000000000001)
         Near(12, h(0, 0) + h(1, 1) + h(2, 2))
         Near(4 * 15 - 1 * 5 + 2 * (0 - 6), h(0, 0) * (h(1, 1) * h(2, 2) - h(1, 2) * h(2, 1)) - h(0, 1) * (h(1, 0) * h(2, 2) - h(1, 2) * h(2, 0)))
-        Cmd.Run("h4=hilbert(3)") : NearAll({1, 1 / 2, 1 / 3, 1 / 2, 1 / 3, 1 / 4, 1 / 3, 1 / 4, 1 / 5}, Transposed(M("h4")))
+        Cmd.Run("h4=hilbert(3)") : NearAll({1, 1 / 2, 1 / 3, 1 / 2, 1 / 3, 1 / 4, 1 / 3, 1 / 4, 1 / 5}, Transposed(Cmd.Matrix("h4")))
         Assert.Contains("Hamilton只接受偶数阶方阵", Cmd.Run("hamilton([1,2,3;4,5,6;7,8,9])"))
     End Sub
 
@@ -429,8 +422,8 @@ Public Class CommandsAtoLTests
     Public Sub LdltDecomposition()
         Cmd.Run("[ll,ld]=ldlt([4,2,2;2,5,3;2,3,6])")
         ' L = [1 0 0; .5 1 0; .5 .5 1], D = diag(4, 4, 4)
-        NearAll({1, 0.5, 0.5, 0, 1, 0.5, 0, 0, 1}, Transposed(M("ll")))
-        NearAll({4, 0, 0, 0, 4, 0, 0, 0, 4}, M("ld"))
+        NearAll({1, 0.5, 0.5, 0, 1, 0.5, 0, 0, 1}, Transposed(Cmd.Matrix("ll")))
+        NearAll({4, 0, 0, 0, 4, 0, 0, 0, 4}, Cmd.Matrix("ld"))
         Assert.Contains("LDLT只接受对称矩阵", Cmd.Run("ldlt([1,2;3,4])"))
     End Sub
 
@@ -439,7 +432,7 @@ Public Class CommandsAtoLTests
         Cmd.Run("rx=[1,2,3,4]") : Cmd.Run("ry=[3,5,7,10]")
         ' b = sxy/sxx = 11.5/5, a = 6.25 - 2.3*2.5, r^2 = sxy^2/(sxx syy) = 132.25/(5*26.75)
         Cmd.Run("[rc,rr]=linereg(rx,ry)")
-        NearAll({0.5, 2.3}, M("rc")) : Near(132.25 / (5 * 26.75), M("rr")(0, 0))
+        NearAll({0.5, 2.3}, Cmd.Matrix("rc")) : Near(132.25 / (5 * 26.75), Cmd.Matrix("rr")(0, 0))
         Assert.Contains("第1,2个参数维度不一致", Cmd.Run("linereg(rx,[1,2])"))
     End Sub
 
@@ -448,10 +441,10 @@ Public Class CommandsAtoLTests
         ' equal instalments: P r (1+r)^n / ((1+r)^n - 1)
         Dim pay = 10000 * 0.01 * 1.01 ^ 12 / (1.01 ^ 12 - 1)
         Cmd.Run("[lp,li]=lendingmoney1(10000,0.01,12)")
-        NearAll(Enumerable.Repeat(pay, 12).ToArray, M("lp")) : Near(12 * pay - 10000, M("li")(0, 0))
+        NearAll(Enumerable.Repeat(pay, 12).ToArray, Cmd.Matrix("lp")) : Near(12 * pay - 10000, Cmd.Matrix("li")(0, 0))
         ' equal principal: 400 a month plus interest on what is left
         Cmd.Run("[lq,lj]=lendingmoney2(1200,0.01,3)")
-        NearAll({412, 408, 404}, M("lq")) : Near(24, M("lj")(0, 0))
+        NearAll({412, 408, 404}, Cmd.Matrix("lq")) : Near(24, Cmd.Matrix("lj")(0, 0))
         Assert.Contains("本金必须大于0", Cmd.Run("lendingmoney1(-5,0.01,12)"))
     End Sub
 
@@ -459,7 +452,7 @@ Public Class CommandsAtoLTests
     Public Sub KakuroPuzzle()
         ' clues: down*100 + right; rows sum 3 and 7, columns 4 and 6 -> 1 2 / 3 4
         Cmd.Run("kk=kakuro([-1,400,600;3,0,0;7,0,0])")
-        NearAll({0, 0, 0, 0, 1, 2, 0, 3, 4}, M("kk"), 0)
+        NearAll({0, 0, 0, 0, 1, 2, 0, 3, 4}, Cmd.Matrix("kk"), 0)
         Assert.Contains("该Kakuro无解", Cmd.Run("kakuro([-1,300,400;3,0,0;7,0,0])"))
     End Sub
 End Class

@@ -15,11 +15,6 @@ Public Class CommandsNtoSTests
         Return f.ObjVar_(f.GetObjIndex(name)).Value
     End Function
 
-    Private Shared Function Mat(name As String) As Double(,)
-        Dim f = Cmd.Main()
-        Return f.Math1(f.GetMathIndex(name)).K1
-    End Function
-
     <Fact>
     Public Sub NonlinearFittingAndSolving()
         ' least squares line through (1,3.1)..(5,11.1): slope 1.99, intercept 1.05; the data
@@ -27,9 +22,9 @@ Public Class CommandsNtoSTests
         Cmd.Run("x=[1;2;3;4;5]")
         Cmd.Run("y=[3.1;4.9;7.2;8.8;11.1]")
         Cmd.Run("nfa=nlinfitlm(""a*x+b"",""a,b"",""x"",[y,x])")
-        Assert.Equal(1.99, Mat("nfa")(0, 0), 6) : Assert.Equal(1.05, Mat("nfa")(1, 0), 6)
+        Assert.Equal(1.99, Cmd.Matrix("nfa")(0, 0), 6) : Assert.Equal(1.05, Cmd.Matrix("nfa")(1, 0), 6)
         Cmd.Run("nsx=nlinsolve(""x^3-8,y-x-1"",""x,y"")")
-        Assert.Equal(2, Mat("nsx")(0, 0), 6) : Assert.Equal(3, Mat("nsx")(1, 0), 6)
+        Assert.Equal(2, Cmd.Matrix("nsx")(0, 0), 6) : Assert.Equal(3, Cmd.Matrix("nsx")(1, 0), 6)
         Assert.Contains("第3,4个变量维度不对应", Cmd.Run("nlinfitlm(""a*x+b"",""a,b"",""x"",[y,x,x])"))
     End Sub
 
@@ -125,7 +120,7 @@ Public Class CommandsNtoSTests
     Public Sub ComplexNumberEquations()
         ' x^2 + 4 = 0 from the start 1+1i: x = 2i
         Cmd.Run("pz=pluralsolveequation(""x^2+4"",""x"")")
-        Dim z = Mat("pz")
+        Dim z = Cmd.Matrix("pz")
         Assert.Equal(0, z(0, 0), 6) : Assert.Equal(2, Math.Abs(z(1, 0)), 6)
         Assert.Contains("PluralSolveEquation接受参数个数不低于2个", Cmd.Run("pluralsolveequation(""x^2+4"")"))
     End Sub
@@ -137,7 +132,7 @@ Public Class CommandsNtoSTests
         Assert.Matches("0\.8414709\d+\s+0\.5403023\d+\s+0\.9092974\d+\s+-0\.4161468", r)
         ' the rate k of y' = -k y fitted to y(1) = e^-0.5, y(2) = e^-1
         Cmd.Run("ok=odenlinfitrk4(""-k*y"",""k"",1,0,1,[1;2],[0.60653065971;0.36787944117],0.01,1e-12,20)")
-        Assert.Equal(0.5, Mat("ok")(0, 0), 6)
+        Assert.Equal(0.5, Cmd.Matrix("ok")(0, 0), 6)
         Assert.Contains("第2个参数", Cmd.Run("odesolverk4(""-y"",""a"",1,1)"))
     End Sub
 
@@ -192,7 +187,7 @@ Public Class CommandsNtoSTests
         Assert.Contains("0.42857142", r) : Assert.Contains("0.28571428", r) : Assert.Contains("0.85714285", r)
         Assert.Matches("0\.50+\s+0\.250+\s+0\.750+\s+0\.1250+", Cmd.Run("randhalton(4)"))
         Cmd.Run("rn=randnorm(10,0.001,5)")
-        Dim vals = Mat("rn").Cast(Of Double).ToList
+        Dim vals = Cmd.Matrix("rn").Cast(Of Double).ToList
         Assert.Equal(5, vals.Count)
         Assert.All(vals, Sub(x) Assert.InRange(x, 9.99, 10.01))
         Assert.True(vals.Distinct.Count > 1)
@@ -260,7 +255,7 @@ Public Class CommandsNtoSTests
     Public Sub SlamGeometry()
         ' (0,0),(1,0),(0,1) turned by 90 degrees and moved by (1,1)
         Cmd.Run("[rr,tt]=slam_rigidtransformation([0,0;1,0;0,1],[1,1;1,2;0,1])")
-        Dim rot = Mat("rr"), t = Mat("tt")
+        Dim rot = Cmd.Matrix("rr"), t = Cmd.Matrix("tt")
         Assert.Equal(0, rot(0, 0), 9) : Assert.Equal(-1, rot(0, 1), 9) : Assert.Equal(1, rot(1, 0), 9) : Assert.Equal(0, rot(1, 1), 9)
         Assert.Equal(1, t(0, 0), 9) : Assert.Equal(1, t(1, 0), 9)
         ' the unit square onto the square of side 2: H = diag(2,2,1)

@@ -27,11 +27,6 @@ Public Class OptimisationWindowTests
         s.Close()
     End Sub
 
-    Private Shared Function Matrix(name As String) As Double(,)
-        Dim f = Cmd.Main()
-        Return f.Math1(f.GetMathIndex(name)).K1
-    End Function
-
     <Fact>
     Public Sub HeuristicOptimiserMinimisesTypedObjective()
         Dim f = Cmd.Open(Of Global.plugin.FormRCSolver)(Cmd.Main().ToolStripButton_randSolver)
@@ -58,8 +53,8 @@ Public Class OptimisationWindowTests
             f.Button_calc.PerformClick()
             WaitFor(Function() f.RichTextBox_Result.Text.Contains("最佳解"))
             ' The minimum of (x-1)^2 + (y+2)^2 + 3 is 3 at (1, -2).
-            Assert.Equal(3.0, Matrix("rce")(0, 0), 6)
-            Dim x = Matrix("rcx")
+            Assert.Equal(3.0, Cmd.Matrix("rce")(0, 0), 6)
+            Dim x = Cmd.Matrix("rcx")
             Assert.Equal(1.0, x(0, 0), 3)
             Assert.Equal(-2.0, x(0, 1), 3)
         Finally
@@ -123,7 +118,7 @@ Public Class OptimisationWindowTests
             WaitFor(Function() f.RichTextBox_Result.Text.Contains("最佳解"))
             ' Of the three tours of four towns, 1-2-3-4-1 is the shortest: 1 + 2 + 1 + 3 = 7.
             Assert.Contains("目标值:-7", f.RichTextBox_Result.Text)
-            Assert.Equal({1.0, 0, 1, 1, 0, 1}, Global.plugin.ModuleFun.CopyArry2DTo1D(Matrix("tour")))
+            Assert.Equal({1.0, 0, 1, 1, 0, 1}, Global.plugin.ModuleFun.CopyArry2DTo1D(Cmd.Matrix("tour")))
         Finally
             StopAndClose(f)
         End Try
@@ -148,7 +143,7 @@ Public Class OptimisationWindowTests
                 "  f(0) = var(0) * data(0) + var(1) - data(1)" & vbLf & "End Sub" & vbLf & "}"
             f.Button_Run.PerformClick()
             WaitFor(Function() f.RichTextBox_Cout.Text.Contains("最终结果"))
-            Dim ab = Matrix("sfab")
+            Dim ab = Cmd.Matrix("sfab")
             ' LM works on the squared residuals (the default target), so it closes in slowly.
             Assert.Equal(2.0, ab(0, 0), 3)
             Assert.Equal(1.0, ab(0, 1), 3)
@@ -220,8 +215,8 @@ Public Class OptimisationWindowTests
                     ' The fitted model shows in its own window at the end.
                     WaitFor(Function() d.Texts.Any(Function(t) t.StartsWith("2D振动-多峰模型")))
                     ' Constant, amplitude and frequency, up to the sign of the amplitude.
-                    Assert.True(Matrix("viberr")(0, 0) < 0.000001)
-                    Dim p = Matrix("vibp")
+                    Assert.True(Cmd.Matrix("viberr")(0, 0) < 0.000001)
+                    Dim p = Cmd.Matrix("vibp")
                     Assert.Equal(2.0, p(0, 0), 3)
                     Assert.Equal(3.0, Math.Abs(p(0, 1)), 3)
                     Assert.Equal(Math.PI / 2, p(0, 2), 3)

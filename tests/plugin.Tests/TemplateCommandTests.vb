@@ -7,11 +7,6 @@ Imports System.Numerics
 ''' out independently (by hand or by a few lines of plain iteration here).
 ''' </summary>
 Public Class TemplateCommandTests
-    Private Shared Function Mat(name As String) As Double(,)
-        Dim f = Cmd.Main()
-        Return f.Math1(f.GetMathIndex(name)).K1
-    End Function
-
     ''' <summary>Newton's steps on z^3-1 from z until a step is below tol: the step count and the last z.</summary>
     Private Shared Function NewtonCube(z As Complex, tol As Double, ByRef steps As Integer) As Complex
         steps = 0
@@ -41,14 +36,14 @@ Public Class TemplateCommandTests
         Dim steps As Integer
         For Each p In {New Integer() {0, 0}, New Integer() {2, 1}, New Integer() {2, 2}}
             Dim z = NewtonCube(New Complex(-1 + p(0), -1 + p(1)), 0.0000000001, steps)
-            Assert.Equal(CDbl(steps), Mat("fn1")(p(0), p(1)))
-            Assert.Equal(z.Real, Mat("fn2")(p(0), p(1)), 9) : Assert.Equal(z.Imaginary, Mat("fn3")(p(0), p(1)), 9)
+            Assert.Equal(CDbl(steps), Cmd.Matrix("fn1")(p(0), p(1)))
+            Assert.Equal(z.Real, Cmd.Matrix("fn2")(p(0), p(1)), 9) : Assert.Equal(z.Imaginary, Cmd.Matrix("fn3")(p(0), p(1)), 9)
         Next
-        Assert.Equal(-Math.Sqrt(3) / 2, Mat("fn3")(0, 0), 9)
+        Assert.Equal(-Math.Sqrt(3) / 2, Cmd.Matrix("fn3")(0, 0), 9)
         ' Steffensen on x^2-2 from 1, 1.5 and 2 on the real axis: every point ends at sqrt(2)
         Cmd.Run("[fs1,fs2]=fractalsteffensen(""x^2-2"",1,2,0,0,3,1,50,1e-12)")
         For i = 0 To 2
-            Assert.Equal(Math.Sqrt(2), Mat("fs2")(i, 0), 10)
+            Assert.Equal(Math.Sqrt(2), Cmd.Matrix("fs2")(i, 0), 10)
         Next
         Assert.Contains("第6个参数必须大于0", Cmd.Run("fractalnewton(""x^3-1"",-1,1,-1,1,0)"))
     End Sub
@@ -57,7 +52,7 @@ Public Class TemplateCommandTests
     Public Sub MandelbrotFractals()
         ' real part -2..0.5 in 6 rows, imaginary part -1..1 in 5 columns, escape radius 2
         Cmd.Run("fm=fractalmandelbrot(""x*x+c"",-2,0.5,-1,1,6,5,50,2)")
-        Dim m = Mat("fm")
+        Dim m = Cmd.Matrix("fm")
         Assert.Equal(6, m.GetLength(0)) : Assert.Equal(5, m.GetLength(1))
         For i = 0 To 5
             For j = 0 To 4
@@ -67,7 +62,7 @@ Public Class TemplateCommandTests
         Assert.Equal(5, m(5, 2)) : Assert.Equal(50, m(2, 2))
         ' four steps within radius 1: c = -1 and c = -0.5 stay, c = -2 and c = 0.5 leave
         Cmd.Run("fm2=fractalmandelbrot2(""x*x+c"",-2,0.5,0,0,6,1,4)")
-        Assert.Equal({0.0, 0, 1, 1, 1, 0}, CType(Mat("fm2"), Double(,)).Cast(Of Double).ToArray)
+        Assert.Equal({0.0, 0, 1, 1, 1, 0}, CType(Cmd.Matrix("fm2"), Double(,)).Cast(Of Double).ToArray)
         Assert.Contains("第10个参数必须为矩阵变量", Cmd.Run("fractalmandelbrot(""x*x+c"",-1,1,0,0,3,1,30,2,nomatrix)"))
     End Sub
 
@@ -76,15 +71,15 @@ Public Class TemplateCommandTests
         ' (x-1)^2+(y-2)^2 with x+y<1, x>0.5, penalty weight 1000: the corner (0.5, 0.5), f = 2.5,
         ' moved by the penalty to about (0.499, 0.5025), f = 2.4935, penalty 0.0033
         Cmd.Run("[gv,gx,gp]=nlinprogga(""(x-1)^2+(y-2)^2"",""x+y<1,x>0.5"",""x,y"",0,60,200)")
-        Assert.Equal(2.4935, Mat("gv")(0, 0), 2)
-        Assert.Equal(0.499, Mat("gx")(0, 0), 2) : Assert.Equal(0.5025, Mat("gx")(0, 1), 2)
-        Assert.InRange(Mat("gp")(0, 0), 0.002, 0.005)
+        Assert.Equal(2.4935, Cmd.Matrix("gv")(0, 0), 2)
+        Assert.Equal(0.499, Cmd.Matrix("gx")(0, 0), 2) : Assert.Equal(0.5025, Cmd.Matrix("gx")(0, 1), 2)
+        Assert.InRange(Cmd.Matrix("gp")(0, 0), 0.002, 0.005)
         ' PSO with its progress window (tenth argument), which closes when the search ends:
         ' (x-1)^2 with x>2 gives x = 1.999, f = 0.998
         Dim before = Application.OpenForms.Count
         Cmd.Run("[sv,sx]=nlinprogpso(""(x-1)^2"",""x>2"",""x"",0,20,60,10,-10,1e3,1)")
         Assert.Equal(before, Application.OpenForms.Count)
-        Assert.Equal(1.999, Mat("sx")(0, 0), 3) : Assert.Equal(0.998, Mat("sv")(0, 0), 3)
+        Assert.Equal(1.999, Cmd.Matrix("sx")(0, 0), 3) : Assert.Equal(0.998, Cmd.Matrix("sv")(0, 0), 3)
         Assert.Contains("第2个参数有误", Cmd.Run("nlinprogga(""x^2"",""x>"",""x"")"))
     End Sub
 
@@ -94,8 +89,8 @@ Public Class TemplateCommandTests
         ' x = 2.3 (f = 0.36)
         For Each c In {"nlinprogintga", "nlinprogintpso"}
             Cmd.Run("[iv,ix,ib]=" & c & "(""(x-2.3)^2+(n-3.6)^2"",""x+n<6"",""x,n"",0,-10,10,[0,1],1000,40,100)")
-            Assert.Equal(4, Mat("ix")(0, 1)) : Assert.Equal(2, Mat("ix")(0, 0), 2)
-            Assert.Equal(0.25, Mat("iv")(0, 0), 2) : Assert.InRange(Mat("ib")(0, 0), 0, 0.000001)
+            Assert.Equal(4, Cmd.Matrix("ix")(0, 1)) : Assert.Equal(2, Cmd.Matrix("ix")(0, 0), 2)
+            Assert.Equal(0.25, Cmd.Matrix("iv")(0, 0), 2) : Assert.InRange(Cmd.Matrix("ib")(0, 0), 0, 0.000001)
         Next
         Assert.Contains("第2个参数表达式有误", Cmd.Run("nlinprogintga(""x^2"",""x>>"",""x"")"))
     End Sub
@@ -107,9 +102,9 @@ Public Class TemplateCommandTests
         Cmd.Run("py=[0,2.5;1,4.5;2,6.5;-3,1.5]")
         For Each c In {"nlinfitpluralga", "nlinfitpluralpso"}
             Cmd.Run("[pa,pe]=" & c & "(""a*t+b"",""a,b"",""t"",py,pt,0,[-5,-5],[5,5],40,300,1e-12)")
-            Dim a = Mat("pa")
+            Dim a = Cmd.Matrix("pa")
             Assert.Equal(1, a(0, 0), 4) : Assert.Equal(2, a(0, 1), 4) : Assert.Equal(-1, a(1, 0), 4) : Assert.Equal(0.5, a(1, 1), 4)
-            Assert.InRange(Mat("pe")(0, 0), 0, 0.00000001)
+            Assert.InRange(Cmd.Matrix("pe")(0, 0), 0, 0.00000001)
         Next
         Assert.Contains("第5个参数与第3个参数不对应", Cmd.Run("nlinfitpluralga(""a*t+b"",""a,b"",""t"",py,[1,0,2;2,0,3])"))
     End Sub
@@ -122,12 +117,12 @@ Public Class TemplateCommandTests
         Cmd.Run("dw=dynamicwave1d(4,wt,wm,""sin(pi*x/2)"",2,0,0,4,0,3)")
         Dim expect() As Double = {0, 0, 0, 1, 0, -1}
         For k = 0 To 5
-            Assert.Equal(expect(k), Mat("dw")(0, k), 9)
+            Assert.Equal(expect(k), Cmd.Matrix("dw")(0, k), 9)
         Next
         ' a second source at 6 sending 1 leftwards at speed 1 adds 1 from time 2; the first
         ' (signal x) reaches the point from 2 on
         Cmd.Run("dw=dynamicwave1d(4,wt,wm,""x,1"",[2,1],[0,1],[0,6],4,0,10)")
-        Assert.Equal({0.0, 0, 1, 2, 3, 4}, CType(Mat("dw"), Double(,)).Cast(Of Double).ToArray)
+        Assert.Equal({0.0, 0, 1, 2, 3, 4}, CType(Cmd.Matrix("dw"), Double(,)).Cast(Of Double).ToArray)
         Assert.Contains("第3个参数必须为1*5的矩阵变量", Cmd.Run("dynamicwave1d(4,wt,[1,2,3],""x"",2,0,0,4,0,3)"))
     End Sub
 
@@ -139,10 +134,10 @@ Public Class TemplateCommandTests
         Cmd.Run("y=[3.1;4.9;7.2;8.8;11.1]")
         Cmd.Run("a=[7,8]")
         Cmd.Run("nf=nlinfitpso(""a*x+b"",""a,b"",""x"",y,x)")
-        Assert.Equal(1.99, Mat("nf")(0, 0), 4) : Assert.Equal(1.05, Mat("nf")(0, 1), 4)
+        Assert.Equal(1.99, Cmd.Matrix("nf")(0, 0), 4) : Assert.Equal(1.05, Cmd.Matrix("nf")(0, 1), 4)
         Cmd.Run("ng=nlinfitga(""a*x+b"",""a,b"",""x"",y,x)")
         ' the genetic search is random: near the line, not on it
-        Assert.InRange(Mat("ng")(0, 0), 1.89, 2.09) : Assert.InRange(Mat("ng")(0, 1), 0.75, 1.35)
+        Assert.InRange(Cmd.Matrix("ng")(0, 0), 1.89, 2.09) : Assert.InRange(Cmd.Matrix("ng")(0, 1), 0.75, 1.35)
         Assert.Contains("nlinFitPSO函数只接受5-16个参数", Cmd.Run("nlinfitpso(""a*x+b"",""a,b"",""x"",y)"))
     End Sub
 
