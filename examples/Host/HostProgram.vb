@@ -5,12 +5,12 @@ Imports System.Windows.Forms
 ''' <summary>
 ''' Does a host program's part: loads the built plugin.exe, creates the class plugin, calls Name,
 ''' Description and Open, and runs the message loop until the opened window closes.
-''' Usage: mono Host.exe path/to/plugin.exe
+''' Usage: mono Host.exe (plugin.exe is built beside it; the host hands it no argument of its own)
 ''' </summary>
 Module HostProgram
     <STAThread>
-    Sub Main(args As String())
-        Dim asm As Assembly = Assembly.LoadFrom(args(0))
+    Sub Main()
+        Dim asm As Assembly = Assembly.LoadFrom(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "plugin.exe"))
         Dim p As Object = asm.CreateInstance("plugin.plugin")
         Dim t As Type = p.GetType()
         Console.WriteLine(t.GetMethod("Name").Invoke(p, Nothing))
