@@ -3450,7 +3450,7 @@ Partial Public Class ClassMatrix
     ''' matrix evaluation.
     ''' </summary>
     Public Class ExprNode
-        Public Kind As Char          ' "n" number, "v" variable, "o" operator, "f" function
+        Public Kind As Char          ' "n" number, "v" variable, "o" operator, "f" function, "e" empty argument (a(1,), a(,2))
         Public Value As Double
         Public Name As String = ""   ' variable / function name or operator text
         Public Args As New List(Of ExprNode)
@@ -3586,10 +3586,10 @@ Partial Public Class ClassMatrix
                     pos += 1
                     Dim f As ExprNode = Fn(name)
                     If Peek() <> ")"c Then
-                        f.Args.Add(PExpr())
+                        f.Args.Add(If(Peek() = ","c, New ExprNode With {.Kind = "e"c}, PExpr()))
                         While Peek() = ","c
                             pos += 1
-                            f.Args.Add(PExpr())
+                            f.Args.Add(If(Peek() = ","c OrElse Peek() = ")"c, New ExprNode With {.Kind = "e"c}, PExpr()))
                         End While
                     End If
                     If Peek() <> ")"c Then Throw New FormatException("缺少右括号")

@@ -185,7 +185,7 @@ Partial Public Class FormNumber
    ''' </summary>
    Private Sub ExternalProgramCallOptimizer(f As String)
       Visible = False
-      Dim strA As String = My.Computer.FileSystem.ReadAllText(f, System.Text.Encoding.UTF8)
+      Dim strA As String = My.Computer.FileSystem.ReadAllText(f, System.Text.Encoding.UTF8).Replace(vbCr, "")
 
       Dim obj As New Regex("(?<=var:).+")
       Dim s_ As String = "v=filedata(""" & obj.Match(strA).Value & """)"

@@ -875,7 +875,7 @@ Partial Public Class FormNumber
             Next
             Return res
         ElseIf n.Args.Count = 2 Then
-            Dim ri(,) As Double = EvalNode(n.Args(0)), ci(,) As Double = EvalNode(n.Args(1))
+            Dim ri(,) As Double = IndexOrAll(n.Args(0), r), ci(,) As Double = IndexOrAll(n.Args(1), c)
             Dim res(ri.Length - 1, ci.Length - 1) As Double
             Dim a As Integer = 0
             For Each rv As Double In ri
@@ -890,6 +890,16 @@ Partial Public Class FormNumber
             Return res
         End If
         Throw New CmdError("矩阵变量:" & n.Name & "是二维变量.")
+    End Function
+
+    ''' <summary>The values of one index; an empty one (a(1,), a(,2)) stands for all of 1..cnt.</summary>
+    Private Function IndexOrAll(ByVal a As ClassMatrix.ExprNode, ByVal cnt As Integer) As Double(,)
+        If a.Kind <> "e"c Then Return EvalNode(a)
+        Dim all(0, cnt - 1) As Double
+        For i As Integer = 0 To cnt - 1
+            all(0, i) = i + 1
+        Next
+        Return all
     End Function
 #End Region
 

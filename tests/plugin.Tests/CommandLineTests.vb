@@ -73,6 +73,14 @@ Public Class CommandLineTests
     End Sub
 
     <Fact>
+    Public Sub EmptyIndexTakesWholeRowOrColumn()
+        Enter("v=[1,2,3;4,5,6]")
+        Assert.Equal(New Double() {4, 5, 6}, Nums(Enter("v(2,)")))
+        Assert.Equal(New Double() {2, 5}, Nums(Enter("c=v(,2)")))
+        Assert.Equal(2, f_.Math1(f_.GetMathIndex("c")).K1.GetLength(0))
+    End Sub
+
+    <Fact>
     Public Sub MatrixInverseDeterminantEigenvalues()
         Enter("a=[4,1;2,3]")
         Dim inv() As Double = Nums(Enter("inv(a)"))

@@ -62,6 +62,43 @@ Public Class OptimisationWindowTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub CallFromAnotherProgramWritesBestPoint()
+        ' plugin.exe @call.txt: the call file names the data (rows: start point, upper and lower
+        ' bounds), the folder for res.txt and the objective's code file, a line each (CR LF).
+        Dim d = IO.Path.Combine(IO.Path.GetTempPath, "rccall" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(d)
+        IO.File.WriteAllText(d & "/v.txt", "0.5,0.5" & vbLf & "10,10" & vbLf & "-10,-10")
+        IO.File.WriteAllText(d & "/c.txt", "Public Function TargetFun(ByRef x() As Double, ByRef obj As List(Of Object)) As Double" & vbLf &
+            "  Return (x(0) - 2) ^ 2 + (x(1) - 3) ^ 2 + 1" & vbLf & "End Function")
+        IO.File.WriteAllText(d & "/call.txt", "var:" & d & "/v.txt" & vbCrLf & "xyz:" & d & "/v.txt" & vbCrLf & "out:" & d & vbCrLf & "title:call" & vbCrLf & "code:" & d & "/c.txt" & vbCrLf)
+        Dim m As New Global.plugin.FormNumber
+        m.Show()
+        Application.DoEvents()
+        ' FormNumber_Load hands the command line after "@" to this method.
+        GetType(Global.plugin.FormNumber).GetMethod("ExternalProgramCallOptimizer", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(m, {d & "/call.txt"})
+        Dim f = Application.OpenForms.OfType(Of Global.plugin.FormRCSolver).Last
+        Try
+            Assert.Equal({"call", "2", "maxa", "mina", "a0"}, {f.Text, f.ComboBox_VarSize.Text, f.ComboBox_MaxVar.Text, f.ComboBox_MinVar.Text, f.ComboBox_initValue.Text})
+            Assert.Contains("(x(1) - 3) ^ 2", f.RichTextBox_code.Text)
+            For Each v In {"a0", "maxa", "mina"}
+                Assert.Equal(2, m.Math1(m.GetMathIndex(v)).K1.Length)
+            Next
+            Assert.Equal(-10.0, m.Math1(m.GetMathIndex("mina")).K1(0, 1))
+            f.ComboBox_runNum.Text = "1"
+            f.ComboBox_IterCount.Text = "300"
+            f.Button_calc.PerformClick()
+            WaitFor(Function() m.IsDisposed)
+            Dim r = IO.File.ReadAllText(d & "/res.txt").Split(","c).Select(Function(t) Double.Parse(t, Globalization.CultureInfo.InvariantCulture)).ToArray
+            Assert.Equal(2.0, r(0), 3)
+            Assert.Equal(3.0, r(1), 3)
+            Assert.Equal(1.0, r(2), 6)
+        Finally
+            StopAndClose(f)
+            IO.Directory.Delete(d, True)
+        End Try
+    End Sub
+
     Private Shared Function Solve(code As String) As String
         Dim f = Cmd.Open(Of Global.plugin.FormProg)(Cmd.Main().ToolStripButton_Prog)
         Try
