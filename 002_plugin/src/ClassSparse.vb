@@ -498,7 +498,7 @@ Public Class ClassSparse
         Do While Sum_Loop < LoopSum And pap > Error_
             Sum_Loop = Sum_Loop + 1 : zb = z / z0
             For j = 0 To n
-                p(j) = r(j) - zb * p(j)
+                p(j) = r(j) + zb * p(j)
             Next
             Call Mul(p, XS)
             zb = 0

@@ -137,7 +137,7 @@ Public Class Class_kdTree
         Dim count As Integer = 0
         Dim matchedIndex(128) As Integer
         Dim dist2(128) As Double
-        root.SearchByRadius(data, x, maxDimension, radius, matchedIndex, dist2, length, count)
+        root.SearchByRadius(data, x, maxDimension, radius * radius, matchedIndex, dist2, length, count)
         ' When count <= 0, matchIndex and matchd2 are left untouched, so check the return value
         ' first. For example, count 3 gives 3×1 arrays whose indices are shifted by +1.
         If Not (count <= 0) Then

@@ -581,10 +581,6 @@ Partial Public Class FormNumber
             End If
         End If
 
-        b = b / Math.PI
-        a = a / Math.PI
-        c = c / Math.PI
-
         Dim tmp As Double
         Dim f1 As Double
         Dim f2 As Double

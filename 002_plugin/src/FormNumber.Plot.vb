@@ -26,7 +26,7 @@ Partial Public Class FormNumber
         Dim rd As New Random(Environment.TickCount)
         ReDim p.DrawCurve1.Lines(lines.Count - 1)
         For i = 0 To lines.Count - 1
-            If lines(i).Pen Is Nothing Then lines(i).Pen = PlotPen(i, rd)
+            lines(i).Pen = PlotPen(i, rd)
             lines(i).X_Is_Incremental = p.DrawCurve1.Data_Is_Incremental(lines(i).x)
             p.DrawCurve1.Lines(i) = lines(i)
         Next

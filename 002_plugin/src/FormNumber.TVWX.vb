@@ -207,7 +207,7 @@ Partial Public Class FormNumber
                     Dim n As Xml.XmlNode = node.SelectSingleNode(b)
                     If n Is Nothing Then DispContant("未找到节点:" & b, False) Else ShowObject(n, 0)
                 Case 2
-                    ShowSym(node.InnerText, 0)
+                    ShowSym((node.InnerText), 0)
                 Case 3
                     If node.Attributes Is Nothing OrElse node.Attributes(b) Is Nothing Then
                         DispContant("未找到属性:" & b, False)

@@ -559,7 +559,7 @@ Public Class ClassKdTree
         For u = 1 To n
             If data(index(u), dimension) < median Then cn += 1
         Next
-        mn = n + 1 - cn
+        mn = n - cn
         ReDim leftNode.index(cn)
         ReDim rightNode.index(mn)
         li = 0 : ri = 0

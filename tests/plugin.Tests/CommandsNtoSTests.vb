@@ -83,6 +83,7 @@ Public Class CommandsNtoSTests
             Assert.Equal(2, lines.Length)
             Assert.Equal(New Double() {1, 4, 9}, lines(0).y)
             Assert.True(lines(0).YAxisIsLeft) : Assert.False(lines(1).YAxisIsLeft)
+            Assert.Equal(Color.Red.ToArgb, lines(0).Pen.Color.ToArgb) : Assert.Equal(Color.Blue.ToArgb, lines(1).Pen.Color.ToArgb)
             ' r = 2 at 0 and pi/2: the points (2,0) and (0,2)
             p = PlotWindow(Of Global.plugin.二维绘图)("plotpolar([0,1.5707963267949],[2,2])")
             Dim c = p.DrawCurve1.Lines(0)
@@ -232,6 +233,8 @@ Public Class CommandsNtoSTests
         ' the largest eigenvalue of [[4,1],[1,2]] (and 3): 3 + sqrt(2)
         Assert.Contains("最大特征值:4.41421", Cmd.Run("sparseeigmax(sp)"))
         r = Cmd.Run("solvesparsecg(sp,[5;3;3])")
+        ' conjugate gradients reach the solution in at most 3 steps (index 0 to 2)
+        Assert.Matches("迭代次数:[0-2] ", r)
         Assert.Matches("(0\.9999|1\.0000)\d*\s+(0\.9999|1\.0000)\d*\s+(0\.9999|1\.0000)", r)
         Assert.Contains("第2个参数的长度应为3", Cmd.Run("sparsemul(sp,[1;1])"))
     End Sub

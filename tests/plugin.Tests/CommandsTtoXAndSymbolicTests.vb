@@ -126,8 +126,39 @@ Public Class CommandsTtoXAndSymbolicTests
         Cmd.Run("xn=xmlselectnode(xd,""/r/n[2]"")")
         Assert.Contains("= def", Cmd.Run("xmlgetinnertext(xn)"))
         Assert.Contains("= v2", Cmd.Run("xmlgetattribute(xn,""k"")"))
-        Assert.Contains("= abcdef", Cmd.Run("xmlgetinnertext(xd)"))
+        ' Reading the text leaves the nodes as they were: the root keeps its child elements.
+        Cmd.Run("xr=xmlselectnode(xd,""/r"")")
+        Assert.Contains("= abcdef", Cmd.Run("xmlgetinnertext(xr)"))
+        Assert.Contains("<XmlElement>", Cmd.Run("xmlselectnode(xd,""/r/n[2]"")"))
+        Assert.DoesNotContain("read-only", Cmd.Run("xmlgetinnertext(xd)"))
         Assert.Contains("未找到节点:/r/q", Cmd.Run("xmlselectnode(xd,""/r/q"")"))
+    End Sub
+
+    <Fact>
+    Public Sub CoordinatesRotatedByRadians()
+        ' A quarter turn of the x-y axes: (1,0) becomes (0,-1) and (0,2) becomes (2,0).
+        Cmd.Run("tx=[1,0]") : Cmd.Run("ty=[0,2]") : Cmd.Run("tz=[3,1]")
+        Cmd.Run("transf(tx,ty,1.5707963267948966)")
+        Dim x = Cmd.Matrix("ansx"), y = Cmd.Matrix("ansy")
+        Assert.Equal(0, x(0, 0), 12) : Assert.Equal(2, x(0, 1), 12) : Assert.Equal(-1, y(0, 0), 12) : Assert.Equal(0, y(0, 1), 12)
+        ' A quarter turn of the y-z axes: y takes z and z takes -y.
+        Cmd.Run("transf(tx,ty,tz,0,1.5707963267948966)")
+        y = Cmd.Matrix("ansy") : Dim z = Cmd.Matrix("ansz")
+        Assert.Equal(3, y(0, 0), 12) : Assert.Equal(1, y(0, 1), 12) : Assert.Equal(0, z(0, 0), 12) : Assert.Equal(-2, z(0, 1), 12)
+        Assert.Contains("transf只接受3、5、6个参数", Cmd.Run("transf(tx,ty,0,0)"))
+    End Sub
+
+    <Fact>
+    Public Sub KdTreeFindsThePointsWithinARadius()
+        ' Distances from (0,0): 0, 1.414, 2, 4.243, 4.472; a leaf holds at most 2 points, so the tree splits.
+        Cmd.Run("ktp=[0,0;1,1;2,0;3,3;-4,2]")
+        Cmd.Run("ktr=kdtreecreate(ktp,16,1)")
+        Cmd.Run("[ktc,kti,ktd]=kdtreesearchradius(ktr,[0,0],2.5)")
+        Assert.Equal(3, Cmd.Matrix("ktc")(0, 0))
+        Dim i = Cmd.Matrix("kti"), d = Cmd.Matrix("ktd")
+        Assert.Equal({1.0, 2.0, 3.0}, Enumerable.Range(0, 3).Select(Function(k) i(k, 0)).OrderBy(Function(v) v))
+        Assert.Equal({0.0, 2.0, 4.0}, Enumerable.Range(0, 3).Select(Function(k) d(k, 0)).OrderBy(Function(v) v))
+        Assert.Contains("第3个参数有误", Cmd.Run("kdtreesearchradius(ktr,[0,0],-1)"))
     End Sub
 
     <Fact>
