@@ -407,7 +407,7 @@ Partial Public Class FormNumber
       ' Both outputs are size×size and are shown as results 0 and 1.
       ReDim u(0 To nMax_, 0 To nMax_)
       ReDim v(0 To nMax_, 0 To nMax_)
-      matrixFunForPow(v_.K1(0, 0), size, u(0, 0), v(0, 0), n_.K1(0, 0))
+      If matrixFunForPow(v_.K1(0, 0), size, u(0, 0), v(0, 0), n_.K1(0, 0)) = 0 Then DispContant("矩阵函数计算失败", False) : Return
       ShowMatrix(u, 0)
       ShowMatrix(v, 1)
    End Sub

@@ -1,14 +1,14 @@
 /* Stand-in for the maker's native MathLib.dll: element-wise functions of ModuleFun2.vb
    (apiFun_*: sort, copy, one- and two-argument real functions, complex functions), handed on
-   to libm and GSL's special functions. Functions no served package offers and that are not
-   written here (DHT, Airy Gi/Hi and their derivatives, parabolic cylinder V)
-   give NaN. */
+   to libm, GSL's special functions and FFT, and libcerf's Faddeeva function. */
 #include "fun2.h"
 #include <gsl/gsl_sf.h>
 #include <gsl/gsl_errno.h>
 #include <gsl/gsl_integration.h>
 #include <gsl/gsl_randist.h>
 #include <gsl/gsl_rng.h>
+#include <gsl/gsl_fft_real.h>
+#include <cerf.h>
 #include <time.h>
 
 int f2_cmpd(const void *a, const void *b) { double x = *(const double *)a, y = *(const double *)b; return (x > y) - (x < y); }
@@ -20,14 +20,14 @@ double f2_median(double *x, int n)
 }
 
 enum { Abs = 0, ACos = 1, ACosh = 2, ACot = 3, ACoth = 4, ACsc = 5, ACsch = 6, Add = 7, AGM = 8, AiryAi = 9, Sin = 10,
-    AiryAiZero = 11, AiryBi = 12, AiryBiZero = 13, ASinh = 15, AngerJ = 18, ASec = 19, ASech = 20, ASin = 21, ATan = 22,
+    AiryAiZero = 11, AiryBi = 12, AiryBiZero = 13, AiryGi = 14, ASinh = 15, AiryHi = 16, AngerJ = 18, ASec = 19, ASech = 20, ASin = 21, ATan = 22,
     ATanh = 23, BernoulliNumber = 24, BesselI = 26, BesselJ = 27, BesselY = 28, Beta = 30, Ceiling = 33, Clausen = 34,
     ClausenC = 35, Atan2 = 36, ClausenS = 37, Cos = 38, Cosh = 39, CoshIntegral = 40, CosineIntegral = 41, Cot = 42,
-    Coth = 43, Csc = 44, Csch = 45, BarnesG = 46, Dawson = 47, BesselK = 48, DegreeToRadian = 49, DiffAiryAi = 51,
-    DiffAiryAiZero = 52, DiffAiryBi = 53, DiffAiryBiZero = 54, Digamma = 57, DirichletBeta = 58, DirichletEta = 59, EllipticE = 60,
+    Coth = 43, Csc = 44, Csch = 45, BarnesG = 46, Dawson = 47, BesselK = 48, DegreeToRadian = 49, DHT = 50, DiffAiryAi = 51,
+    DiffAiryAiZero = 52, DiffAiryBi = 53, DiffAiryBiZero = 54, DiffAiryGi = 55, DiffAiryHi = 56, Digamma = 57, DirichletBeta = 58, DirichletEta = 59, EllipticE = 60,
     EllipticF = 61, EllipticK = 62, EllipticPI = 63,
     Erf = 72, Erfc = 73, Erfi = 74, ExpIntegral = 75, ExpIntegralP = 76, ExpSign = 77, Floor = 78, FresnelC = 79, FresnelS = 80, Gamma = 81,
-    GoodwinStaton = 83, HurwitzZeta = 85, Hyperfactorial = 86, Exp = 103, JacobiTheta1 = 108, JacobiTheta4 = 111,
+    ParabolicCylinderV = 82, GoodwinStaton = 83, HurwitzZeta = 85, Hyperfactorial = 86, Exp = 103, JacobiTheta1 = 108, JacobiTheta4 = 111,
     JacobiZeta = 112, LambertW = 113, Lg = 114, LnBarnesG = 115, LnErfi = 116, LnGamma = 117, Sign = 118, Log = 119,
     LogIntegral = 120, LogSign = 121, Mod = 123, Mul = 124, ParabolicCylinderD = 126, ParabolicCylinderU = 127,
     Sech = 128, PolyLogarithm2 = 131, Pow = 132, RadianToDegree = 133, Round = 136, Rounding = 137, RoundZero = 138,
@@ -85,8 +85,9 @@ static double f2_integ(f2_kern f, const double *a, double lo, double hi)
     struct f2_ip q = { f, a };
     gsl_function F = { f2_icb, &q };
     double r, e;
-    if (isinf(hi)) gsl_integration_qagiu(&F, lo, 0, 1e-11, 2000, w, &r, &e);
-    else if (isinf(lo)) gsl_integration_qagi(&F, 0, 1e-11, 2000, w, &r, &e);
+    if (isinf(lo) && isinf(hi)) gsl_integration_qagi(&F, 0, 1e-11, 2000, w, &r, &e);
+    else if (isinf(hi)) gsl_integration_qagiu(&F, lo, 0, 1e-11, 2000, w, &r, &e);
+    else if (isinf(lo)) gsl_integration_qagil(&F, hi, 0, 1e-11, 2000, w, &r, &e);
     else gsl_integration_qags(&F, lo, hi, 0, 1e-11, 2000, w, &r, &e);
     return r;
 }
@@ -98,6 +99,10 @@ static double k_weber(double t, const double *a) { return sin(a[0] * t - a[1] * 
 static double k_struve(double t, const double *a) { return pow(1 - t * t, a[0] - 0.5) * (a[2] ? sinh(a[1] * t) : sin(a[1] * t)); }
 static double k_voigtK(double t, const double *a) { return a[1] / M_PI * exp(-t * t) / ((a[0] - t) * (a[0] - t) + a[1] * a[1]); }
 static double k_voigtL(double t, const double *a) { return (a[0] - t) / M_PI * exp(-t * t) / ((a[0] - t) * (a[0] - t) + a[1] * a[1]); }
+/* Scorer functions (a[1] = 1: derivative): Hi(x) = 1/pi int_0^inf exp(-t^3/3 + x t) dt, and for
+   x >= 0 Gi(x) = 1/pi int_0^inf sin(t^3/3 + x t) dt on the ray arg t = pi/6 */
+static double k_hi(double t, const double *a) { return (a[1] ? t : 1) * exp(-t * t * t / 3 + a[0] * t) / M_PI; }
+static double k_gi(double t, const double *a) { return (a[1] ? t : 1) * exp(-t * t * t / 3 - a[0] * t / 2) * sin(sqrt(3) / 2 * a[0] * t + (a[1] ? 5 : 1) * M_PI / 6) / M_PI; }
 
 static double f2_bernoulli(int n)
 {
@@ -114,17 +119,32 @@ static double f2_bernoulli(int n)
     r = b[n]; free(b);
     return r;
 }
-static double f2_lnbarnes(double x)      /* ln G(n) = sum_{k=1}^{n-2} ln k!, integer n >= 1 */
+/* ln|G(x)| of the Barnes G function, its sign in *sg. From x = 20 on the asymptotic series of
+   ln G(z + 1) (zeta'(-1) = -0.16542...); below, the Taylor series of ln G(1 + f), |f| <= 1/2,
+   carried to x by G(y + 1) = Gamma(y) G(y) */
+static double f2_lnbarnes(double x, int *sg)
 {
-    if (x < 1 || x != floor(x)) return NAN;
-    double s = 0;
-    for (int k = 1; k <= (int)x - 2; k++) s += gsl_sf_lnfact(k);
+    static const double B[] = { -1.0 / 30, 1.0 / 42, -1.0 / 30, 5.0 / 66, -691.0 / 2730, 7.0 / 6 };  /* B4 .. B14 */
+    double s = 0, g, z = x - 1, y, p;
+    *sg = 1;
+    if (x <= 0 && x == floor(x)) { *sg = 0; return -INFINITY; }
+    if (x >= 20) {
+        s = z * z / 2 * log(z) - 0.75 * z * z + z / 2 * log(2 * M_PI) - log(z) / 12 - 0.16542114370045092921;
+        for (int k = 1; k <= 6; k++) s += B[k - 1] / (4.0 * k * (k + 1) * pow(z, 2 * k));
+        return s;
+    }
+    z = x - round(x); p = -z * z;
+    s = z / 2 * log(2 * M_PI) - (z + (1 + M_EULER) * z * z) / 2;
+    for (int k = 2; k < 80 && p != 0; k++) { p *= -z; s += gsl_sf_zeta_int(k) * p / (k + 1); }
+    for (y = 1 + z; y < x - 0.5; y++) s += lgamma(y);
+    for (; y > x + 0.5; y--) { gsl_sf_result r; gsl_sf_lngamma_sgn_e(y - 1, &r, &g); s -= r.val; *sg *= g; }
     return s;
 }
-/* Faddeeva w(z) = K + iL for y > 0 */
+/* Faddeeva w(z) = K + iL (libcerf) for y >= 0; below the axis the integrals that define K and L */
 static double complex f2_w(double x, double y)
 {
     double a[2] = { x, y };
+    if (y >= 0) return w_of_z(x + I * y);
     return f2_integ(k_voigtK, a, -INFINITY, INFINITY) + I * f2_integ(k_voigtL, a, -INFINITY, INFINITY);
 }
 static double f2_theta(int k, double z, double q)
@@ -143,13 +163,34 @@ static double f2_theta(int k, double z, double q)
     }
     return s;
 }
-static double f2_pcD(double nu, double z)  /* D_nu(z) = 2^(nu/2) e^(-z^2/4) U(-nu/2, 1/2, z^2/2), z >= 0 */
+/* parabolic cylinder U(a, z) = D_(-a-1/2)(z): by Kummer's U for z >= 0, below by
+   U(a, 0) u1 + U'(a, 0) u2 with the even and odd solutions through Kummer's M */
+static double f2_pcU(double a, double z)
 {
-    if (z < 0) return NAN;
-    return pow(2, nu / 2) * exp(-z * z / 4) * gsl_sf_hyperg_U(-nu / 2, 0.5, z * z / 2);
+    double h = z * z / 2, e = exp(-z * z / 4);
+    if (z >= 0) return pow(2, -a / 2 - 0.25) * e * gsl_sf_hyperg_U(a / 2 + 0.25, 0.5, h);
+    return sqrt(M_PI) * e * (pow(2, -a / 2 - 0.25) * gsl_sf_gammainv(0.75 + a / 2) * gsl_sf_hyperg_1F1(a / 2 + 0.25, 0.5, h)
+                             - z * pow(2, 0.25 - a / 2) * gsl_sf_gammainv(0.25 + a / 2) * gsl_sf_hyperg_1F1(a / 2 + 0.75, 1.5, h));
+}
+/* discrete Hartley transform H_k = sum_j x_j cas(2 pi j k / n) = Re F_k - Im F_k (GSL's real FFT) */
+static void f2_dht(const double *x, int n, double *y)
+{
+    if (n <= 1) { if (n == 1) y[0] = x[0]; return; }
+    double *c = malloc(sizeof(double) * n);
+    memcpy(c, x, sizeof(double) * n);
+    gsl_fft_real_wavetable *wt = gsl_fft_real_wavetable_alloc(n);
+    gsl_fft_real_workspace *ws = gsl_fft_real_workspace_alloc(n);
+    gsl_fft_real_transform(c, 1, n, wt, ws);
+    y[0] = c[0];
+    for (int k = 1; k < n; k++) {             /* half-complex: Re F_j at 2j - 1, Im F_j at 2j */
+        int j = k <= n / 2 ? k : n - k;
+        double im = 2 * j < n ? c[2 * j] : 0;
+        y[k] = c[2 * j - 1] - (k > n / 2 ? -im : im);
+    }
+    gsl_fft_real_wavetable_free(wt); gsl_fft_real_workspace_free(ws); free(c);
 }
 
-double math_dirichletBeta(double s);      /* fun_special.c */
+double math_dirichletBeta(double s), math_ellipticK(double m), math_ellipticE(double m);      /* fun_special.c */
 double f2_fun1(double x, int tp)
 {
     static int once;
@@ -176,9 +217,17 @@ double f2_fun1(double x, int tp)
     case DiffAiryAiZero: return x >= 1 ? gsl_sf_airy_zero_Ai_deriv((unsigned)x) : NAN;
     case DiffAiryBiZero: return x >= 1 ? gsl_sf_airy_zero_Bi_deriv((unsigned)x) : NAN;
     case BernoulliNumber: return f2_bernoulli((int)x);
-    case BarnesG: return exp(f2_lnbarnes(x));
-    case LnBarnesG: return f2_lnbarnes(x);
-    case Hyperfactorial: { if (x < 0 || x != floor(x)) return NAN; double s = 0; for (int k = 2; k <= (int)x; k++) s += k * log(k); return exp(s); }
+    case AiryGi: case DiffAiryGi: case AiryHi: case DiffAiryHi: {   /* Gi + Hi = Bi */
+        double a[2] = { x, tp == DiffAiryGi || tp == DiffAiryHi };
+        if (tp == AiryGi || tp == DiffAiryGi) {
+            if (x >= 0) return f2_integ(k_gi, a, 0, INFINITY);
+            return (a[1] ? gsl_sf_airy_Bi_deriv(x, GSL_PREC_DOUBLE) : gsl_sf_airy_Bi(x, GSL_PREC_DOUBLE)) - f2_integ(k_hi, a, 0, INFINITY);
+        }
+        return f2_integ(k_hi, a, 0, INFINITY);
+    }
+    case BarnesG: { int sg; double l = f2_lnbarnes(x, &sg); return sg * exp(l); }
+    case LnBarnesG: { int sg; double l = f2_lnbarnes(x, &sg); return sg < 0 ? NAN : l; }
+    case Hyperfactorial: { int sg; double l = f2_lnbarnes(x + 1, &sg); return x > -1 ? exp(x * lgamma(x + 1) - l) : NAN; }  /* H(x) = Gamma(x+1)^x / G(x+1) */
     case CoshIntegral: return gsl_sf_Chi(x);
     case CosineIntegral: return gsl_sf_Ci(x);
     case SineIntegral: return gsl_sf_Si(x);
@@ -188,7 +237,7 @@ double f2_fun1(double x, int tp)
     case DirichletBeta: return math_dirichletBeta(x);
     case DirichletEta: return gsl_sf_eta(x);
     case Zeta: return gsl_sf_zeta(x);
-    case EllipticK: return gsl_sf_ellint_Kcomp(sqrt(x), GSL_PREC_DOUBLE);   /* parameter m = k^2 */
+    case EllipticK: return math_ellipticK(x);   /* parameter m = k^2 */
     case Erf: return erf(x);
     case Erfc: return erfc(x);
     case Erfi: return 2 / sqrt(M_PI) * exp(x * x) * gsl_sf_dawson(x);
@@ -210,7 +259,8 @@ double f2_fun1(double x, int tp)
 /* fun_special.c's incomplete elliptic integrals (GSL's Carlson forms; amplitude phi, parameter
    m = k^2, characteristic n) and generalised exponential integral, shared so both paths agree */
 double math_ellipticF(double phi, double m), math_ellipticE2(double phi, double m);
-double math_ellipticPI2(double n, double m), math_expIntegralP(double p, double x);
+double math_ellipticPI2(double n, double m), math_expIntegralP(double p, double x), math_hurwitzZeta(double s, double a);
+double math_BesselJ(double v, double x), math_BesselY(double v, double x), math_BesselI(double v, double x), math_BesselK(double v, double x);
 double f2_fun2(double a, double x, int tp)
 {
     double p[3] = { a, x, 0 };
@@ -224,13 +274,13 @@ double f2_fun2(double a, double x, int tp)
     case Atan2: return atan2(a, x);
     case Beta: return gsl_sf_beta(a, x);
     case AGM: { double u = a, v = x; for (int i = 0; i < 60 && fabs(u - v) > 1e-16 * fabs(u); i++) { double t = (u + v) / 2; v = sqrt(u * v); u = t; } return u; }
-    case BesselJ: return gsl_sf_bessel_Jnu(a, x);
-    case BesselY: return gsl_sf_bessel_Ynu(a, x);
-    case BesselI: return a == floor(a) ? gsl_sf_bessel_In((int)a, x) : gsl_sf_bessel_Inu(a, x);
-    case BesselK: return gsl_sf_bessel_Knu(fabs(a), x);
-    case SphericalBesselJ: return gsl_sf_bessel_jl((int)a, x);
-    case SphericalBesselY: return gsl_sf_bessel_yl((int)a, x);
-    case HurwitzZeta: return gsl_sf_hzeta(a, x);
+    case BesselJ: return math_BesselJ(a, x);       /* negative orders and arguments as fun_special.c */
+    case BesselY: return math_BesselY(a, x);
+    case BesselI: return math_BesselI(a, x);
+    case BesselK: return math_BesselK(a, x);
+    case SphericalBesselJ: return (x < 0 && ((int)a & 1) ? -1 : 1) * gsl_sf_bessel_jl((int)a, fabs(x));   /* j_l(-x) = (-1)^l j_l(x) */
+    case SphericalBesselY: return (x < 0 && !((int)a & 1) ? -1 : 1) * gsl_sf_bessel_yl((int)a, fabs(x));
+    case HurwitzZeta: return math_hurwitzZeta(a, x);
     case Clausen: case ClausenS:  /* Sl/Cl of order a at x by the Fourier series */
     case ClausenC: {
         if (tp == Clausen && a == 2) return gsl_sf_clausen(x);
@@ -239,17 +289,19 @@ double f2_fun2(double a, double x, int tp)
         return s;
     }
     case JacobiTheta1: case JacobiTheta1 + 1: case JacobiTheta1 + 2: case JacobiTheta4: return f2_theta(tp - JacobiTheta1 + 1, x, a);
-    case JacobiZeta: { double k = sqrt(x); return gsl_sf_ellint_E(a, k, GSL_PREC_DOUBLE) - gsl_sf_ellint_Ecomp(k, GSL_PREC_DOUBLE) / gsl_sf_ellint_Kcomp(k, GSL_PREC_DOUBLE) * gsl_sf_ellint_F(a, k, GSL_PREC_DOUBLE); }
+    case JacobiZeta: return math_ellipticE2(a, x) - math_ellipticE(x) / math_ellipticK(x) * math_ellipticF(a, x);
     case EllipticF: return math_ellipticF(a, x);      /* F(phi | m); one argument: phi = pi/2 */
     case EllipticE: return math_ellipticE2(a, x);     /* E(phi | m) */
     case EllipticPI: return math_ellipticPI2(a, x);   /* complete PI(n | m) */
     case ExpIntegralP:                                /* E_p(x), integer order by GSL's E_n */
         return a >= 0 && a == floor(a) && a < 1e6 ? gsl_sf_expint_En((int)a, x) : math_expIntegralP(a, x);
-    case ParabolicCylinderD: return f2_pcD(a, x);
-    case ParabolicCylinderU: return f2_pcD(-a - 0.5, x);
+    case ParabolicCylinderD: return f2_pcU(-a - 0.5, x);
+    case ParabolicCylinderU: return f2_pcU(a, x);
+    case ParabolicCylinderV: return gsl_sf_gamma(0.5 + a) / M_PI * (sin(M_PI * a) * f2_pcU(a, x) + f2_pcU(a, -x));
     case AngerJ: return f2_integ(k_anger, p, 0, M_PI);
     case WeberE: return f2_integ(k_weber, p, 0, M_PI);
     case StruveH: case StruveL:
+        if (x < 0 && a == floor(a)) return ((int)a & 1 ? 1 : -1) * f2_fun2(a, -x, tp);   /* (-1)^(a+1) at -x */
         p[2] = tp == StruveL;
         return 2 * pow(x / 2, a) / (sqrt(M_PI) * tgamma(a + 0.5)) * f2_integ(k_struve, p, 0, 1);
     case VoightK: return creal(f2_w(a, x));
@@ -262,7 +314,12 @@ double f2_fun2(double a, double x, int tp)
     return NAN;
 }
 
-API void apiFun_calcFun(double *x, int32_t n, double *y, uint8_t tp) { for (int i = 0; i < n; i++) y[i] = f2_fun1(x[i], tp); }
+/* element by element; DHT transforms the whole array */
+API void apiFun_calcFun(double *x, int32_t n, double *y, uint8_t tp)
+{
+    if (tp == DHT) f2_dht(x, n, y);
+    else for (int i = 0; i < n; i++) y[i] = f2_fun1(x[i], tp);
+}
 /* a scalar on either side is paired with every element of the other */
 API void apiFun_calcFun2(double *x, int32_t nx, double *y, int32_t ny, double *z, uint8_t tp)
 {

@@ -1,5 +1,6 @@
 /* Stand-in for the maker's native MathLib.dll: matrix decompositions and matrix functions
-   (SVD, EVD, eigenvalues, Schur, det, rank, Sylvester, A X B + C X D = G), handed on to GSL. */
+   (SVD, EVD, eigenvalues, Schur, det, rank, Sylvester, A X B + C X D = G), handed on to GSL;
+   the matrix functions computed on the Schur form. */
 #include "fun2.h"
 #include <gsl/gsl_linalg.h>
 #include <gsl/gsl_eigen.h>
@@ -208,8 +209,229 @@ static uint8_t f2_matfun(double *A, int n, double *re, double *im, int tp, doubl
     gsl_permutation_free(pm);
     return ok;
 }
-API uint8_t matrixFunByPlural(double *A, int32_t n, double *re, double *im, uint8_t tp) { return f2_matfun(A, n, re, im, tp, 0); }
-API uint8_t matrixFunForPow(double *A, int32_t n, double *re, double *im, double v) { return f2_matfun(A, n, re, im, -1, v); }
+
+/* Matrix functions that hold for matrices that are not diagonalisable: A = Q T Q^H with T the
+   complex Schur form (GSL's real Schur form, its 2 x 2 blocks split by Givens rotations), f(T)
+   from exp (scaling and squaring), sqrt (Bjorck-Hammarling recurrence) and log (inverse scaling
+   and squaring), the other functions from these. Codes as APIFunType_E. */
+enum { mACos = 1, mACosh = 2, mACot = 3, mACoth = 4, mSin = 10, mASinh = 15, mASin = 21, mATan = 22, mATanh = 23,
+       mCos = 38, mCosh = 39, mCot = 42, mCoth = 43, mExp = 103, mLog = 119, mSinh = 141, mSqrt = 147, mTan = 151, mTanh = 152 };
+typedef double complex dc;
+static dc *cm_new(int n) { return calloc((size_t)n * n, sizeof(dc)); }
+static double cm_norm(int n, const dc *a)
+{
+    double m = 0;
+    for (int i = 0; i < n; i++) { double s = 0; for (int j = 0; j < n; j++) s += cabs(a[i * n + j]); if (s > m) m = s; }
+    return m;
+}
+static void cm_mul(int n, const dc *a, const dc *b, dc *c)   /* c = a b, c may be a or b */
+{
+    dc *t = cm_new(n);
+    for (int i = 0; i < n; i++) for (int k = 0; k < n; k++) if (a[i * n + k] != 0) for (int j = 0; j < n; j++) t[i * n + j] += a[i * n + k] * b[k * n + j];
+    memcpy(c, t, sizeof(dc) * n * n); free(t);
+}
+static void cm_lin(int n, dc *r, dc p, const dc *x, dc q, const dc *y, dc d)   /* r = p x + q y + d I */
+{
+    for (int i = 0; i < n * n; i++) r[i] = p * x[i] + (y ? q * y[i] : 0) + (i % (n + 1) == 0 ? d : 0);
+}
+static int cm_inv(int n, const dc *a, dc *r)     /* upper triangular inverse */
+{
+    dc *t = cm_new(n);
+    for (int j = 0; j < n; j++) {
+        if (a[j * n + j] == 0) { free(t); return 0; }
+        t[j * n + j] = 1 / a[j * n + j];
+        for (int i = j - 1; i >= 0; i--) { dc s = 0; for (int k = i + 1; k <= j; k++) s += a[i * n + k] * t[k * n + j]; t[i * n + j] = -s / a[i * n + i]; }
+    }
+    memcpy(r, t, sizeof(dc) * n * n); free(t);
+    return 1;
+}
+static int cm_sqrt(int n, const dc *a, dc *u)     /* upper triangular principal square root */
+{
+    dc *t = cm_new(n);
+    for (int j = 0; j < n; j++) {
+        t[j * n + j] = csqrt(a[j * n + j]);
+        for (int i = j - 1; i >= 0; i--) {
+            dc s = a[i * n + j], d = t[i * n + i] + t[j * n + j];
+            for (int k = i + 1; k < j; k++) s -= t[i * n + k] * t[k * n + j];
+            if (d == 0 && s != 0) { free(t); return 0; }
+            t[i * n + j] = d == 0 ? 0 : s / d;
+        }
+    }
+    memcpy(u, t, sizeof(dc) * n * n); free(t);
+    return 1;
+}
+static void cm_exp(int n, const dc *a, dc *e)
+{
+    double nm = cm_norm(n, a);
+    int s = nm > 0.5 ? (int)ceil(log2(nm / 0.5)) : 0;
+    dc *x = cm_new(n), *t = cm_new(n);
+    cm_lin(n, x, ldexp(1, -s), a, 0, NULL, 0);
+    cm_lin(n, t, 0, x, 0, NULL, 1);
+    cm_lin(n, e, 0, x, 0, NULL, 1);
+    for (int k = 1; k < 40 && cm_norm(n, t) > 1e-18 * cm_norm(n, e); k++) { cm_mul(n, t, x, t); cm_lin(n, t, 1.0 / k, t, 0, NULL, 0); cm_lin(n, e, 1, e, 1, t, 0); }
+    for (int k = 0; k < s; k++) cm_mul(n, e, e, e);
+    free(x); free(t);
+}
+static int cm_log(int n, const dc *a, dc *l)
+{
+    dc *x = cm_new(n), *s = cm_new(n), *p = cm_new(n), *s2 = cm_new(n);
+    int k = 0, ok = 1;
+    memcpy(x, a, sizeof(dc) * n * n);
+    for (int i = 0; i < n; i++) if (a[i * n + i] == 0) ok = 0;
+    for (;;) {                                      /* square roots until the eigenvalues are near 1 */
+        double d = 0;
+        for (int i = 0; i < n; i++) if (cabs(x[i * n + i] - 1) > d) d = cabs(x[i * n + i] - 1);
+        if (!ok || (d < 0.1 && cm_norm(n, x) < 4) || k > 60) break;
+        ok = cm_sqrt(n, x, x); k++;
+    }
+    if (ok) {                                       /* log X = 2 atanh S, S = (X - I)(X + I)^-1 */
+        cm_lin(n, p, 1, x, 0, NULL, 1);
+        ok = cm_inv(n, p, p);
+        cm_lin(n, s, 1, x, 0, NULL, -1);
+        cm_mul(n, s, p, s);
+        cm_mul(n, s, s, s2);
+        memcpy(p, s, sizeof(dc) * n * n);
+        cm_lin(n, l, 0, s, 0, NULL, 0);
+        for (int j = 0; j < 200 && cm_norm(n, p) > 1e-18 * cm_norm(n, l); j++) { cm_lin(n, l, 1, l, 2.0 / (2 * j + 1), p, 0); cm_mul(n, p, s2, p); }
+        cm_lin(n, l, ldexp(1, k), l, 0, NULL, 0);
+    }
+    free(x); free(s); free(p); free(s2);
+    return ok;
+}
+/* f(T) for upper triangular T; tp < 0: T^p */
+static int cm_fun(int n, const dc *t, dc *f, int tp, double p)
+{
+    dc *a = cm_new(n), *b = cm_new(n);
+    int ok = 1;
+    switch (tp) {
+    case mExp: cm_exp(n, t, f); break;
+    case mLog: ok = cm_log(n, t, f); break;
+    case mSqrt: ok = cm_sqrt(n, t, f); break;
+    case mSin: case mCos: case mSinh: case mCosh: {        /* from exp(+-iT) or exp(+-T) */
+        dc u = tp == mSin || tp == mCos ? I : 1;
+        cm_lin(n, a, u, t, 0, NULL, 0); cm_exp(n, a, a);
+        cm_lin(n, b, -u, t, 0, NULL, 0); cm_exp(n, b, b);
+        if (tp == mCos || tp == mCosh) cm_lin(n, f, 0.5, a, 0.5, b, 0);
+        else cm_lin(n, f, 0.5 / u, a, -0.5 / u, b, 0);
+        break;
+    }
+    case mTan: case mCot: case mTanh: case mCoth: {
+        int s = tp == mTan || tp == mCot ? mSin : mSinh, c = s == mSin ? mCos : mCosh;
+        ok = cm_fun(n, t, a, tp == mTan || tp == mTanh ? s : c, 0) && cm_fun(n, t, b, tp == mTan || tp == mTanh ? c : s, 0) && cm_inv(n, b, b);
+        cm_mul(n, a, b, f);
+        break;
+    }
+    case mASin: case mACos:                         /* asin T = -i log(iT + sqrt(I - T^2)) */
+        cm_mul(n, t, t, a); cm_lin(n, a, -1, a, 0, NULL, 1);
+        ok = cm_sqrt(n, a, a); cm_lin(n, a, 1, a, I, t, 0);
+        ok = ok && cm_log(n, a, a);
+        cm_lin(n, f, tp == mASin ? -I : I, a, 0, NULL, tp == mASin ? 0 : M_PI / 2);
+        break;
+    case mASinh:                                    /* log(T + sqrt(T^2 + I)) */
+        cm_mul(n, t, t, a); cm_lin(n, a, 1, a, 0, NULL, 1);
+        ok = cm_sqrt(n, a, a); cm_lin(n, a, 1, a, 1, t, 0);
+        ok = ok && cm_log(n, a, f);
+        break;
+    case mACosh:                                    /* log(T + sqrt(T + I) sqrt(T - I)) */
+        cm_lin(n, a, 1, t, 0, NULL, 1); cm_lin(n, b, 1, t, 0, NULL, -1);
+        ok = cm_sqrt(n, a, a) && cm_sqrt(n, b, b);
+        cm_mul(n, a, b, a); cm_lin(n, a, 1, a, 1, t, 0);
+        ok = ok && cm_log(n, a, f);
+        break;
+    case mATan: case mATanh:                        /* atanh T = (log(I + T) - log(I - T)) / 2, atan T = -i atanh(iT) */
+        cm_lin(n, b, tp == mATan ? I : 1, t, 0, NULL, 0);
+        cm_lin(n, a, 1, b, 0, NULL, 1); cm_lin(n, b, -1, b, 0, NULL, 1);
+        ok = cm_log(n, a, a) && cm_log(n, b, b);
+        cm_lin(n, f, tp == mATan ? -0.5 * I : 0.5, a, tp == mATan ? 0.5 * I : -0.5, b, 0);
+        break;
+    case mACot: case mACoth:
+        ok = cm_inv(n, t, a) && cm_fun(n, a, f, tp == mACot ? mATan : mATanh, 0);
+        break;
+    default:
+        if (tp >= 0) ok = 0;
+        else { ok = cm_log(n, t, a); cm_lin(n, a, p, a, 0, NULL, 0); cm_exp(n, a, f); }   /* T^p = exp(p log T) */
+    }
+    free(a); free(b);
+    return ok;
+}
+/* A = Q T Q^H, T upper triangular: GSL's real Schur form, each 2 x 2 block made triangular by a
+   complex Givens rotation */
+static void cm_schur(const double *A, int n, dc *t, dc *q)
+{
+    gsl_matrix *a = f2_mat(A, n, n), *z = gsl_matrix_alloc(n, n);
+    gsl_vector_complex *e = gsl_vector_complex_alloc(n);
+    gsl_eigen_nonsymm_workspace *w = gsl_eigen_nonsymm_alloc(n);
+    gsl_eigen_nonsymm_params(1, 0, w);
+    gsl_eigen_nonsymm_Z(a, e, z, w);
+    for (int i = 0; i < n * n; i++) { t[i] = i / n > i % n + 1 ? 0 : a->data[i]; q[i] = z->data[i]; }
+    for (int m = n - 1; m > 0; m--) {
+        dc x = t[m * n + m - 1];
+        if (x == 0) continue;
+        dc p = t[(m - 1) * n + m - 1], r = t[(m - 1) * n + m], d = t[m * n + m];
+        dc mu = (p + d) / 2 + csqrt((p - d) * (p - d) / 4 + r * x) - d;
+        double h = hypot(cabs(mu), cabs(x));
+        dc c = mu / h, s = x / h;
+        for (int j = m - 1; j < n; j++) {
+            dc u = t[(m - 1) * n + j], v = t[m * n + j];
+            t[(m - 1) * n + j] = conj(c) * u + conj(s) * v; t[m * n + j] = -s * u + c * v;
+        }
+        for (int i = 0; i < n; i++)
+            for (dc *g = i <= m ? t : q; g; g = g == t ? q : NULL) {
+                dc u = g[i * n + m - 1], v = g[i * n + m];
+                g[i * n + m - 1] = u * c + v * s; g[i * n + m] = -u * conj(s) + v * conj(c);
+            }
+        t[m * n + m - 1] = 0;
+    }
+    gsl_eigen_nonsymm_free(w); gsl_matrix_free(a); gsl_matrix_free(z); gsl_vector_complex_free(e);
+}
+/* f(A) = Q f(T) Q^H; a real A whose real eigenvalues f maps to reals has a real f(A). Falls back
+   on the eigen decomposition where f(T) has no value (a power of a singular matrix) */
+static uint8_t f2_matfun2(double *A, int n, double *re, double *im, int tp, double p)
+{
+    dc *t = cm_new(n), *q = cm_new(n), *f = cm_new(n);
+    cm_schur(A, n, t, q);
+    int ok = cm_fun(n, t, f, tp, p), real = 1;
+    if (ok) {
+        for (int i = 0; i < n; i++) {
+            dc l = t[i * n + i], v = tp < 0 ? cpow(l, p) : f2_cfun(l, tp);
+            if (cimag(l) == 0 && cimag(v) != 0) real = 0;
+        }
+        cm_mul(n, q, f, f);
+        for (int i = 0; i < n; i++) for (int j = 0; j < n; j++) {
+            dc s = 0;
+            for (int k = 0; k < n; k++) s += f[i * n + k] * conj(q[j * n + k]);
+            re[i * n + j] = creal(s); im[i * n + j] = real ? 0 : cimag(s);
+        }
+    }
+    free(t); free(q); free(f);
+    return ok || f2_matfun(A, n, re, im, tp, p);
+}
+/* integer powers by repeated squaring (the inverse for negative powers) */
+static uint8_t f2_matpowi(double *A, int n, double *re, double *im, double v)
+{
+    gsl_matrix *a = f2_mat(A, n, n), *r = gsl_matrix_alloc(n, n), *t = gsl_matrix_alloc(n, n);
+    int ok = 1, sg;
+    if (v < 0) {
+        gsl_permutation *pm = gsl_permutation_alloc(n);
+        gsl_linalg_LU_decomp(a, pm, &sg);
+        for (int i = 0; i < n; i++) if (gsl_matrix_get(a, i, i) == 0) ok = 0;
+        if (ok) { gsl_linalg_LU_invert(a, pm, t); gsl_matrix_memcpy(a, t); }
+        gsl_permutation_free(pm);
+    }
+    gsl_matrix_set_identity(r);
+    for (double e = fabs(v); ok && e >= 1; e = floor(e / 2)) {
+        if (fmod(e, 2) == 1) { gsl_blas_dgemm(CblasNoTrans, CblasNoTrans, 1, r, a, 0, t); gsl_matrix_memcpy(r, t); }
+        gsl_blas_dgemm(CblasNoTrans, CblasNoTrans, 1, a, a, 0, t); gsl_matrix_memcpy(a, t);
+    }
+    if (ok) { f2_out(r, re); memset(im, 0, sizeof(double) * n * n); }
+    gsl_matrix_free(a); gsl_matrix_free(r); gsl_matrix_free(t);
+    return ok;
+}
+API uint8_t matrixFunByPlural(double *A, int32_t n, double *re, double *im, uint8_t tp) { return f2_matfun2(A, n, re, im, tp, 0); }
+API uint8_t matrixFunForPow(double *A, int32_t n, double *re, double *im, double v)
+{
+    return v == floor(v) && fabs(v) < 1e15 ? f2_matpowi(A, n, re, im, v) : f2_matfun2(A, n, re, im, -1, v);
+}
 
 /* real Schur form A = U T U^T */
 API void matrixSchur(double *src, double *outT, double *outU, int32_t n)

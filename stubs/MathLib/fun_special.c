@@ -80,7 +80,22 @@ API double math_wrightBessel(double a, double b, double x) {
 
 /* zeta family */
 API double math_zeta(double x) { return gsl_sf_zeta(x); }
-API double math_hurwitzZeta(double s, double a) { return gsl_sf_hzeta(s, a); }
+/* GSL's for s > 1; for s < -5 Hurwitz's series zeta(1 - t, a) = 2 Gamma(t) / (2 pi)^t sum cos(pi t / 2 - 2 pi n a) / n^t
+   (0 < a <= 1); otherwise Euler-Maclaurin summation after 10 terms, B_2j/(2j)! = (-1)^(j+1) 2 zeta(2j)/(2 pi)^2j */
+API double math_hurwitzZeta(double s, double a) {
+  if (s > 1 || a <= 0) return gsl_sf_hzeta(s, a);
+  double r = 0, w = a + 10, f = s * pow(w, -s - 1);
+  if (s < -5) {
+    for (; a > 1; a--) r -= pow(a - 1, -s);
+    for (int n = 1; n < 2000; n++) r += 2 * tgamma(1 - s) / pow(2 * M_PI, 1 - s) * cos(M_PI * (1 - s) / 2 - 2 * M_PI * n * a) / pow(n, 1 - s);
+    return r;
+  }
+  for (int k = 0; k < 10; k++) r += pow(a + k, -s);
+  r += pow(w, 1 - s) / (s - 1) + pow(w, -s) / 2;
+  for (int j = 1; j <= 12; f *= (s + 2 * j - 1) * (s + 2 * j) / (w * w), j++)
+    r += ((j & 1) ? 2 : -2) * gsl_sf_zeta_int(2 * j) / pow(2 * M_PI, 2 * j) * f;
+  return r;
+}
 API double math_dirichletEta(double x) { return gsl_sf_eta(x); }
 /* alternating series sum (-1)^k (2k+1)^-s by Cohen-Villegas-Zagier, functional equation below 0 */
 API double math_dirichletBeta(double s) {
@@ -239,6 +254,7 @@ F2(math_jacobiEllipticCn, u, k, elj(u, k, 2)) F2(math_jacobiEllipticDn, u, k, el
 /* Bessel functions of real order */
 static int isint(double v) { return v == floor(v) && fabs(v) < 1e6; }
 static double bes(int kind, double v, double x) {
+  if (x == 0 && kind == 0 && (v >= 0 || isint(v))) return v == 0;   /* J_0(0) = 1, J_n(0) = 0 */
   if (isint(v) && x < 0 && kind < 3) { int n = (int)fabs(v); double r = bes(kind, v, -x); return kind == 0 || kind == 2 ? ((n & 1) ? -r : r) : NAN; }
   if (v < 0) {
     double a = -v, s = sin(M_PI * a), c = cos(M_PI * a);

@@ -455,4 +455,50 @@ Public Class CommandsAtoLTests
         NearAll({0, 0, 0, 0, 1, 2, 0, 3, 4}, Cmd.Matrix("kk"), 0)
         Assert.Contains("该Kakuro无解", Cmd.Run("kakuro([-1,300,400;3,0,0;7,0,0])"))
     End Sub
+
+    ' ---- issue 25: special functions and matrix functions of the stand-in ----
+
+    <Fact>
+    Public Sub BarnesGOfRealArguments()
+        Cmd.Run("zg1=barnesg(4.5)") : Near(4.18625325896958, Cmd.Matrix("zg1")(0, 0))
+        Cmd.Run("zg2=lnbarnesg(3.5)") : Near(0.230832521272679, Cmd.Matrix("zg2")(0, 0))
+        Assert.Contains("BarnesG只接受1个参数", Cmd.Run("barnesg(4.5,1)"))
+    End Sub
+
+    <Fact>
+    Public Sub HartleyTransformOfTheWholeVector()
+        Cmd.Run("zh=dht([1,2,3,4])") : NearAll({10, -4, -2, 0}, Cmd.Matrix("zh"))
+    End Sub
+
+    <Fact>
+    Public Sub ScorerFunctionsAndParabolicCylinderV()
+        Cmd.Run("zs1=airygi(-2.5)") : Near(-0.550265343738617, Cmd.Matrix("zs1")(0, 0))
+        Cmd.Run("zs2=airyhidiff(-3)") : Near(0.0295867742675062, Cmd.Matrix("zs2")(0, 0))
+        Cmd.Run("zs3=paraboliccylinderv(0.3,-1.2)") : Near(0.991811330990378, Cmd.Matrix("zs3")(0, 0))
+        Assert.Contains("AiryGi函数只接受1个参数", Cmd.Run("airygi(1,2)"))
+    End Sub
+
+    <Fact>
+    Public Sub VoigtFunctionsIntegrateOverTheWholeLine()
+        ' Re and Im of the Faddeeva function w(1 + 0.5i)
+        Cmd.Run("zv1=voigtfunk(1,0.5)") : Near(0.354900332867578, Cmd.Matrix("zv1")(0, 0))
+        Cmd.Run("zv2=voigtfunl(1,0.5)") : Near(0.342871719131101, Cmd.Matrix("zv2")(0, 0))
+    End Sub
+
+    <Fact>
+    Public Sub MatrixFunctionsOfMatricesNotDiagonalisable()
+        Cmd.Run("zm1=powm([1,1;0,1],5)") : NearAll({1, 5, 0, 1}, Cmd.Matrix("zm1"))
+        Cmd.Run("zm2=sqrtm([1,1;0,1])") : NearAll({1, 0.5, 0, 1}, Cmd.Matrix("zm2"))
+        Cmd.Run("zm3=sinm([0,1;0,0])") : NearAll({0, 1, 0, 0}, Cmd.Matrix("zm3"))
+        ' no square root of a nilpotent Jordan block, no inverse of a singular matrix
+        Assert.Contains("矩阵函数计算失败", Cmd.Run("sqrtm([0,1;0,0])"))
+        Assert.Contains("矩阵函数计算失败", Cmd.Run("powm([1,1;1,1],-1)"))
+    End Sub
+
+    <Fact>
+    Public Sub SpecialFunctionsBeyondGslsDomains()
+        Cmd.Run("zz1=hurwitzzeta(0.5,2)") : Near(-2.46035450880959, Cmd.Matrix("zz1")(0, 0))
+        Cmd.Run("zz2=elliptick(-1)") : Near(1.31102877714606, Cmd.Matrix("zz2")(0, 0))
+        Cmd.Run("zz3=besselj(0,0)") : Near(1, Cmd.Matrix("zz3")(0, 0))
+    End Sub
 End Class
