@@ -390,6 +390,8 @@ Public Class FormOptFun
 
         ' A flag of 0 means normalization failed; k is then not shown.
         Dim flag = data_normEllipse(s(0), model(0, 0), offsets(0, 0), k(0))
+        ' The fit gives x^2, xy, y^2, x, y, 1; the model shown is s1x^2+s2y^2+2s3xy+2s4x+2s5y+s6.
+        s = {s(0), s(2), s(1) / 2, s(3) / 2, s(4) / 2, s(5)}
 
         Dim str As New System.Text.StringBuilder
         Dim v As New System.Text.StringBuilder

@@ -146,9 +146,9 @@ API void filterByEKF(double *x, double *y, int32_t n, double a, double b, double
         y[i] = h * s;
     }
 }
-/* Savitzky-Golay: local polynomial of degree m fitted over 2n+1 points, weighted by
-   a^|k| (a = 1: plain least squares) */
-API void filterBySavitzkyGolay(double *x, double *y, int32_t len, double a, int32_t n, int32_t m)
+/* Savitzky-Golay: local polynomial of degree m (the caller's fit order, its n) fitted over the
+   2n+1 points of half-width n (the caller's m), weighted by a^|k| (a = 1: plain least squares) */
+API void filterBySavitzkyGolay(double *x, double *y, int32_t len, double a, int32_t m, int32_t n)
 {
     int w = 2 * n + 1;
     if (m >= w) m = w - 1;
@@ -226,25 +226,34 @@ API void data_InvShift(double *src, double *dst, int32_t n)
     for (int i = 0; i < n; i++) dst[i] = y[i] - (i >= 1 ? y[i - 1] : 0) + (i >= 2 ? y[i - 2] : 0);
     free(y);
 }
-/* r(i) = x(i) - (x(i-1) + ... + x(i-n) + 1), the missing terms before the start are 0 */
+/* removes the least-squares polynomial trend of order n (0: the mean, 1: a line) from the
+   sequence of size values, taken against their index */
 API void data_Detrend(double *src, double *dst, int32_t size, int32_t n)
 {
-    double *t = malloc(sizeof(double) * size);
+    if (size < 1 || n < 0) return;
+    int c = n + 1 > size ? size : n + 1;
+    double *M = malloc(sizeof(double) * size * c), *a = malloc(sizeof(double) * c), h = (size - 1) / 2.0;
+    for (int i = 0; i < size; i++)
+        for (int k = 0; k < c; k++) M[i * c + k] = pow(h > 0 ? (i - h) / h : 0, k);
+    f2_lsqsolve(M, size, c, src, a);
     for (int i = 0; i < size; i++) {
-        double s = 1;
-        for (int k = 1; k <= n && i - k >= 0; k++) s += src[i - k];
-        t[i] = src[i] - s;
+        double t = 0;
+        for (int k = 0; k < c; k++) t += a[k] * M[i * c + k];
+        dst[i] = src[i] - t;
     }
-    memcpy(dst, t, sizeof(double) * size); free(t);
+    free(M); free(a);
 }
-/* running integral with step w: trapezoid for odd n, Simpson (where possible) for even n */
+/* running integral of a signal sampled at the frequency w (step 1 / w) by the trapezoid rule,
+   starting at 0; n integrations in turn (2: the integral of the integral) */
 API void data_Integral(double *src, double *dst, double w, int32_t size, int32_t n)
 {
+    if (size < 1) return;
     double *t = malloc(sizeof(double) * size);
-    for (int i = 0; i < size; i++) {
-        if (i == 0) { t[0] = 0; continue; }
-        if (n % 2 == 0 && i >= 2) t[i] = t[i - 2] + w / 3 * (src[i - 2] + 4 * src[i - 1] + src[i]);
-        else t[i] = t[i - 1] + w / 2 * (src[i - 1] + src[i]);
+    memcpy(t, src, sizeof(double) * size);
+    for (int k = 0; k < n; k++) {
+        double prev = t[0];
+        t[0] = 0;
+        for (int i = 1; i < size; i++) { double v = t[i]; t[i] = t[i - 1] + (prev + v) / (2 * w); prev = v; }
     }
     memcpy(dst, t, sizeof(double) * size); free(t);
 }
@@ -501,7 +510,9 @@ static double f2_net1(double x, int tp)
     case 90: return erf(x);
     case 91: return x * tanh(log1p(exp(x)));
     case 92: return x > 2 ? 1 : x >= 0 ? x - x * x / 4 : x >= -2 ? x + x * x / 4 : -1;
+    case 94: return x > 1 ? 1 : x < -1 ? -1 : x;                /* the clipping line at 1 */
     case 95: return x > 0 ? 1 : -1;
+    case 101: return x * tanh(exp(x));
     }
     return NAN;
 }
@@ -536,13 +547,15 @@ API void math_netFunByOneVar(double *x, int32_t n, double *y, uint8_t tp)
         case 81: y[i] = exp(x[i] - mx) / se; break;
         case 88: y[i] = q ? (x[i] - m) / q : 0; break;
         case 89: y[i] = mx > mn ? (x[i] - mn) / (mx - mn) : 0; break;
+        case 99: { int k = (int)lround(sqrt(n)); y[i] = k * k == n ? (x[i] - x[i % k * k + i / k]) / 2 : NAN; } break;  /* (X - X')/2 */
         default: y[i] = f2_net1(x[i], tp);
         }
 }
 API void math_netFunByTwoVar(double a, double *x, int32_t n, double *y, uint8_t tp) { for (int i = 0; i < n; i++) y[i] = f2_net2(a, x[i], tp); }
 
-/* ---- lending rate: the rate r per time unit at which the payments (money + charge at times
-   index_i) repay vsum less the charge taken at the start; repeatRate 0 simple, 1 compound.
+/* ---- lending rate: the yearly rate r at which the payments (money + charge at times index_i,
+   counted in the time unit: 3 years, 2 months, 1 days, 0 weeks) repay vsum less the charge taken
+   at the start; repeatRate 0 simple, 1 compound.
    lendMoney receives the balance still owed after each payment. Returns -1 when no rate fits. */
 struct f2_lend { double *t, *pay; int n; double net; int comp; };
 static double f2_lendf(double r, void *p)
@@ -554,22 +567,23 @@ static double f2_lendf(double r, void *p)
 }
 API double money_calcLendingRate(double *index, double *pay, double *charge, double *lend, int32_t num, double vsum, double vcharge, uint8_t comp, uint8_t unit)
 {
-    double *p = malloc(sizeof(double) * num);
-    for (int i = 0; i < num; i++) p[i] = pay[i] + charge[i];
-    struct f2_lend L = { index, p, num, vsum - vcharge, comp };
+    double *p = malloc(sizeof(double) * num), *ty = malloc(sizeof(double) * (num > 0 ? num : 1));
+    double yf = unit == 3 ? 1 : unit == 2 ? 1 / 12.0 : unit == 1 ? 1 / 365.0 : 7 / 365.0;
+    for (int i = 0; i < num; i++) { p[i] = pay[i] + charge[i]; ty[i] = index[i] * yf; }
+    struct f2_lend L = { ty, p, num, vsum - vcharge, comp };
     double lo = -0.99, hi = 1, r = -1;
+    for (int i = 0; i < num; i++) if (!comp && ty[i] > 1) lo = fmax(lo, -0.99 / ty[i]);   /* 1 + r t stays positive */
     while (f2_lendf(hi, &L) > 0 && hi < 1e6) hi *= 2;
     if (f2_lendf(lo, &L) * f2_lendf(hi, &L) <= 0) {
         for (int k = 0; k < 200; k++) { double m = (lo + hi) / 2; if ((f2_lendf(m, &L) > 0) == (f2_lendf(lo, &L) > 0)) lo = m; else hi = m; }
         r = (lo + hi) / 2;
         double bal = vsum - vcharge, t0 = 0;
         for (int i = 0; i < num; i++) {
-            double dt = index[i] - t0;
+            double dt = ty[i] - t0;
             bal = (comp ? bal * pow(1 + r, dt) : bal * (1 + r * dt)) - p[i];
-            lend[i] = bal; t0 = index[i];
+            lend[i] = bal; t0 = ty[i];
         }
     }
-    (void)unit;
-    free(p);
+    free(p); free(ty);
     return r;
 }

@@ -1,11 +1,12 @@
 /* Stand-in for the maker's native MathLib.dll: FIR/IIR filter design and filtering (fir_*,
    filter_*): windowed-sinc FIR design, least-squares FIR fitting, Butterworth/Chebyshev I/II/
    Bessel IIR design by analog prototype + bilinear transform (roots via GSL), and the
-   frequency-response error used by the filter optimiser. Windows not written here
-   (Dolph-Chebyshev, confined Gaussian, GPA, ultraspherical) fall back to Hamming. */
+   frequency-response error used by the filter optimiser. The GPA window, whose definition the
+   callers do not give, falls back to Hamming. */
 #include "fun2.h"
 #include <gsl/gsl_poly.h>
 #include <gsl/gsl_sf_bessel.h>
+#include <gsl/gsl_sf_gegenbauer.h>
 
 typedef struct {
     double fs, f, flo, fhi, wp[8], norm; int nwp, type, win, order, fir, nh, na, nb;
@@ -14,17 +15,24 @@ typedef struct {
     double *sw, *sh; int nsamp, up, down; double imw;
 } f2_fir;
 
-API void *fir_Create(void) { f2_fir *p = calloc(1, sizeof(f2_fir)); p->fs = 1; p->f = 0.25; p->flo = 0.1; p->fhi = 0.3; p->win = 10; p->fir = 1; p->order = 31; p->wp[0] = 0.5; p->norm = 1; return p; }
+API void *fir_Create(void) { f2_fir *p = calloc(1, sizeof(f2_fir)); p->fs = 1; p->f = 0.25; p->flo = 0.1; p->fhi = 0.3; p->win = 10; p->fir = 1; p->order = 31; p->wp[0] = 0.54; p->norm = 1; return p; }
 API void *filter_Create(void) { return fir_Create(); }
 API void fir_setSamplingFrequency(void *p, double f) { ((f2_fir *)p)->fs = f; }
 API void fir_setLimitFrequency(void *p, double f) { ((f2_fir *)p)->f = f; }
 API void fir_setLowLimitFrequency(void *p, double f) { ((f2_fir *)p)->flo = f; }
 API void fir_setHighLimitFrequency(void *p, double f) { ((f2_fir *)p)->fhi = f; }
 API void fir_setType(void *p, uint8_t t) { ((f2_fir *)p)->type = t; }
-API void fir_setWindow(void *p, uint8_t t) { ((f2_fir *)p)->win = t; }
+/* a new window starts from its own parameters (a1, a2 of the window page) */
+API void fir_setWindow(void *p, uint8_t t)
+{
+    f2_fir *q = p;
+    static const double a1[25] = { 0, 0.16, 0, 0, 0.1, 0, 100, 0, 0.4, 0, 0.54, 0, 2, 5, 0, 0, 0, 0.1, 1, 0, 0, 0, 0.5, 1, 0 };
+    if (t < 25 && t != 5 && t != 9) { q->wp[0] = a1[t]; q->wp[1] = t == 23 ? 100 : 0; q->nwp = 1 + (t == 6 || t == 23); }
+    q->win = t;
+}
 API void fir_setWindowParam(void *p, double v) { ((f2_fir *)p)->wp[0] = v; ((f2_fir *)p)->nwp = 1; }
 API void fir_setWindowParam2(void *p, double *v, int32_t n) { f2_fir *q = p; q->nwp = n > 8 ? 8 : n; memcpy(q->wp, v, sizeof(double) * q->nwp); }
-API double fir_getWindowParam(void *p, int32_t id) { return id >= 0 && id < 8 ? ((f2_fir *)p)->wp[id] : NAN; }
+API double fir_getWindowParam(void *p, int32_t id) { return id >= 1 && id <= 8 ? ((f2_fir *)p)->wp[id - 1] : NAN; }   /* a1 .. a8 */
 API void fir_setMethod(void *p, uint8_t m) { ((f2_fir *)p)->fir = m; }
 API void fir_setFilterOrder(void *p, int32_t n) { ((f2_fir *)p)->order = n; }
 API int32_t fir_getCoefficientSize(void *p) { f2_fir *q = p; return q->fir ? q->nh : (q->na > q->nb ? q->na : q->nb); }
@@ -66,13 +74,42 @@ static void f2_norm(f2_fir *q)
 }
 API void fir_norm(void *p, double norm) { f2_fir *q = p; q->norm = norm; f2_norm(q); }
 
+/* Dolph-Chebyshev (mu = 0) and ultraspherical windows: the inverse transform of
+   C_{N-1}^mu(x0 cos(pi k / N)), scaled to 1 at the centre; T_{N-1} for mu = 0 */
+static double f2_gegen(double mu, int n, double x)
+{
+    if (mu != 0) return mu > -0.5 ? gsl_sf_gegenpoly_n(n, mu, x) : NAN;
+    return fabs(x) <= 1 ? cos(n * acos(x)) : (x > 0 || n % 2 == 0 ? 1 : -1) * cosh(n * acosh(fabs(x)));
+}
+static double f2_ultra(double mu, double x0, int i, int N)
+{
+    double s = 0, c = 0, t = i - (N - 1) / 2.0, t0 = N % 2 ? 0 : 0.5;
+    for (int k = 0; k < N; k++) {
+        double pk = f2_gegen(mu, N - 1, x0 * cos(M_PI * k / N));
+        s += pk * cos(2 * M_PI * k * t / N); c += pk * cos(2 * M_PI * k * t0 / N);
+    }
+    return c ? s / c : 1;
+}
 static double f2_win(f2_fir *q, int i, int N)
 {
     double x = N > 1 ? (double)i / (N - 1) : 0.5, t = 2 * M_PI * x, a = q->wp[0], c = x - 0.5;
     switch (q->win) {
     case 0: return 0.62 - 0.48 * fabs(c) + 0.38 * cos(2 * M_PI * c);
-    case 1: return 0.42 - 0.5 * cos(t) + 0.08 * cos(2 * t);
+    case 1: return (1 - a) / 2 - 0.5 * cos(t) + a / 2 * cos(2 * t);
     case 2: return 0.35875 - 0.48829 * cos(t) + 0.14128 * cos(2 * t) - 0.01168 * cos(3 * t);
+    case 4: {                                             /* approximate confined Gaussian, sigma_t = a1 */
+        double L = N, st = a > 0 ? a : 0.1;
+#define G(v) exp(-pow(((v) - (N - 1) / 2.0) / (2 * L * st), 2))
+        return G(i) - G(-0.5) * (G(i + L) + G(i - L)) / (G(-0.5 + L) + G(-0.5 - L));
+#undef G
+    }
+    /* Dolph-Chebyshev: a1 the side-lobe level in dB; ultraspherical: mu = a1, and x0 that of a
+       Dolph-Chebyshev window with side lobes at a2 dB */
+    case 6: case 23: {
+        double at = q->win == 6 ? a : q->wp[1], mu = q->win == 6 ? 0 : a;
+        if (N < 2) return 1;
+        return f2_ultra(mu, cosh(acosh(pow(10, fabs(at > 0 ? at : 100) / 20)) / (N - 1)), i, N);
+    }
     case 3: return 0.3635819 - 0.4891775 * cos(t) + 0.1365995 * cos(2 * t) - 0.0106411 * cos(3 * t);
     case 5: { double s = 0; for (int k = 0; k < q->nwp; k++) s += (k % 2 ? -1 : 1) * q->wp[k] * cos(k * t); return q->nwp ? s : 1; }
     case 7: return 0.21557895 - 0.41663158 * cos(t) + 0.277263158 * cos(2 * t) - 0.083578947 * cos(3 * t) + 0.006947368 * cos(4 * t);
@@ -92,6 +129,7 @@ static double f2_win(f2_fir *q, int i, int N)
     case 24: return 1 - 4 * c * c;
     case 255: return 1;                                   /* no window */
     }
+    if (q->win == 10) return a - (1 - a) * cos(t);
     return 0.54 - 0.46 * cos(t);
 }
 /* windowed-sinc design with order taps (cut-offs normalised by the sampling frequency) */
@@ -135,7 +173,8 @@ API uint8_t fir_filter(void *p, double *x, double *y, int32_t n)
     memcpy(y, t, sizeof(double) * n); free(t);
     return 1;
 }
-/* least-squares FIR from sample pairs: dst = conv(src, h); tp is ignored (L2) */
+/* least-squares FIR from sample pairs: dst = conv(src, h); tp 0: even-symmetric taps
+   (h[k] = h[N-1-k]), 1: odd-symmetric (h[k] = -h[N-1-k]), else unrestricted */
 API void fir_lineSolverClear(void *p) { f2_fir *q = p; free(q->S); free(q->D); q->S = q->D = NULL; q->ns = 0; }
 API void fir_addSample(void *p, double *src, double *dst, int32_t n)
 {
@@ -154,8 +193,14 @@ API double fir_solveByLineFIRSolver(void *p, uint8_t tp)
         for (int i = 0; i < nc; i++)
             for (int k = 0; k < N && k <= i; k++) M[(size_t)(s * nc + i) * N + k] = q->S[s * nc + i - k];
     q->h = realloc(q->h, sizeof(double) * N); q->nh = N; q->fir = 1;
-    double e = f2_lsqsolve(M, r, N, q->D, q->h);
-    free(M);
+    int m = tp == 0 ? (N + 1) / 2 : tp == 1 ? N / 2 : N, sg = tp == 1 ? -1 : 1;
+    double *R = calloc((size_t)r * m, sizeof(double)), *u = malloc(sizeof(double) * m);
+    for (size_t i = 0; i < (size_t)r; i++)
+        for (int j = 0; j < m; j++)
+            R[i * m + j] = M[i * N + j] + (m < N && j != N - 1 - j ? sg * M[i * N + N - 1 - j] : 0);
+    double e = f2_lsqsolve(R, r, m, q->D, u);
+    for (int j = 0; j < N; j++) q->h[j] = m == N ? u[j] : j < m ? u[j] : N - 1 - j < m ? sg * u[N - 1 - j] : 0;
+    free(M); free(R); free(u);
     return e * e;
 }
 

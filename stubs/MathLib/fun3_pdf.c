@@ -214,13 +214,17 @@ API void pdfManger_getSortPDF(mgr_t *m, uint64_t *outPtr, double *outEr)
   free(ix); pthread_mutex_unlock(&m->mx);
 }
 
-/* ---- kernel density estimate: the sample x_i given with the error calls are the kernel centres ---- */
+/* ---- kernel density estimate: the sample x_i given with the error calls are the kernel centres;
+   they are its parameters. An estimator made by its kernel type (not Auto) holds three centres,
+   at 0 until kdesetparam gives them. ---- */
 typedef struct { int type, n, byW; double w, r, *c; char *expr; } kde_t;
 static void kde_fin(kde_t *k) { free(k->c); free(k->expr); }
 API void *pdfManger_createKDEFun(uint8_t tp)
 {
   if (tp > 7 && tp != 100) return NULL;
-  kde_t *k = NEW3(kde_t, kde_fin); k->type = tp ? tp : 1; return k;
+  kde_t *k = NEW3(kde_t, kde_fin); k->type = tp ? tp : 1;
+  if (tp) { k->n = 3; k->c = calloc(3, sizeof(double)); }
+  return k;
 }
 static double kde_h(const kde_t *k)   /* the width set, the data range over the ratio set, else Silverman's rule */
 {

@@ -236,4 +236,62 @@ Public Class FilterNetworkTests
             f.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub SavitzkyGolayTakesOrderAndHalfWidthAsShown()
+        Cmd.Run("sgt=[0;1;0;2;0;3;1;4;2;5;3;6;2;5;1;4;0;3;0;2]")
+        Dim f = Cmd.Open(Of Global.plugin.FormFIR)(Cmd.Main().ToolStripButton_FIR)
+        Try
+            f.ComboBox_dispVar.SelectedItem = "sgt"
+            WaitDrawn(f)
+            ' cubic fits over 13 and 15 points (half-widths 6 and 7), the ends mirrored
+            f.ComboBox_Method.SelectedIndex = 3
+            Assert.Equal(3.55944056, Filtered(f)(9), 7)
+            f.NumericUpDown_SGFilter_m.Value = 7
+            Assert.Equal(3.74751131, Filtered(f)(9), 7)
+            Assert.Equal(0.37466063, Filtered(f)(0), 7)
+        Finally
+            WaitDrawn(f)
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DolphChebyshevWindowDesignsItsTaps()
+        ' An impulse gives the 61 taps: sinc(k/2)/2 times chebwin(61, at), scaled to a DC gain of 1.
+        Cmd.Run("fimp=[1;zeros(69,1)]")
+        Dim f = Cmd.Open(Of Global.plugin.FormFIR)(Cmd.Main().ToolStripButton_FIR)
+        Try
+            f.ComboBox_Var.SelectedItem = "fimp"
+            f.NumericUpDown_SampleF.Value = 1000
+            f.NumericUpDown_LimitF.Value = 250
+            f.NumericUpDown_FilterNum.Value = 60
+            f.ComboBox_FilterType.SelectedIndex = 0
+            f.ComboBox_WindowType.SelectedIndex = 6
+            Assert.Equal("100", f.TextBox_window_a1.Text)
+            For Each c In {New Double() {100, 0.0000101837, -0.1006177343}, New Double() {60, 0.0002436779, -0.1028823757}}
+                f.TextBox_window_a1.Text = c(0).ToString
+                WaitDrawn(f)
+                Using d As New Dialogs()
+                    f.Button_windowFun.PerformClick()
+                    Dim y = Filtered(f)
+                    Assert.Equal(c(1), y(1), 9) : Assert.Equal(c(2), y(27), 9)
+                End Using
+            Next
+        Finally
+            WaitDrawn(f)
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NetworkFunctionsOfOneVariable()
+        ' x tanh(e^x); the line clipped at 1; the antisymmetric part (X - X')/2 of a square matrix
+        Dim r = Cmd.Run("netfunbyxtanhexp([-1,0.5])")
+        Assert.Contains("-0.3521354905", r) : Assert.Contains("0.4643409705", r)
+        r = Cmd.Run("netfunbylline([-2,0.3,4])")
+        Assert.Contains("-1.00000000", r) : Assert.Contains("0.3000000", r) : Assert.DoesNotContain("4.00", r)
+        Assert.Contains("-0.50000000", Cmd.Run("netfunbyantisym([1,2;3,4])"))
+        Assert.Contains("仅接收1个参数", Cmd.Run("netfunbylline([1,2],3)"))
+    End Sub
 End Class

@@ -333,4 +333,79 @@ Public Class StatisticsDataWindowTests
             f.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub DetrendRemovesTheLeastSquaresPolynomial()
+        ' A line leaves zeros; order 1 of 2,7,1,8,2,8 leaves the residuals of its fitted line
+        ' (the first -23/21), order 0 the deviations from the mean 14/3.
+        Cmd.Run("dz=datadetrend([1,3,5,7,9])")
+        Assert.All(Cmd.Matrix("dz").Cast(Of Double), Sub(v) Assert.Equal(0.0, v, 12))
+        Assert.Contains("-1.0952380952", Cmd.Run("datadetrend([2,7,1,8,2,8])"))
+        Assert.Contains("-2.6666666666", Cmd.Run("datadetrend([2,7,1,8,2,8],0)"))
+        Assert.Contains("第2个参数有误", Cmd.Run("datadetrend([1,2,3],-1)"))
+    End Sub
+
+    <Fact>
+    Public Sub DataIntegralTakesTheSamplingRateAndTheCount()
+        ' Sampled at 2 per unit, integrated twice by the trapezoid rule from 0: 0, 1/16, 1/2, 33/16, 6.
+        Dim r = Cmd.Run("dataintegral([0,1,4,9,16],2,2)")
+        Assert.Contains("0.0625000000", r) : Assert.Contains("2.0625000000", r) : Assert.Contains("6.0000000000", r)
+        Assert.Contains("0.7500000000", Cmd.Run("dataintegral([1,1,1,1,1],4)"))
+        Assert.Contains("第2个参数有误", Cmd.Run("dataintegral([1,2],1)"))
+    End Sub
+
+    <Fact>
+    Public Sub KernelDensityMadeByItsType()
+        ' Gaussian kernels of width 0.5 on 0, 1 and 3: f(0.5) = (phi(1) + phi(1) + phi(5)) / 1.5.
+        Cmd.Run("kt=kdeinitbytype(3)")
+        Assert.Contains("3.000", Cmd.Run("kdegetparamsize(kt)"))
+        Cmd.Run("kdesetparam(kt,[0,1,3])")
+        Cmd.Run("kdesetwidth(kt,0.5)")
+        Assert.Contains("0.3226286238", Cmd.Run("kdecalcpdf(kt,0.5)"))
+        Assert.Contains("参数个数有误", Cmd.Run("kdesetparam(kt,[1,2])"))
+    End Sub
+
+    <Fact>
+    Public Sub EllipseFitShowsTheWindowsCoefficients()
+        ' x = 1 + 3cos(t)cos30 - sin(t)sin30, y = -2 + 3cos(t)sin30 + sin(t)cos30: in the window's
+        ' s1x^2+s2y^2+2s3xy+2s4x+2s5y+s6 = 0, s2/s1 = 7/3, s3/s1 = -2/sqrt(3), s6/s1 = 11.952135.
+        Cmd.Run("elr=[3.59807621135,-0.5;2.48356391649,-0.326967392524;0.5,-1.13397459622;-1.19067069768,-2.44828773608]")
+        Cmd.Run("elr=[elr;-1.59807621135,-3.5;-0.483563916494,-3.67303260748;1.5,-2.86602540378;3.19067069768,-1.55171226392]")
+        Dim f = Cmd.Open(Of Global.plugin.FormOptFun)(Cmd.Main().ToolStripMenuItem13)
+        Try
+            f.ComboBox_xy.Text = "elr"
+            f.Button_run.PerformClick()
+            Dim v = f.RichTextBox_tip.Lines.Where(Function(l) l.Contains("=")).ToDictionary(Function(l) l.Split("="c)(0).Trim, Function(l) Double.Parse(l.Split("="c)(1)))
+            Assert.Equal(7 / 3, v("s2") / v("s1"), 6)
+            Assert.Equal(-2 / Math.Sqrt(3), v("s3") / v("s1"), 6)
+            Assert.Equal(11.952135, v("s6") / v("s1"), 5)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LendingRateIsYearlyWhateverTheTimeUnit()
+        ' 1000 lent, 1100 paid back after 12 months: 10% a year simple; 1210 after 24 months: 10%
+        ' a year compound; 1100 after 365 days: 10% a year.
+        Dim f = Cmd.Open(Of Global.plugin.FormMoney)(Cmd.Main().贷款计算)
+        Try
+            f.TabControl1.SelectedTab = f.TabPage2
+            f.ComboBox_sumMoney.Text = "1000"
+            f.ComboBox_ServceCharge.Text = "0"
+            f.NumericUpDown_SumNum.Value = 1
+            For Each c In {New String() {"1", "12", "1100", "10"}, New String() {"1", "24", "1210", "10"}, New String() {"2", "365", "1100", "10"}}
+                f.ComboBox_timeType.SelectedIndex = CInt(c(0))
+                f.RadioButton1.Checked = c(1) = "24"
+                f.RadioButton_SimpleRate.Checked = c(1) <> "24"
+                With f.ListView_calcRate.Items(0)
+                    .SubItems(0).Text = c(1) : .SubItems(1).Text = "0" : .SubItems(2).Text = c(2)
+                End With
+                f.Button1.PerformClick()
+                Assert.Equal(CDbl(c(3)), Double.Parse(f.TextBox_rRate.Text.TrimEnd("%"c)), 6)
+            Next
+        Finally
+            f.Close()
+        End Try
+    End Sub
 End Class
