@@ -626,8 +626,8 @@ Public Class ClassFEM
 #Region "各点应变"
 
     ''' <summary>
-    ''' Strain per element is 0.25 × (sum of B over the 16 sample points) · u, where u = (Ux1, Uy1,
-    ''' ..., Ux4, Uy4).
+    ''' Strain per element is the mean of B over the 16 sample points (their sum / 16) · u, where
+    ''' u = (Ux1, Uy1, ..., Ux4, Uy4).
     ''' </summary>
     Sub GetStrain(ByRef Node As Class_FEM_Node(), ByRef Element As Class_FEM_Element(), ByRef Thickness As Double)
         '获得节点应变，Element中的Node()应当有数据，其中节点求解出了位移值
@@ -706,17 +706,17 @@ Public Class ClassFEM
             For m = 1 To 8
                 T34 += BU(1, m) * U(m)
             Next
-            Element(i).Strain_X = T34 * 0.25
+            Element(i).Strain_X = T34 / 16
             T34 = 0
             For m = 1 To 8
                 T34 += BU(2, m) * U(m)
             Next
-            Element(i).Strain_Y = T34 * 0.25
+            Element(i).Strain_Y = T34 / 16
             T34 = 0
             For m = 1 To 8
                 T34 += BU(3, m) * U(m)
             Next
-            Element(i).Strain_XY = T34 * 0.25
+            Element(i).Strain_XY = T34 / 16
             Element(i).StrainMainFirst = (Element(i).Strain_X + Element(i).Strain_Y + Math.Sqrt((Element(i).Strain_X - Element(i).Strain_Y) ^ 2 + Element(i).Strain_XY ^ 2 * 4)) * 0.5
 
         Next
@@ -746,7 +746,7 @@ Public Class ClassFEM
                 e.Stress_XY = Kv(3, 1) * e.Strain_X + Kv(3, 2) * e.Strain_Y + Kv(3, 3) * e.Strain_XY
 
                 e.StressMaxShear = Math.Sqrt((e.Stress_X - e.Stress_Y) ^ 2 / 4 + e.Stress_XY ^ 2)
-                e.StressMisses = 2 ^ 0.5 * e.StressMaxShear
+                e.StressMisses = Math.Sqrt(e.Stress_X ^ 2 - e.Stress_X * e.Stress_Y + e.Stress_Y ^ 2 + 3 * e.Stress_XY ^ 2)
                 e.StressMainFirst = (e.Stress_X + e.Stress_Y) / 2 + e.StressMaxShear
             Next
         Else
@@ -764,7 +764,9 @@ Public Class ClassFEM
                 e.Stress_XY = Kv(3, 1) * e.Strain_X + Kv(3, 2) * e.Strain_Y + Kv(3, 3) * e.Strain_XY
 
                 e.StressMaxShear = Math.Sqrt((e.Stress_X - e.Stress_Y) ^ 2 / 4 + e.Stress_XY ^ 2)
-                e.StressMisses = 2 ^ 0.5 * e.StressMaxShear
+                ' Von Mises with the out-of-plane stress σz = v(σx + σy) that plane strain holds.
+                j = e.Material_v * (e.Stress_X + e.Stress_Y)
+                e.StressMisses = Math.Sqrt(((e.Stress_X - e.Stress_Y) ^ 2 + (e.Stress_Y - j) ^ 2 + (j - e.Stress_X) ^ 2) / 2 + 3 * e.Stress_XY ^ 2)
                 e.StressMainFirst = (e.Stress_X + e.Stress_Y) / 2 + e.StressMaxShear
             Next
         End If

@@ -32,9 +32,11 @@ Public Class FormCapture
         MyClass.Width = width_
         MyClass.Height = height_
         Run()
+        ' Shown first: under Mono a layout while the form is being shown again would shrink
+        ' the anchored tree to nothing if it were already visible.
+        MyClass.Show()
         Button_cap.Visible = True
         TreeView_.Visible = True
-        MyClass.Show()
     End Sub
 
     Private Sub PictureBox__MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox_.MouseMove

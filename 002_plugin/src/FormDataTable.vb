@@ -170,6 +170,6 @@ Public Class FormDataTable
             Next x
         Next i
         vRes.ok = True
-        Dispose()
+        DialogResult = DialogResult.OK
     End Sub
 End Class

@@ -47,7 +47,8 @@ Public Class FormImageLabel
         End If
         src = tmp_bit
         ' The picture box gets a copy so crosshairs drawn by MoveXY never touch the stored bitmap.
-        obj.Image = src.Clone()
+        ' New Bitmap makes it 32-bit: Mono draws no 24-bit RGB image (a common PNG) on screen.
+        obj.Image = New Bitmap(src)
     End Sub
 
     Private Sub ToolStripButton_Open_Click(sender As Object, e As EventArgs) Handles ToolStripButton_Open.Click
@@ -60,7 +61,7 @@ Public Class FormImageLabel
     Private Sub MoveXY(ByRef bit As Bitmap, ByRef obj As PictureBox)
         If bit Is Nothing Then Return
         If mx_ >= bit.Width Or my_ >= bit.Height Then Return
-        Dim tmp_bit As Bitmap = bit.Clone()
+        Dim tmp_bit As Bitmap = New Bitmap(bit)
         Dim g = Graphics.FromImage(tmp_bit)
         g.DrawLine(pen_, mx_, 0, mx_, tmp_bit.Height)
         g.DrawLine(pen_, 0, my_, tmp_bit.Width, my_)

@@ -115,6 +115,10 @@ Public Class UtilityWindowTests
                 Assert.Equal(n.x * 0.001, n.Ux, 9)
                 Assert.Equal(-0.00025 * n.y, n.Uy, 9)
             Next
+            ' σx = 1: εx = σ/E, von Mises σ, largest shear σ/2 in each element.
+            For Each el In CType(Field(f, "Element"), Global.plugin.Class_FEM_Element())
+                Assert.Equal({0.001, 1, 1, 0.5}, {el.Strain_X, el.Stress_X, el.StressMisses, el.StressMaxShear}.Select(Function(v) Math.Round(v, 9)))
+            Next
         Finally
             f.Close()
             Directory.Delete(d, True)
@@ -199,7 +203,8 @@ Public Class UtilityWindowTests
         Dim d = TempDir()
         Dim img = Path.Combine(d, "two.png")
         Dim txt = Path.Combine(d, "labels.txt")
-        Using b As New Bitmap(60, 40)
+        ' 24-bit RGB, as most PNGs are.
+        Using b As New Bitmap(60, 40, Imaging.PixelFormat.Format24bppRgb)
             Using g = Graphics.FromImage(b)
                 g.Clear(Color.Red)
                 g.FillRectangle(Brushes.Blue, 30, 0, 30, 40)
@@ -214,6 +219,11 @@ Public Class UtilityWindowTests
             End Using
             Using dl As New Dialogs(PickFile(img))
                 f.ToolStripButton_Open.PerformClick()
+            End Using
+            ' The image is drawn on the screen.
+            f.PictureBox_Src.Refresh()
+            Using shot = New Global.plugin.ClassMatrix().ImageCaptureScreen(f.PictureBox_Src.PointToScreen(Point.Empty).X + 5, f.PictureBox_Src.PointToScreen(Point.Empty).Y + 5, 1, 1)
+                Assert.Equal(Color.Red.ToArgb, shot.GetPixel(0, 0).ToArgb)
             End Using
             ' The point sampled is 10 px up-left of the pointer.
             Threading.Thread.Sleep(80)
@@ -537,12 +547,34 @@ Public Class UtilityWindowTests
         End Try
     End Sub
 
+    ' ---------- 表格数据转换: a table with axis row and column becomes (row, column, value) rows ----------
+    <Fact>
+    Public Sub TableConversionLeavesMainWindowEnabled()
+        Dim main = Cmd.Main()
+        Using dl As New Dialogs(Function(w As Form) As Boolean
+                                    Dim t = TryCast(w, Global.plugin.FormDataTable)
+                                    If t Is Nothing Then Return False
+                                    Dim g = t.DataGridView_
+                                    g(1, 0).Value = "1" : g(2, 0).Value = "2"
+                                    g(0, 1).Value = "10" : g(1, 1).Value = "3" : g(2, 1).Value = "4"
+                                    t.Button_OK.PerformClick()
+                                    Return True
+                                End Function)
+            Cmd.Run("datafrom3dtable()")
+        End Using
+        Assert.Equal(New Double(,) {{10, 1, 3}, {10, 2, 4}}, Cmd.Matrix("ans"))
+        ' The modal dialog hands the main window back (Mono's own window state).
+        Dim xplat = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUI")
+        Assert.True(CBool(xplat.GetMethod("IsEnabled", BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(Nothing, {main.Handle})))
+    End Sub
+
     ' ---------- 窗口捕获: the window under a point and its children ----------
     <Fact>
     Public Sub CaptureFindsWindowUnderPoint()
         Dim main = Cmd.Main()
         Dim f = Cmd.Open(Of Global.plugin.FormCapture)(main.ToolStripMenuItem20)
         Try
+            Dim tree = f.TreeView_.Bounds
             f.Button_cap.PerformClick()
             Application.DoEvents()
             Assert.True(f.PictureBox_.Visible)
@@ -551,6 +583,9 @@ Public Class UtilityWindowTests
             Dim p = target.PointToScreen(New Point(target.Width \ 2, target.Height \ 2))
             Raise(f.PictureBox_, "OnMouseMove", Mouse(p.X + 20, p.Y + 20))
             Raise(f.PictureBox_, "OnClick", EventArgs.Empty)
+            ' The window comes back with its tree where it was.
+            Assert.True(f.TreeView_.Visible)
+            Assert.Equal(tree, f.TreeView_.Bounds)
             Assert.Equal(1, f.TreeView_.Nodes.Count)
             Dim root = f.TreeView_.Nodes(0).Text
             Assert.StartsWith("句柄:", root)
