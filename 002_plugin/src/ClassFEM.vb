@@ -717,7 +717,7 @@ Public Class ClassFEM
                 T34 += BU(3, m) * U(m)
             Next
             Element(i).Strain_XY = T34 / 16
-            Element(i).StrainMainFirst = (Element(i).Strain_X + Element(i).Strain_Y + Math.Sqrt((Element(i).Strain_X - Element(i).Strain_Y) ^ 2 + Element(i).Strain_XY ^ 2 * 4)) * 0.5
+            Element(i).StrainMainFirst = (Element(i).Strain_X + Element(i).Strain_Y + Math.Sqrt((Element(i).Strain_X - Element(i).Strain_Y) ^ 2 + Element(i).Strain_XY ^ 2)) * 0.5
 
         Next
 
