@@ -163,6 +163,11 @@ Partial Public Class FormHelp
     ''' 拖动调整窗体大小时，窗体宽或高的初始值
     ''' </summary>
     Private H_w As Integer
+    ''' <summary>
+    ''' 页面的纯文本 (Mono only): Mono's WebBrowser has no engine on Linux and shows nothing, so
+    ''' the page text is shown in this box over it.
+    ''' </summary>
+    Private PageText_ As RichTextBox
 
     ''' <summary>
     ''' Opens the folder in Explorer with the file selected. Returns False when the shell call
@@ -272,6 +277,7 @@ Partial Public Class FormHelp
     ''' SearchText, so those must be set first.
     ''' </summary>
     Private Sub Colorful()
+        If PageText_ IsNot Nothing Then PageText_.Text = Code
         RegIndex = 0
         listMath_.Clear()
         ' Math spans are swapped for "#mN#" keys first so nothing later colours or escapes them.
@@ -468,7 +474,8 @@ Partial Public Class FormHelp
 
     Private Sub LoadInfo()
         Dim root As New TreeNode
-        ApplicationPath = My.Computer.FileSystem.GetFileInfo(Application.ExecutablePath).DirectoryName & "\Calculator\"
+        ' The program's own folder (also when a host program loads plugin.exe).
+        ApplicationPath = My.Computer.FileSystem.GetFileInfo(GetType(FormHelp).Assembly.Location).DirectoryName & "\Calculator\"
         Dim fileName As String = ApplicationPath & "help.info"
         If My.Computer.FileSystem.FileExists(fileName) Then
             ' Flattens help.info: spaces are removed, each run of line breaks becomes one comma,
@@ -493,10 +500,13 @@ Partial Public Class FormHelp
             ' i is the last filled position in IndexName, -1 when none; LoadF advances it.
             i = -1
             LoadF(ApplicationPath & "Help\", i)
+            ' One layout for the whole list (Mono lays it out again at every Add otherwise).
+            ListView_Index.BeginUpdate()
             For j = 0 To i
                 ListView_Index.Items.Add((j + 1).ToString())
                 ListView_Index.Items(j).SubItems.Add(IndexName(2, j))
             Next
+            ListView_Index.EndUpdate()
         End If
         ' Appended even when help.info is missing, so every later path join uses the Help folder.
         ApplicationPath &= "Help\"
@@ -708,6 +718,12 @@ Partial Public Class FormHelp
         PageCurrentIndex = -1
         ' One slot per index entry, the most a search can return.
         ReDim SearchIndex(ListView_Index.Items.Count - 1)
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then
+            PageText_ = New RichTextBox With {.ReadOnly = True, .BorderStyle = BorderStyle.None, .Font = FontColor,
+                .Bounds = WebBrowser_Obj.Bounds, .Anchor = WebBrowser_Obj.Anchor}
+            SplitContainer1.Panel2.Controls.Add(PageText_)
+            PageText_.BringToFront()
+        End If
         LoadShow()
         Hei_Size = Me.Height
         ' Centred only after Set.ini may have changed the size: a working width of 1920 and a

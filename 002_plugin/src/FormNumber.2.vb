@@ -421,7 +421,7 @@ Partial Public Class FormNumber
                     End If
 
                     '计数器
-                    reg = New Regex("(?<=tempfilenumber:)\d")
+                    reg = New Regex("(?<=tempfilenumber:)\d+")
                     TempFileNumber = reg.Match(IniInformation).Value
                 Catch ex As Exception
                 End Try

@@ -549,6 +549,7 @@ Partial Public Class FormNumber
 
         ListBox_Command.Height = y
         ListBox_Command.Show()
+        ListBox_Command.BringToFront()
         ListBox_Command.Focus()
 
     End Sub

@@ -279,6 +279,7 @@ Partial Class FormNumber
         '
         Me.ListBox1.Font = New System.Drawing.Font("微软雅黑", 10.5!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
         Me.ListBox1.FormattingEnabled = True
+        Me.ListBox1.ForeColor = System.Drawing.Color.Black
         Me.ListBox1.ItemHeight = 20
         Me.ListBox1.Location = New System.Drawing.Point(289, 289)
         Me.ListBox1.Margin = New System.Windows.Forms.Padding(4)
@@ -291,6 +292,7 @@ Partial Class FormNumber
         '
         Me.ListBox2.Font = New System.Drawing.Font("微软雅黑", 10.5!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
         Me.ListBox2.FormattingEnabled = True
+        Me.ListBox2.ForeColor = System.Drawing.Color.Black
         Me.ListBox2.ItemHeight = 20
         Me.ListBox2.Location = New System.Drawing.Point(259, 209)
         Me.ListBox2.Margin = New System.Windows.Forms.Padding(4)
@@ -793,6 +795,7 @@ Partial Class FormNumber
         Me.ListBox_Command.BackColor = System.Drawing.Color.LightGray
         Me.ListBox_Command.Font = New System.Drawing.Font("微软雅黑", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
         Me.ListBox_Command.FormattingEnabled = True
+        Me.ListBox_Command.ForeColor = System.Drawing.Color.Black
         Me.ListBox_Command.ItemHeight = 21
         Me.ListBox_Command.Location = New System.Drawing.Point(47, 170)
         Me.ListBox_Command.Margin = New System.Windows.Forms.Padding(4)

@@ -20,7 +20,6 @@ Partial Public Class FormNumber
         LoadNotes(keyTipMatrix_, IO.Path.Combine(baseDir, "Calculator", "Help", "矩阵运算"))
         LoadNotes(keyTipMatrix_, IO.Path.Combine(baseDir, "Data", "矩阵运算"))
         LoadNotes(keyTipPlural_, IO.Path.Combine(baseDir, "Calculator", "Help", "算式解析"))
-        LoadNoteIndex(keyTipMatrix_, IO.Path.Combine(baseDir, "Calculator", "Help", "commands.txt"))
         For Each f As String In New String() {"sin", "cos", "tan", "asin", "acos", "atan", "sinh", "cosh", "tanh", "exp", "log", "ln", "lg", "sqrt", "abs", "inv", "det", "trace", "trans"}
             If Not keyTipMatrix_.isFunKey(f) Then keyTipMatrix_.AddKey(f, True)
         Next
@@ -34,19 +33,6 @@ Partial Public Class FormNumber
                 History = ""
             End Try
         End If
-    End Sub
-
-    ''' <summary>Reads a command index (name, tab, note per line; # starts a comment) into the tips.</summary>
-    Private Shared Sub LoadNoteIndex(ByVal tip As ClassKeyTip, ByVal file As String)
-        If Not IO.File.Exists(file) Then Exit Sub
-        For Each ln As String In IO.File.ReadAllLines(file, Encoding.UTF8)
-            If ln.StartsWith("#") OrElse ln.IndexOf(ChrW(9)) < 1 Then Continue For
-            Dim k As Integer = ln.IndexOf(ChrW(9))
-            Dim name As String = ln.Substring(0, k).Trim.ToLower
-            If name = "" OrElse tip.mapNote_.ContainsKey(name) Then Continue For
-            tip.mapNote_(name) = ln.Substring(k + 1).Trim
-            tip.AddKey(name, True)
-        Next
     End Sub
 
     ''' <summary>Each file NAME.* of dir is a function; its first line is the note shown while typing.</summary>
@@ -372,25 +358,30 @@ Partial Public Class FormNumber
     Public Sub ShowCommandHelp(ByVal word As String, ByVal isMatrix As Boolean)
         Dim tip As ClassKeyTip = If(isMatrix, keyTipMatrix_, keyTipPlural_)
         Dim dir As String = If(isMatrix, DirectoryNoteMatrix, DirectoryNotePlural)
+        Dim text As String = Nothing
         If word <> "" AndAlso dir <> "" Then
             For Each ext As String In New String() {"", ".txt", ".sk"}
                 Dim f As String = dir & word & ext
                 If My.Computer.FileSystem.FileExists(f) Then
-                    DispContant(My.Computer.FileSystem.ReadAllText(f, Run_Function.GetFileEncoding(f)).TrimEnd, True)
-                    RichTextBox_math1.AppendText(vbCrLf)
-                    Exit Sub
+                    text = My.Computer.FileSystem.ReadAllText(f, Run_Function.GetFileEncoding(f)).TrimEnd
+                    Exit For
                 End If
             Next
         End If
-        If word <> "" AndAlso tip.mapNote_.ContainsKey(word) Then
-            DispContant(tip.mapNote_(word), True)
-            RichTextBox_math1.AppendText(vbCrLf)
-            Exit Sub
+        If text Is Nothing AndAlso word <> "" AndAlso tip.mapNote_.ContainsKey(word) Then text = tip.mapNote_(word)
+        If text Is Nothing Then
+            Dim names As New List(Of String)(tip.mapNote_.Keys)
+            names.Sort()
+            text = If(word = "", "", "没有" & word & "的帮助. ") & "命令: " & String.Join(", ", names)
         End If
-        Dim names As New List(Of String)(tip.mapNote_.Keys)
-        names.Sort()
-        DispContant(If(word = "", "", "没有" & word & "的帮助. ") & "命令: " & String.Join(", ", names), True)
-        RichTextBox_math1.AppendText(vbCrLf)
+        ' Help asked from the expression box (算式解析) is shown there.
+        If isMatrix Then
+            DispContant(text, True)
+            RichTextBox_math1.AppendText(vbCrLf)
+        Else
+            RichTextBox_express.AppendText(vbCrLf & text & vbCrLf)
+            RichTextBox_express.SelectionStart = RichTextBox_express.TextLength
+        End If
     End Sub
 
     ''' <summary>打开: runs a command file.</summary>
@@ -403,12 +394,12 @@ Partial Public Class FormNumber
         RichTextBox_math1.AppendText(vbCrLf)
     End Sub
 
-    ''' <summary>保存: saves the text of the command box.</summary>
+    ''' <summary>保存: saves the selected text of the command box, or all of it when nothing is selected.</summary>
     Private Sub ToolStripMenuItem19_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripMenuItem19.Click
         Using d As New SaveFileDialog
             d.Filter = "命令文件|*.txt|所有文件|*.*"
             If d.ShowDialog <> DialogResult.OK Then Exit Sub
-            My.Computer.FileSystem.WriteAllText(d.FileName, RichTextBox_math1.Text, False, Encoding.UTF8)
+            My.Computer.FileSystem.WriteAllText(d.FileName, If(RichTextBox_math1.SelectionLength > 0, RichTextBox_math1.SelectedText, RichTextBox_math1.Text), False, Encoding.UTF8)
         End Using
     End Sub
 

@@ -76,4 +76,67 @@ Public Class CommandTests
     Public Sub SymbolicValueCompiledAtRunTime()
         Assert.Contains("5.0000", Cmd.Run("symvalue(""x^2+1"",2)"))
     End Sub
+
+    <Fact>
+    Public Sub HelpPageOfACommand()
+        Cmd.Run("help(eig)")
+        Dim h = Application.OpenForms.OfType(Of Global.plugin.FormHelp).Last
+        Try
+            Assert.Equal("矩阵运算\eig", h.TreeView_Contents.SelectedNode.ToolTipText)
+            Assert.True(h.ListView_Index.Items.Count > 1000)
+            Assert.Contains("Eig(...)", h.SplitContainer1.Panel2.Controls.OfType(Of RichTextBox).First.Text)
+        Finally
+            h.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CommandHelpFromTheExpressionBox()
+        Dim f = Cmd.Main()
+        f.ShowCommandHelp("sqrt", False)
+        Assert.Contains("Sqrt(z)", f.RichTextBox_express.Text)
+        Assert.DoesNotContain("Sqrt(z)", f.RichTextBox_math1.Text)
+    End Sub
+
+    <Fact>
+    Public Sub SaveWritesTheSelectionOrAll()
+        Dim f = Cmd.Main()
+        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "i23-save.txt")
+        Dim bf = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        ' Answers the save dialog with path, as a user types it and clicks 保存.
+        Dim save = Function(d As Form) As Boolean
+                       Dim fd = d.GetType.GetField("owner", bf)
+                       If fd Is Nothing OrElse Not TypeOf fd.GetValue(d) Is FileDialog Then Return False
+                       CType(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(fd.GetValue(d)), ComboBox).Text = path
+                       CType(GetType(FileDialog).GetField("openSaveButton", bf).GetValue(fd.GetValue(d)), Button).PerformClick()
+                       Return True
+                   End Function
+        IO.File.Delete(path)
+        f.RichTextBox_math1.Text = "a=1" & vbLf & "b=2"
+        f.RichTextBox_math1.Select(4, 3)
+        Using New Dialogs(save)
+            f.ToolStripMenuItem19.PerformClick()
+        End Using
+        Assert.Equal("b=2", IO.File.ReadAllText(path))
+        IO.File.Delete(path)
+        f.RichTextBox_math1.Select(0, 0)
+        Using New Dialogs(save)
+            f.ToolStripMenuItem19.PerformClick()
+        End Using
+        Assert.Equal("a=1" & vbLf & "b=2", IO.File.ReadAllText(path))
+        f.RichTextBox_math1.Clear()
+    End Sub
+
+    <Fact>
+    Public Sub TempFileCountReadBackAfterARestart()
+        Dim f As New Global.plugin.FormNumber
+        f.Show()
+        f.TempFileNumber = 20
+        f.Close()
+        f = New Global.plugin.FormNumber
+        f.Show()
+        Assert.Equal(20, f.TempFileNumber)
+        f.TempFileNumber = 128
+        f.Close()
+    End Sub
 End Class
