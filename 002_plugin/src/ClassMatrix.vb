@@ -639,7 +639,7 @@ Partial Public Class ClassMatrix
                 Throw New ArgumentException(n.Name)
             Case "o"c
                 Dim a As Complex = EvalComplex(n.Args(0))
-                If n.Name = "neg" Then Return -a
+                If n.Name = "neg" Then Return Complex.Zero - a   ' -1 keeps +0i (arg(-1) = π)
                 If n.Name = "'" Then Return Complex.Conjugate(a)
                 Dim b As Complex = EvalComplex(n.Args(1))
                 Select Case n.Name
@@ -660,6 +660,15 @@ Partial Public Class ClassMatrix
                 Next
                 If args.Count = 2 AndAlso n.Name = "pow" Then Return CPow(args(0), args(1))
                 If args.Count = 2 AndAlso n.Name = "log" Then Return Complex.Log(args(1)) / Complex.Log(args(0))
+                If Not pluralFun_.Contains(n.Name) Then
+                    ' the main window's functions of complex arguments (Run_a .. Run_s) at one point
+                    Dim vd(Math.Max(args.Count, 1) - 1, 0, 1) As Double, K(0, 1) As Double
+                    For a As Integer = 0 To args.Count - 1
+                        vd(a, 0, 0) = args(a).Real : vd(a, 0, 1) = args(a).Imaginary
+                    Next
+                    If Not MainForm_().RunPluralFunction(n.Name, args.Count, vd, K) Then Throw New ArgumentException(n.Name)
+                    Return New Complex(K(0, 0), K(0, 1))
+                End If
                 If args.Count <> 1 Then Throw New ArgumentException(n.Name)
                 Dim z As Complex = args(0)
                 Dim realArg As Boolean = z.Imaginary = 0

@@ -589,6 +589,7 @@ Partial Public Class FormNumber
         ' PopIsTrue marks text as written by code rather than typed.
         PopIsTrue = True
         IsNoteOK = False
+        LastContant = Contant
         If IsDispConstant Or ignoreFlag Then
 
             ' The text is appended and then coloured in place (function names, quoted text and //

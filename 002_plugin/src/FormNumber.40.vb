@@ -4,6 +4,47 @@ Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
+    ''' A function of complex arguments that the expression evaluator does not compute itself, at
+    ''' the one point of ValueData (count arguments): handed by its first letter to Run_a .. Run_s,
+    ''' the result in K(0, 0/1). False when refused; their message goes to the expression's box.
+    ''' </summary>
+    Friend Function RunPluralFunction(ByVal comment As String, ByVal count As Integer, ByRef ValueData(,,) As Double, ByRef K(,) As Double) As Boolean
+        Dim z1 As New Plural, z2 As New Plural, z3 As New Plural, z4 As New Plural, z0 As New Plural
+        Dim arry(count - 1) As String, ok As Boolean, shown As Boolean = IsDispConstant
+        ' DispContant writes to the command box (its text change runs DoEvents, mid-expression): their
+        ' message is taken from LastContant and shown in the expression's box instead
+        IsDispConstant = False
+        LastContant = ""
+        Try
+            Select Case Mid(comment, 1, 1)
+                Case "a" : ok = Run_a(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+                Case "b" : ok = Run_b(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+                Case "c" : ok = Run_c(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+                Case "d" : ok = Run_d(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+                Case "e" : ok = Run_e(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+                Case "f" : ok = Run_f(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+                Case "g" : ok = Run_g(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+                Case "h" : ok = Run_h(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+                Case "i" : ok = Run_i(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+                Case "j" : ok = Run_j(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+                Case "k" : ok = Run_k(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+                Case "l" : ok = Run_l(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+                Case "m" : ok = Run_m(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+                Case "p" : ok = Run_p(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+                Case "r" : ok = Run_r(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+                Case "s" : ok = Run_s(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+            End Select
+        Finally
+            IsDispConstant = shown
+        End Try
+        If Not ok AndAlso shown AndAlso LastContant <> "" Then RichTextBox_express.AppendText(vbCrLf & LastContant)
+        Return ok
+    End Function
+
+    ''' <summary>The last text given to DispContant, shown or not.</summary>
+    Private LastContant As String = ""
+
+    ''' <summary>
     ''' Evaluates the function named by comment at points 0 through m inclusive, so m+1 points are
     ''' written. ValueData(a, i, 0) and ValueData(a, i, 1) hold the real and imaginary parts of
     ''' argument a at point i, and arry.Length is taken as the argument count. Results go to K(i, 0)

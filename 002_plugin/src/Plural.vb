@@ -1090,6 +1090,7 @@ Public Class Plural
         Dim r As Plural
         If (a.Real = 0) And (a.Imag = 0) Then Return Double.NegativeInfinity
         r = PluralLog(a)
+        If a.Imag = 0 Then r.Imag = 0   ' real on the real axis (log|x|), the mean of both sides of the cut
         r.Real += 0.5772156649015329
         Dim item1 As New Plural With {.Real = a.Real, .Imag = a.Imag}
         Dim item2 As New Plural With {.Real = a.Real, .Imag = a.Imag}
@@ -1321,7 +1322,7 @@ Public Class Plural
     ''' Nothing.
     ''' </summary>
     Public Function PluralInverseFunction(ByRef a As Plural, ByRef b As Plural, ByRef p As Plural, ByRef Type_ As UInt32) As Plural
-        If a.isBad Or b.isBad Or p.isBad Then
+        If a.isBad OrElse (b IsNot Nothing AndAlso b.isBad) OrElse (p IsNot Nothing AndAlso p.isBad) Then
             Dim dd As New Plural
             dd.SetBad()
             Return dd
@@ -1369,8 +1370,8 @@ Public Class Plural
         If (x.Real >= 0.5) Then
             y.Real = 1
             a.Real = 1
-            ' Stops once the real part of a pair is 1e−10 or less.
-            While (Math.Abs(a.Real) > 0.0000000001)
+            ' Stops once a pair is 1e−10 or less; half the next term then stands for the rest.
+            While (Math.Abs(a.Real) + Math.Abs(a.Imag) > 0.0000000001)
                 temp1 = y ^ x
                 y.Real += 1
                 temp2 = y ^ x
@@ -1384,6 +1385,7 @@ Public Class Plural
                 sum.Real += a.Real
                 sum.Imag += a.Imag
             End While
+            sum += 0.5 / (y ^ x)
             y.Real = 2
             a.Real = 1 - x.Real
             a.Imag = -x.Imag
@@ -1594,6 +1596,15 @@ Public Class Plural
         Return s1
     End Function
     ''' <summary>
+    ''' √z/3·[I_(−1/3)(ζ) + sign·I_(1/3)(ζ)], ζ = (2/3)z^(3/2), for |arg z| &lt; π/3: Ai (sign −1), or
+    ''' Bi (sign 1, times √3).
+    ''' </summary>
+    Private Function AiryI(z As Plural, sign As Integer) As Plural
+        Dim zeta As Plural = PluralSqrt(z) * z * (2.0# / 3.0#)
+        Dim r As Plural = PluralSqrt(z) / 3 * (PluralBesselI(New Plural(-1.0# / 3.0#, 0), zeta, Nothing) + sign * PluralBesselI(New Plural(1.0# / 3.0#, 0), zeta, Nothing))
+        Return If(sign = 1, r * Math.Sqrt(3), r)
+    End Function
+    ''' <summary>
     ''' Ai(z) = (√(−z)/3)·[J_(−1/3)(ζ) + J_(1/3)(ζ)], with ζ = (2/3)(−z)^(3/2).
     ''' </summary>
     Public Function PluralAiryAi(z As Plural) As Plural
@@ -1607,6 +1618,8 @@ Public Class Plural
         If z.Real > 102.0# Then
             Return parma
         End If
+        ' the J form below needs |arg(−z)| ≤ 2π/3; nearer the positive axis the I form (AiryI)
+        If Math.Abs(Math.Atan2(z.Imag, z.Real)) < Math.PI / 3 Then Return AiryI(z, -1)
         parma.Real = -z.Real
         parma.Imag = -z.Imag
         b1.Real = 1.5
@@ -1636,6 +1649,8 @@ Public Class Plural
             parma.SetBad()
             Return parma
         End If
+        ' as in PluralAiryAi: Bi = √(z/3)·[I_(−1/3)(ζ) + I_(1/3)(ζ)] near the positive axis
+        If Math.Abs(Math.Atan2(z.Imag, z.Real)) < Math.PI / 3 Then Return AiryI(z, 1)
         parma.Real = -z.Real
         parma.Imag = -z.Imag
         b1.Real = 1.5
@@ -1821,9 +1836,9 @@ Public Class Plural
         ElseIf (IsType = 2) Then
             e = PluralBesselY(a, z, LoopN)
         ElseIf (IsType = 31) Then
-            e = PluralHankel(v, z, True, LoopN)
+            e = PluralHankel(a, z, True, LoopN)
         ElseIf (IsType = 32) Then
-            e = PluralHankel(v, z, False, LoopN)
+            e = PluralHankel(a, z, False, LoopN)
         End If
         a = e * r
         Return a
@@ -1961,12 +1976,12 @@ Public Class Plural
         Return ret
     End Function
     ''' <summary>
-    ''' An imaginary part within 1e−16 of 1 sends only the real part to math_lambertW. Every other
+    ''' A real z ≥ −1/e (imaginary part within 1e−16 of 0) goes to math_lambertW. Every other
     ''' input solves w·e^w = z through PluralMulLog with 1000 iterations and tolerance 1e−16.
     ''' </summary>
     Public Function PluralLambertW(z As Plural) As Plural
         If Not z.isBad Then
-            If System.Math.Abs(z.Imag - 1) < 0.0000000000000001 Then
+            If System.Math.Abs(z.Imag) < 0.0000000000000001 AndAlso z.Real >= -0.36787944117144233 Then
                 Return math_lambertW(z.Real)
             End If
             Return PluralMulLog(z, 1000, 0.0000000000000001)
@@ -1976,7 +1991,7 @@ Public Class Plural
         Return r
     End Function
     ''' <summary>
-    ''' J_v(z) for complex order. Re v &gt; −0.4 uses (z/2)^v/Γ(v + ½) times a constant times ∫₀^π
+    ''' J_v(z) for complex order. Re v ≥ 4 (or z = 0) uses (z/2)^v/Γ(v + ½) times a constant times ∫₀^π
     ''' cos(z cos θ)·sin^(2v)θ dθ. There are n1 panels (LoopN, or 2000 if absent or below 1), each
     ''' sampled at 0.2113 and 0.7887 of its width.
     ''' </summary>
@@ -1990,7 +2005,8 @@ Public Class Plural
         Dim asd, w, err, sum, h As New Plural
         Dim g0, g1, g2, n1, error_ As Double
 
-        If v.Real > -0.4 Then
+        ' Below order 4, sin^(2v) is not smooth at 0 and π (singular below 0): the recurrence below.
+        If v.Real >= 4 OrElse (z.Real = 0 AndAlso z.Imag = 0) Then
             c.Real = v.Real + v.Real
             c.Imag = v.Imag + v.Imag
 
@@ -2005,7 +2021,7 @@ Public Class Plural
             error_ = 3.14159265358979 / n1
             g1 = 0.211324865405187 * error_
             g2 = 0.788675134594813 * error_
-            While g0 < 3.14159265358979
+            While g0 < 3.14159265358979 - error_ / 2   ' n1 panels, none past π by rounding
                 h.Real = g0 + g2
                 r = PluralSin(h)
                 g = PluralCos(h)
@@ -2048,10 +2064,10 @@ Public Class Plural
         Else
             Dim r0, w0, c0 As New Plural
             Dim v0 As Long
-            ' v0 = round(−Re v) puts v + v0 + 1 in [0.5, 1.5], above −0.4, so both starting values
-            ' come from the integral branch. Example: v = −2.3 gives v0 = 2, starting orders 1.7
-            ' and 0.7, and three steps reach −2.3.
-            v0 = CLng(-v.Real)
+            ' v0 = round(4 − Re v) puts v + v0 + 1 in [4.5, 5.5], above 4, so both starting values
+            ' come from the integral branch. Example: v = −2.3 gives v0 = 6, starting orders 5.7
+            ' and 4.7, and seven steps reach −2.3.
+            v0 = CLng(4 - v.Real)
             c.Real = v.Real + v0 + 2
             c.Imag = v.Imag '转移到-1到0范围!!
             c0 = PluralBesselJ(c, z, LoopN)
@@ -2076,8 +2092,17 @@ Public Class Plural
         End If
     End Function
     ''' <summary>
-    ''' Y_v = (J_v cos vπ − J_(−v))/sin vπ. At integer order the divisor sin vπ is zero or close to
-    ''' it.
+    ''' f at the integer order v, where the formulas of Y and K (and U at integer b) divide zero by
+    ''' zero: the limit, from the orders v ± 0.001 and v ± 0.002 (Richardson).
+    ''' </summary>
+    Private Shared Function IntegerOrderLimit(f As Func(Of Plural, Plural), v As Double) As Plural
+        Dim a As Plural = f(New Plural(v - 0.001, 0)) + f(New Plural(v + 0.001, 0))
+        Dim b As Plural = f(New Plural(v - 0.002, 0)) + f(New Plural(v + 0.002, 0))
+        Return (a * 4 - b) / 6
+    End Function
+    ''' <summary>
+    ''' Y_v = (J_v cos vπ − J_(−v))/sin vπ. At integer order it is the limit
+    ''' (IntegerOrderLimit).
     ''' </summary>
     Public Function PluralBesselY(v As Plural, z As Plural, LoopN As Plural) As Plural
         If (v.isBad Or z.isBad) Then
@@ -2085,6 +2110,7 @@ Public Class Plural
             d.SetBad()
             Return d
         End If
+        If v.Imag = 0 AndAlso v.Real = Math.Round(v.Real) Then Return IntegerOrderLimit(Function(u) PluralBesselY(u, z, LoopN), v.Real)
         Dim r, c, g As New Plural
         Dim asd, w As New Plural
         w = PluralBesselJ(v, z, LoopN)
@@ -2129,6 +2155,7 @@ Public Class Plural
             d.SetBad()
             Return d
         End If
+        If v.Imag = 0 AndAlso v.Real = Math.Round(v.Real) Then Return IntegerOrderLimit(Function(u) PluralBesselK(u, z, LoopN), v.Real)
         Dim r0, r1, w, asd0 As New Plural
         r0 = PluralBesselI(v, z, LoopN)
         asd0.Real = -v.Real
@@ -2170,8 +2197,8 @@ Public Class Plural
 
     End Function
     ''' <summary>
-    ''' Upper incomplete gamma. Γ(s) has poles at non-positive integers, so for Re s &lt; 0 within
-    ''' 0.001 of an integer, Γ(s) − γ(s, x) is not used. Instead, s near −1 uses Ei(−x) + e^(−x)/x,
+    ''' Upper incomplete gamma. Γ(s) has poles at non-positive integers, so for Re s &lt; 0.5 within
+    ''' 0.001 of an integer, Γ(s) − γ(s, x) is not used. Instead, s near 0 uses E1(x), near −1 e^(−x)/x − E1(x),
     ''' and lower integers step up through Γ(s, x) = (Γ(s + 1, x) − x^s·e^(−x))/s until order −1.
     ''' </summary>
     Public Function PluralGammaUpper(s As Plural, x As Plural) As Plural
@@ -2181,12 +2208,15 @@ Public Class Plural
             Return d
         End If
         Dim r, sum, I1, I01, Sn, item As New Plural
-        If (s.Real < 0) And (Math.Abs(s.Real - CLng(s.Real)) + Math.Abs(s.Imag) < 0.001) Then
+        If (s.Real < 0.5) And (Math.Abs(s.Real - CLng(s.Real)) + Math.Abs(s.Imag) < 0.001) Then
             Dim n As Integer = CInt(s.Real - 0.1)
-            If n = -1 Then
+            If n >= -1 Then
                 sum.Real = -x.Real
                 sum.Imag = -x.Imag
+                ' −E1(x): Ei(−x), whose log(−x) is log x, unless −x is negative real (Ei real there)
                 I1 = PluralEi(sum)
+                If sum.Imag <> 0 OrElse sum.Real > 0 Then I1 = I1 - PluralLog(sum) + PluralLog(x)
+                If n = 0 Then Return -I1   ' Γ(0, x) = E1(x)
                 r = PluralExp(sum)
                 item = r / x
                 I1.Real += item.Real
@@ -2347,7 +2377,7 @@ Public Class Plural
     End Function
     ''' <summary>
     ''' arg Γ(¼ + it/2) minus a constant times t/2, with s = ¼ + i·t/2 for complex t. The argument
-    ''' comes from Atan2, so it lies in (−π, π].
+    ''' is Im lnΓ, continuous in t (not wrapped into (−π, π]).
     ''' </summary>
     Public Function PluralRiemannSiegelTheta(t As Plural) As Plural
         If (t.isBad) Then
@@ -2358,8 +2388,8 @@ Public Class Plural
         Dim s, item, e As New Plural
         s.Real = 0.25 - t.Imag * 0.5
         s.Imag = (t.Real) * 0.5
-        item = PluralGamma(s)
-        e.Real = Math.Atan2(item.Imag, item.Real) - t.Real * 0.5723649429247
+        item = PluralGammln(s)
+        e.Real = item.Imag - t.Real * 0.5723649429247
         e.Imag = -t.Imag * 0.5723649429247
         Return e
     End Function
@@ -2538,6 +2568,12 @@ Public Class Plural
             Return d
         End If
         Dim item0, item1, item2, item3 As New Plural
+        If Math.Abs(Math.Atan2(x.Imag, x.Real)) > Math.PI / 3 Then
+            ' the form below holds for |arg x| ≤ π/3; elsewhere Ai′ = (x/3)·[J_(−2/3)(ζ) − J_(2/3)(ζ)],
+            ' ζ = (2/3)(−x)^(3/2)
+            item0 = (-x) ^ 1.5 * (2.0# / 3.0#)
+            Return x / 3 * (PluralBesselJ(-2.0# / 3.0#, item0) - PluralBesselJ(2.0# / 3.0#, item0))
+        End If
         item1.Real = 1.5
         item1 = x ^ item1
 
@@ -2582,8 +2618,7 @@ Public Class Plural
         item0.Imag = 0
         item5 = item1 ^ item0
         item3 = item2 * item5
-        item1 = item5 * item5
-        item4 = item4 * item1 * x
+        item4 = -item4 * x * x / item5   ' x²/(−x) on the branch of ζ
         item3.Real -= item4.Real
         item3.Imag -= item4.Imag
         item3.Real /= 1.73205080756888
@@ -2591,7 +2626,7 @@ Public Class Plural
         Return item3
     End Function
     ''' <summary>
-    ''' ber = [J_v(z) + (−i)^v·I_v(z·q)]/2, where q is the unit-modulus value in item0.
+    ''' ber = [J_v(z·e^(3πi/4)) + (−i)^v·I_v(z·q)]/2, where q is the unit-modulus value in item0.
     ''' </summary>
     Public Function PluralKelvinBer(v As Plural, z As Plural, LoopN As Plural) As Plural
         If (v.isBad Or z.isBad) Then
@@ -2605,7 +2640,7 @@ Public Class Plural
         item0.Imag = -0.707106781186547
         item1 = z * item0
         item3 = PluralBesselI(v, item1, LoopN)
-        item4 = PluralBesselJ(v, z, LoopN)
+        item4 = PluralBesselJ(v, z * New Plural(-0.707106781186548, 0.707106781186548), LoopN)
         item0.Real = 0
         item0.Imag = -1
         item6 = item0 ^ v
@@ -2639,7 +2674,8 @@ Public Class Plural
 
     End Function
     ''' <summary>
-    ''' (z/2)^v/Γ(v + ½) times a constant times ∫₀¹ (1 − t²)^(v−½)·sin(zt) dt. Uses a three-point
+    ''' (z/2)^v/Γ(v + ½) times a constant times ∫₀^(π/2) cos^(2v)θ·sin(z sin θ) dθ (t = sin θ in
+    ''' ∫₀¹ (1 − t²)^(v−½)·sin(zt) dt, whose end t = 1 is singular for v &lt; ½). Uses a three-point
     ''' Gauss rule on LoopN panels (6000 by default).
     ''' </summary>
     Public Function PluralStruveH(v As Plural, z As Plural, LoopN As Plural) As Plural
@@ -2660,23 +2696,22 @@ Public Class Plural
             If error_ < 1 Then error_ = 6000.0#
         End If
 
-        errordx = 1.0# / error_
+        errordx = Math.PI / 2 / error_
         error1(0) = errordx * 0.112701665379258
         error1(1) = errordx * 0.5
         error1(2) = errordx * 0.887298334620742
 
-        t = error1(0) + 1.0#
-        asd0.Real = v.Real - 1.0# / 2.0#
-        asd0.Imag = v.Imag
-        ' t is one panel past the first node, so the loop covers [0, 1]. A panel with any
-        ' non-finite sample is dropped whole.
+        t = error1(0) + Math.PI / 2 - errordx / 2
+        asd0.Real = v.Real + v.Real
+        asd0.Imag = v.Imag + v.Imag
+        ' t is π/2 past the first node, less half a panel, so the loop covers [0, π/2] and no panel
+        ' past it by rounding. A panel with any non-finite sample is dropped whole.
         While error1(0) < t
 
             For n = 0 To 2
-                u3.Real = z.Real * error1(n)
-                u3.Imag = z.Imag * error1(n)
+                u3 = z * Math.Sin(error1(n))
                 u = PluralSin(u3)
-                sum0.Real = (1.0# - error1(n) * error1(n))
+                sum0.Real = Math.Cos(error1(n))
                 u3 = sum0 ^ asd0
                 loopnn(n) = u3 * u
                 If Double.IsInfinity(loopnn(n).Real) Or Double.IsNaN(loopnn(n).Real) Or Double.IsInfinity(loopnn(n).Imag) Or Double.IsNaN(loopnn(n).Imag) _
@@ -2838,7 +2873,7 @@ NextStep:
         error1(1) = errordx * 0.5
         error1(2) = errordx * 0.887298334620742
 
-        t = error1(0) + Math.PI
+        t = error1(0) + Math.PI - errordx / 2   ' no panel past π by rounding
         While error1(0) < t
 
             For n = 0 To 2
@@ -2903,7 +2938,7 @@ NextStep:
         error1(1) = errordx * 0.5
         error1(2) = errordx * 0.887298334620742
 
-        t = error1(0) + Math.PI
+        t = error1(0) + Math.PI - errordx / 2   ' no panel past π by rounding
         While error1(0) < t
 
             For n = 0 To 2
@@ -2967,7 +3002,7 @@ NextStep:
         error2(0) = error1 * 0.112701665379258
         error2(1) = error1 * 0.5
         error2(2) = error1 * 0.887298334620742
-        t = error2(0) + Math.PI
+        t = error2(0) + Math.PI - error1 / 2   ' no panel past π by rounding
         '求和积分(log(sin()))
         While error2(0) < t
             For i = 0 To 2
@@ -2996,7 +3031,7 @@ NextStep:
         Return u
     End Function
     ''' <summary>
-    ''' U = Γ(1−b)/Γ(a−b+1)·M(a, b, z) + Γ(b−1)/Γ(a)·z^(1−b)·M(a−b+1, 2−b, z).
+    ''' U = Γ(1−b)/Γ(a−b+1)·M(a, b, z) + Γ(b−1)/Γ(a)·z^(1−b)·M(a−b+1, 2−b, z); at integer b the limit.
     ''' </summary>
     Public Function PluralConfluentHypergeometricU(a As Plural, b As Plural, z As Plural, LoopN As Plural) As Plural
         If (a.isBad Or b.isBad Or z.isBad) Then
@@ -3004,6 +3039,7 @@ NextStep:
             d.SetBad()
             Return d
         End If
+        If b.Imag = 0 AndAlso b.Real = Math.Round(b.Real) Then Return IntegerOrderLimit(Function(u) PluralConfluentHypergeometricU(a, u, z, LoopN), b.Real)
         Dim t, t1, item0, item, item1, item2 As New Plural
         t1.Real = 1 - b.Real
         t1.Imag = -b.Imag
@@ -3227,8 +3263,8 @@ line3:
                 asd_a = asd.Real * asd.Real + asd.Imag * asd.Imag
                 asd_b = result0.Real * result0.Real + result0.Imag * result0.Imag
 
-                ' The same 1e−4 relative stop applies to the power series.
-                If (asd_a / asd_b < 0.00000001) Then
+                ' The power series stops at a term of 1e−15 of the sum (squares against 1e−30).
+                If (asd_a / asd_b < 1.0E-30) Then
                     Exit While
                 End If
                 cnt += 1
@@ -4089,7 +4125,7 @@ line1:
                 GoTo line1
             End If
         End If
-        c = (2 ^ n) * b(n) * u
+        c = (2 ^ n) * a(n) * u
         While n > 0
             c = 0.5 * (Math.Asin((b(n) * Sin(c)) / a(n)) + c)
             n -= 1
@@ -4124,11 +4160,11 @@ line1:
             End If
         Else
             sn00 = PluralJacobiSn_Or_Cn(u.Real, m.Real, True)
-            cn00 = Math.Sqrt(1 - sn00 * sn00)
-            dn00 = Math.Sqrt(1 - (m.Real * sn00) ^ 2)
+            cn00 = PluralJacobiSn_Or_Cn(u.Real, m.Real, False)
+            dn00 = Math.Sqrt(1 - m.Real * sn00 ^ 2)
             sn01 = PluralJacobiSn_Or_Cn(u.Imag, 1 - m.Real, True)
-            dn01 = Math.Sqrt(1 - sn01 * sn01)
-            cn01 = Math.Sqrt(1 - ((1 - m.Real) * sn01) ^ 2)
+            dn01 = PluralJacobiSn_Or_Cn(u.Imag, 1 - m.Real, False)
+            cn01 = Math.Sqrt(1 - (1 - m.Real) * sn01 ^ 2)
             If Type_ = 1 Then
                 w0.Real = sn00 * cn01
                 w0.Imag = cn00 * dn00 * sn01 * dn01

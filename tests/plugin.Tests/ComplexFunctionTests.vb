@@ -1,0 +1,86 @@
+Imports System.Globalization
+Imports System.Text.RegularExpressions
+
+''' <summary>
+''' The functions of complex arguments of the main window (Run_a .. Run_s, FormNumber.40 to .45):
+''' each test types an expression into the expression box (算式解析) of the main window as
+''' ProgramStartup opens it, presses Enter through the box's KeyDown handler, and reads the answer.
+''' Expected values from mpmath.
+''' </summary>
+<Collection("MainWindow")>
+Public Class ComplexFunctionTests
+    Implements IDisposable
+
+    Private ReadOnly f_ As Global.plugin.FormNumber
+
+    Public Sub New()
+        f_ = New Global.plugin.FormNumber
+        f_.Show()
+        Application.DoEvents()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        f_.Close()
+        f_.Dispose()
+    End Sub
+
+    ''' <summary>Types line into the expression box and presses Enter; returns what the program wrote after it.</summary>
+    Private Function Express(line As String) As String
+        Dim box = f_.RichTextBox_express
+        box.AppendText(vbCrLf & line)
+        Dim before As Integer = box.TextLength
+        box.SelectionStart = box.TextLength
+        f_.RichTextBox_express_KeyDown(box, New KeyEventArgs(Keys.Enter))
+        Application.DoEvents()
+        Return box.Text.Substring(before).Trim
+    End Function
+
+    ''' <summary>The answer "ans = a ± bi" of line, checked against re + im·i to 1e-9.</summary>
+    Private Sub AssertValue(line As String, re As Double, Optional im As Double = 0)
+        Dim r As String = Express(line)
+        Dim m As Match = Regex.Match(r, "^ans = (-?[\d.E+-]+?)(?: ([+-]) ([\d.E+-]+)i)?$")
+        Assert.True(m.Success, line & ": " & r)
+        Assert.Equal(re, Double.Parse(m.Groups(1).Value, CultureInfo.InvariantCulture), 9)
+        Dim i As Double = If(m.Groups(3).Success, Double.Parse(m.Groups(3).Value, CultureInfo.InvariantCulture), 0)
+        Assert.Equal(im, If(m.Groups(2).Value = "-", -i, i), 9)
+    End Sub
+
+    <Fact>
+    Public Sub RunA_AddAndItsCountMessage()
+        AssertValue("add(1+2i,3-i)", 4, 1)
+        ' the routine's own message shows where the expression was typed, not in the hidden command box
+        Dim r As String = Express("add(1)")
+        Assert.Contains("Add只接收2个参数", r)
+        Assert.DoesNotContain("Add只接收2个参数", f_.RichTextBox_math1.Text)
+    End Sub
+
+    <Fact>
+    Public Sub ArgOfANegativeRealIsPi()
+        AssertValue("arg(-1)", Math.PI)
+    End Sub
+
+    <Fact>
+    Public Sub RunB_BesselJOrderZero()
+        AssertValue("besselj(0,1)", 0.765197686557967)
+    End Sub
+
+    <Fact>
+    Public Sub RunH_Hankel1IntegerOrder()
+        AssertValue("hankel1(1,2)", 0.576724807756873, -0.107032431540938)
+    End Sub
+
+    <Fact>
+    Public Sub RunJ_JacobiSn()
+        AssertValue("jacobisn(0.5,0.3)", 0.474215622711821)
+    End Sub
+
+    <Fact>
+    Public Sub RunR_RiemannSiegelThetaPastPi()
+        AssertValue("riemannsiegeltheta(20)", 1.18689480844448)
+    End Sub
+
+    <Fact>
+    Public Sub RunP_Polylogarithm()
+        AssertValue("polylogarithmli(2,0.5)", 0.582240526465012)
+    End Sub
+End Class
