@@ -33,6 +33,7 @@ Partial Public Class FormNumber
                 Case "p" : ok = Run_p(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
                 Case "r" : ok = Run_r(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
                 Case "s" : ok = Run_s(z1, z2, z3, z4, z0, 0, K, ValueData, arry, comment)
+                Case Else : DispContant("无法识别的函数:" & comment, False)
             End Select
         Finally
             IsDispConstant = shown

@@ -385,7 +385,7 @@ Partial Public Class FormNumber
 
         If n1 = -1 Then
             GoTo 30
-        ElseIf Math1(n1).m <> 1 Or Math1(n1).K1.Length < kdTree_.maxDimension Then
+        ElseIf Math1(n1).m <> 1 Or Math1(n1).K1.Length < kdTree_.maxDimension + 1 Then
             GoTo 30  '输入参数维度与KDTREE不匹配
         End If
         r = getSymMatrix(r)

@@ -42,7 +42,7 @@ Partial Public Class FormNumber
             Case 3 : r = sp.SolveLineEquation_BICGS(bv, er, loopN, x, fi)
             Case 4 : r = sp.SolveLineEquation_CGS(bv, x, loopD, er, fi)
             Case 5 : r = sp.SolveLineEquationLDL(bv, x, er)
-            Case 6 : r = sp.SolveLineEquation_CG(bv, er, loopN, x, fi)
+            Case 6 : r = sp.SolveLineEquation_CG(bv, er, loopN, x, fi) : If r = -1 Then DispContant("第1个参数必须为对称矩阵", False) : Return
             Case 7 : r = sp.SolveLineEquation_BICGS2(bv, x, loopD, er, fi)
             Case 8 : r = sp.SolveLineEquation_SOR(bv, x, p6, loopN, er, fi)
             Case 9 : r = sp.SolveLineEquation_RNSD(bv, x, loopN, er, fi)

@@ -240,6 +240,27 @@ Public Class CommandsNtoSTests
     End Sub
 
     <Fact>
+    Public Sub SparseCgRefusesANonSymmetricMatrix()
+        Cmd.Run("spn=sparsecreate([2,1;0,3])")
+        Assert.Contains("第1个参数必须为对称矩阵", Cmd.Run("solvesparsecg(spn,[1;1])"))
+    End Sub
+
+    <Fact>
+    Public Sub KdTreeRadiusPointShorterThanTheTree()
+        Cmd.Run("krt=kdtreecreate([0,0;1,1;2,0])")
+        Assert.Contains("第2个参数有误", Cmd.Run("kdtreesearchradius(krt,[1],2)"))
+    End Sub
+
+    <Fact>
+    Public Sub ComplexModeUnknownNameFromNtoZ()
+        Dim f = Cmd.Main(), box = f.RichTextBox_express
+        box.AppendText(vbCrLf & "xyz(1)")
+        box.SelectionStart = box.TextLength
+        f.RichTextBox_express_KeyDown(box, New KeyEventArgs(Keys.Enter))
+        Assert.Contains("无法识别的函数:xyz", box.Text)
+    End Sub
+
+    <Fact>
     Public Sub SymbolicVectorsAndMatrices()
         Cmd.Run("sv=symvectorcreate(""a"",""b"",""c"")")
         Assert.Contains("2.0000", Cmd.Run("symvectorfind(sv,""b"")"))
