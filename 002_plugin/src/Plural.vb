@@ -2394,9 +2394,9 @@ Public Class Plural
         Return e
     End Function
     ''' <summary>
-    ''' Hurwitz ζ(s, a), only for Re a ≥ 0 (otherwise Nothing). Re s ≤ 1 and Re s &gt; 1 use two
+    ''' Hurwitz ζ(s, a), only for Re a ≥ 0 (otherwise Nothing). Re s ≤ 2 and Re s &gt; 2 use two
     ''' different integrals over (0, ∞), each mapped to (0, π/2) by t = tan θ with about 2000
-    ''' two-point panels. The Re s &gt; 1 form is ∫ t^(s−1) e^(−at)/(1 − e^(−t)) dt / Γ(s).
+    ''' two-point panels. The Re s &gt; 2 form is ∫ t^(s−1) e^(−at)/(1 − e^(−t)) dt / Γ(s).
     ''' </summary>
     Public Function PluralHurwitzZeta(s As Plural, a As Plural) As Plural
         If (s.isBad Or a.isBad) Then
@@ -2411,12 +2411,12 @@ Public Class Plural
         error2 = 0.788675134594813 * error_
         t = 0.0#
         If a.Real >= 0.0# Then
-            If Not (s.Real > 1.0#) Then
+            If Not (s.Real > 2.0#) Then
                 item.Real = (-s.Real) / 2.0#
                 item.Imag = (-s.Imag) / 2.0#
                 item1 = a * a
 
-                While t < (1.5707963267949)
+                While t < (1.57079632679)
                     item5.Real = t + error2
 
                     item3 = PluralCos(item5)
@@ -2487,9 +2487,8 @@ Public Class Plural
                 item2 = a ^ item3
                 sum.Real += (item2.Real / 2.0#)
                 sum.Imag += (item2.Imag / 2.0#)
-                item3 = item2 * a
-                item2.Real += 1.0#
-                item0 = item3 / item2
+                item3.Real += 1.0#
+                item0 = item2 * a / item3
                 sum.Real -= item0.Real
                 sum.Imag -= item0.Imag
                 Return sum
@@ -2500,7 +2499,7 @@ Public Class Plural
         item7.Real = s.Real - 1.0#
         item7.Imag = s.Imag
 
-        While t < (1.5707963267949)
+        While t < (1.57079632679)
             item5.Real = t + error2
             item3 = PluralCos(item5)
             item4 = PluralSin(item5)

@@ -297,7 +297,11 @@ double f2_fun2(double a, double x, int tp)
         return a >= 0 && a == floor(a) && a < 1e6 ? gsl_sf_expint_En((int)a, x) : math_expIntegralP(a, x);
     case ParabolicCylinderD: return f2_pcU(-a - 0.5, x);
     case ParabolicCylinderU: return f2_pcU(a, x);
-    case ParabolicCylinderV: return gsl_sf_gamma(0.5 + a) / M_PI * (sin(M_PI * a) * f2_pcU(a, x) + f2_pcU(a, -x));
+    case ParabolicCylinderV:   /* at a = -n-1/2 (pole of gamma) by V(a,0) u1 + V'(a,0) u2 as in f2_pcU */
+        if (a < 0 && a + 0.5 == floor(a + 0.5))
+            return M_PI * exp(-x * x / 4) * pow(2, a / 2 + 0.25) * (pow(gsl_sf_gammainv(0.75 - a / 2), 2) * gsl_sf_gammainv(0.25 + a / 2) * gsl_sf_hyperg_1F1(a / 2 + 0.25, 0.5, x * x / 2)
+                + M_SQRT2 * x * pow(gsl_sf_gammainv(0.25 - a / 2), 2) * gsl_sf_gammainv(0.75 + a / 2) * gsl_sf_hyperg_1F1(a / 2 + 0.75, 1.5, x * x / 2));
+        return gsl_sf_gamma(0.5 + a) / M_PI * ((a == floor(a) ? 0 : sin(M_PI * a)) * f2_pcU(a, x) + f2_pcU(a, -x));
     case AngerJ: return f2_integ(k_anger, p, 0, M_PI);
     case WeberE: return f2_integ(k_weber, p, 0, M_PI);
     case StruveH: case StruveL:

@@ -305,7 +305,9 @@ static int cm_fun(int n, const dc *t, dc *f, int tp, double p)
     int ok = 1;
     switch (tp) {
     case mExp: cm_exp(n, t, f); break;
-    case mLog: ok = cm_log(n, t, f); break;
+    case mLog:                                      /* no log where an eigenvalue is 0 */
+        for (int i = 0; i < n; i++) if (cabs(t[i * n + i]) <= n * GSL_DBL_EPSILON * cm_norm(n, t)) ok = 0;
+        ok = ok && cm_log(n, t, f); break;
     case mSqrt: ok = cm_sqrt(n, t, f); break;
     case mSin: case mCos: case mSinh: case mCosh: {        /* from exp(+-iT) or exp(+-T) */
         dc u = tp == mSin || tp == mCos ? I : 1;
@@ -404,7 +406,7 @@ static uint8_t f2_matfun2(double *A, int n, double *re, double *im, int tp, doub
         }
     }
     free(t); free(q); free(f);
-    return ok || f2_matfun(A, n, re, im, tp, p);
+    return ok || (tp != mLog && f2_matfun(A, n, re, im, tp, p));
 }
 /* integer powers by repeated squaring (the inverse for negative powers) */
 static uint8_t f2_matpowi(double *A, int n, double *re, double *im, double v)

@@ -479,6 +479,12 @@ Public Class CommandsAtoLTests
     End Sub
 
     <Fact>
+    Public Sub ParabolicCylinderVAtWholeAAndAtGammaPoles()
+        Cmd.Run("zs4=paraboliccylinderv(6,-7)") : Near(9.13313122793924E-10, Cmd.Matrix("zs4")(0, 0))
+        Cmd.Run("zs5=paraboliccylinderv(-2.5,1)") : Near(-0.512252027826807, Cmd.Matrix("zs5")(0, 0))
+    End Sub
+
+    <Fact>
     Public Sub VoigtFunctionsIntegrateOverTheWholeLine()
         ' Re and Im of the Faddeeva function w(1 + 0.5i)
         Cmd.Run("zv1=voigtfunk(1,0.5)") : Near(0.354900332867578, Cmd.Matrix("zv1")(0, 0))
@@ -493,6 +499,12 @@ Public Class CommandsAtoLTests
         ' no square root of a nilpotent Jordan block, no inverse of a singular matrix
         Assert.Contains("矩阵函数计算失败", Cmd.Run("sqrtm([0,1;0,0])"))
         Assert.Contains("矩阵函数计算失败", Cmd.Run("powm([1,1;1,1],-1)"))
+    End Sub
+
+    <Fact>
+    Public Sub LogmOfASingularMatrixFails()
+        Assert.Contains("矩阵函数计算失败", Cmd.Run("logm([3,-4,4;1,-1,2;-1,2,0])"))
+        Assert.Contains("矩阵函数计算失败", Cmd.Run("logm([1,0;0,0])"))
     End Sub
 
     <Fact>

@@ -83,4 +83,10 @@ Public Class ComplexFunctionTests
     Public Sub RunP_Polylogarithm()
         AssertValue("polylogarithmli(2,0.5)", 0.582240526465012)
     End Sub
+
+    <Fact>
+    Public Sub RunH_HurwitzZetaBelowReS2()
+        AssertValue("hurwitzzeta(0.5+i,2.5)", -1.17300558748163, -0.514948309516485)
+        AssertValue("hurwitzzeta(1.5,2)", 1.61237534868549)
+    End Sub
 End Class
