@@ -150,9 +150,8 @@ API double math_ParabolicCylinderD(double v, double x) {
           M_SQRT2 * x * gsl_sf_hyperg_1F1((1 - v) / 2, 1.5, z) * gsl_sf_gammainv(-v / 2));
 }
 API double math_ParabolicCylinderU(double a, double x) { return math_ParabolicCylinderD(-a - 0.5, x); }
-API double math_ParabolicCylinderV(double a, double x) {
-  return tgamma(0.5 + a) / M_PI * (sin(M_PI * a) * math_ParabolicCylinderU(a, x) + math_ParabolicCylinderU(a, -x));
-}
+double f2_fun2(double a, double x, int tp);
+API double math_ParabolicCylinderV(double a, double x) { return f2_fun2(a, x, 82); }   /* ParabolicCylinderV of fun2_apifun.c */
 
 /* Lambert W and Wright omega */
 F1(math_lambertW, gsl_sf_lambert_W0(x)) F1(math_invLambertW, x * exp(x))
