@@ -738,7 +738,7 @@ Partial Public Class FormHelp
             Dim fileName As String = ApplicationPath & TreeView_Contents.SelectedNode.ToolTipText
             If My.Computer.FileSystem.FileExists(fileName) Then
                 ' Reselecting the page already shown does nothing.
-                If PageCurrentIndex <> -1 AndAlso (PageLink(PageCurrentIndex) = fileName And WebBrowser_Obj.DocumentText <> "") Then
+                If PageCurrentIndex <> -1 AndAlso (PageLink(PageCurrentIndex) = fileName And If(PageText_ Is Nothing, WebBrowser_Obj.DocumentText, PageText_.Text) <> "") Then
                     Exit Sub
                 End If
                 Code = My.Computer.FileSystem.ReadAllText(fileName, My.Forms.FormNumber.Run_Function.GetFileEncoding(fileName))

@@ -91,6 +91,33 @@ Public Class CommandTests
     End Sub
 
     <Fact>
+    Public Sub HelpPageOfABuiltin()
+        Cmd.Run("help(trace)")
+        Dim h = Application.OpenForms.OfType(Of Global.plugin.FormHelp).Last
+        Try
+            Assert.StartsWith("Trace(A)", h.SplitContainer1.Panel2.Controls.OfType(Of RichTextBox).First.Text)
+        Finally
+            h.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HelpBackThenForward()
+        Cmd.Run("help(sum)")
+        Dim h = Application.OpenForms.OfType(Of Global.plugin.FormHelp).Last
+        Dim page = Function() h.SplitContainer1.Panel2.Controls.OfType(Of RichTextBox).First.Text
+        Try
+            h.TreeView_Contents.SelectedNode = h.TreeView_Contents.SelectedNode.Parent.Nodes.Cast(Of TreeNode).First(Function(t) t.Text = "mean")
+            h.Button_Up.PerformClick()
+            Assert.StartsWith("Sum(", page())
+            h.Button_Down.PerformClick()
+            Assert.StartsWith("Mean(", page())
+        Finally
+            h.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CommandHelpFromTheExpressionBox()
         Dim f = Cmd.Main()
         f.ShowCommandHelp("sqrt", False)
