@@ -3484,9 +3484,10 @@ Partial Public Class ClassMatrix
 #Region "parser"
         Private src As String
         Private pos As Integer
+        Private emptyArg As Boolean   ' the command line's indexing: an empty argument (a(1,), a(,2)) is allowed
 
-        Public Shared Function Parse(s As String) As ExprNode
-            Dim p As New ExprNode With {.src = s.Replace(" ", "").Replace(vbTab, "").Replace("**", "^"), .pos = 0}
+        Public Shared Function Parse(s As String, Optional emptyArg As Boolean = False) As ExprNode
+            Dim p As New ExprNode With {.src = s.Replace(" ", "").Replace(vbTab, "").Replace("**", "^"), .pos = 0, .emptyArg = emptyArg}
             Dim e As ExprNode = p.PExpr()
             If p.pos <> p.src.Length Then Throw New FormatException("表达式有误:" & s)
             Return e
@@ -3595,10 +3596,10 @@ Partial Public Class ClassMatrix
                     pos += 1
                     Dim f As ExprNode = Fn(name)
                     If Peek() <> ")"c Then
-                        f.Args.Add(If(Peek() = ","c, New ExprNode With {.Kind = "e"c}, PExpr()))
+                        f.Args.Add(If(emptyArg AndAlso Peek() = ","c, New ExprNode With {.Kind = "e"c}, PExpr()))
                         While Peek() = ","c
                             pos += 1
-                            f.Args.Add(If(Peek() = ","c OrElse Peek() = ")"c, New ExprNode With {.Kind = "e"c}, PExpr()))
+                            f.Args.Add(If(emptyArg AndAlso (Peek() = ","c OrElse Peek() = ")"c), New ExprNode With {.Kind = "e"c}, PExpr()))
                         End While
                     End If
                     If Peek() <> ")"c Then Throw New FormatException("缺少右括号")

@@ -19,6 +19,7 @@ Partial Public Class FormNumber
                 hostKeyIsRun_ = True
                 Dim kk As String = hostKey_(id).Value.Value
                 RunProgromCode(kk, Nothing)
+                RichTextBox_math1.AppendText(vbCrLf)
                 hostKeyIsRun_ = False
             End If
         End If

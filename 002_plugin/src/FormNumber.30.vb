@@ -637,12 +637,6 @@ Partial Public Class FormNumber
                     Exit Sub
                 End If
             End If
-            If History <> "" Then
-                ' The definition is appended to the history file in UTF-8 as "name = [ body ]".
-                My.Computer.FileSystem.WriteAllText(History, vbCrLf & Str1 & " = [ " & Matrix11 & " ]", True, System.Text.Encoding.UTF8)
-                AddCommandLine(Str1 & " = [ " & Matrix11 & " ]")
-            End If
-
             ' Blank lines are emptied and then removed, so GetMatrix sees no empty rows.
             Dim reg As New System.Text.RegularExpressions.Regex("(?m)^\s*$")
             Matrix11 = reg.Replace(Matrix11, "")
@@ -839,6 +833,7 @@ Partial Public Class FormNumber
 
                 RunMyCode_(path, False, Nothing)
             End If
+            RichTextBox_math1.AppendText(vbCrLf)
         End If
     End Sub
     Private Function Isequ(ByRef A(,) As Double, ByRef B(,) As Double, ByVal abs_Error As Double) As Boolean

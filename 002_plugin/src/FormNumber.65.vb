@@ -397,6 +397,7 @@ Partial Public Class FormNumber
                 ' An empty ClickCode ends the search, even if an older entry has the same name.
                 If s = "" Then Exit Do
                 RunProgromCode(s, Nothing)
+                RichTextBox_math1.AppendText(vbCrLf)
                 Exit Sub
             End If
         Loop
@@ -418,6 +419,7 @@ Partial Public Class FormNumber
                 ' 13" into "if 13 = 13".
                 s = RegReplace(s, "(?i)\bKeyValue\b", k)
                 RunProgromCode(s, Nothing)
+                RichTextBox_math1.AppendText(vbCrLf)
                 Exit Sub
             End If
         Loop

@@ -494,7 +494,7 @@ Partial Public Class FormNumber
     Public Function EvalMatrix(ByVal expr As String) As Double(,)
         Dim t As ClassMatrix.ExprNode
         Try
-            t = ClassMatrix.ExprNode.Parse(BracketSpacesToCommas(expr))
+            t = ClassMatrix.ExprNode.Parse(BracketSpacesToCommas(expr), True)
         Catch ex As Exception
             Throw New CmdError("表达式有误:" & expr)
         End Try

@@ -1121,6 +1121,7 @@ isEnd2:
         End If
 
         FormNumber.RunProgromCode(RichTextBox_Code.Text, Nothing)
+        FormNumber.RichTextBox_math1.AppendText(vbCrLf)
     End Sub
 
 

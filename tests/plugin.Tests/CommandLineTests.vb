@@ -81,6 +81,21 @@ Public Class CommandLineTests
     End Sub
 
     <Fact>
+    Public Sub SymExpressionIsOkRejectsEmptyArgument()
+        Assert.Equal(New Double() {1, 0, 0, 0, 0, 0}, Nums(Enter("symexpressionisok(""sin(x)"",""sin(x,)"",""max(x,)"",""f(,)"",""x+"",""sin(x"")")))
+    End Sub
+
+    <Fact>
+    Public Sub CommandAfterClickCodeRuns()
+        Enter("f=objcreate(0)")
+        Enter("b=objcreate(7)")
+        Enter("c=""z=4""")
+        Enter("setobjclickevent(b,c)")
+        GetType(Global.plugin.FormNumber).GetMethod("ObjClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f_, {f_.ObjVar_(f_.GetObjIndex("b")).Value, EventArgs.Empty})
+        Assert.Equal(5.0, Nums(Enter("z+1")).Last)
+    End Sub
+
+    <Fact>
     Public Sub MatrixInverseDeterminantEigenvalues()
         Enter("a=[4,1;2,3]")
         Dim inv() As Double = Nums(Enter("inv(a)"))
@@ -149,11 +164,11 @@ Public Class CommandLineTests
     <Fact>
     Public Sub CommandHistoryKeepsTypedLines()
         Enter("h1=1")
-        Enter("h2=2")
+        Enter("h2=[2,3]")
         Dim cl As Object = GetType(Global.plugin.FormNumber).GetField("CommandLine", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f_)
         Dim lines As List(Of String) = CType(cl, List(Of String))
-        Assert.Equal("h2=2", lines.Last)
-        Assert.Contains("h1=1", lines)
+        Assert.Equal("h2=[2,3]", lines.Last)
+        Assert.Equal("h1=1", lines(lines.Count - 2))
     End Sub
 
     <Fact>
