@@ -23,8 +23,10 @@ Public Class FormCapture
         ' The form is hidden before Run, so that WindowFromPoint, which skips hidden windows,
         ' finds the window underneath.
         MyClass.Hide()
-        ' Under Mono the hiding reaches the X server only when messages are next handled.
+        ' Under Mono the hiding reaches the X server only when messages are next handled, and a
+        ' window manager takes the form's frame away a moment later.
         Application.DoEvents()
+        System.Threading.Thread.Sleep(258)
         MyClass.FormBorderStyle = FormBorderStyle.Sizable
         PictureBox_.Hide()
         MyClass.Left = left_
@@ -42,7 +44,9 @@ Public Class FormCapture
     Private Sub PictureBox__MouseMove(sender As Object, e As MouseEventArgs) Handles PictureBox_.MouseMove
         ' These are updated before the throttle check, so a click uses the latest position even
         ' when a redraw was skipped. Both the crosshair and Run use the point 20 pixels up and
-        ' left of the cursor.
+        ' left of the cursor. A move that Mono hands on while the form is hidden for Run is not
+        ' the user's: it comes in the coordinates of the window under the pointer.
+        If Not Visible Then Return
         x_ = e.X - 20
         y_ = e.Y - 20
         ' Redraws at most once every 64 ms, and isRun_ blocks re-entry.

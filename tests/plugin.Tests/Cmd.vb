@@ -3,11 +3,30 @@
 ''' Enter runs it; the text the window adds is the answer.
 ''' </summary>
 Friend Module Cmd
+    ''' <summary>
+    ''' What a handler threw while messages were handled (a window's Load included). Unhandled, Mono
+    ''' prints it and closes every window (Application.Exit): a window just opened is gone, and a later
+    ''' check fails without the cause. Pump, after handling messages, fails with it.
+    ''' </summary>
+    Private ReadOnly thrown_ As New List(Of Exception)
+
+    Sub New()
+        AddHandler Application.ThreadException, Sub(s, e) thrown_.Add(e.Exception)
+    End Sub
+
+    Private Sub Pump()
+        Application.DoEvents()
+        If thrown_.Count = 0 Then Return
+        Dim e = thrown_(0)
+        thrown_.Clear()
+        Throw New InvalidOperationException("a handler threw: " & e.Message, e)
+    End Sub
+
     Friend Function Main() As Global.plugin.FormNumber
         Dim f = Global.plugin.My.MyProject.Forms.FormNumber
         If Not f.Visible Then
             f.Show()
-            Application.DoEvents()
+            Pump()
             ' The window takes its start arguments as a first line; under the test host they are
             ' the host's own, so the box starts empty here.
             f.RichTextBox_math1.Clear()
@@ -22,7 +41,7 @@ Friend Module Cmd
         box.AppendText(line)
         box.SelectionStart = box.TextLength
         f.RunCaretLine()
-        Application.DoEvents()
+        Pump()
         Return box.Text.Substring(Math.Min(before, box.TextLength))
     End Function
 
@@ -38,7 +57,7 @@ Friend Module Cmd
     Friend Function Open(Of T As Form)(item As ToolStripItem) As T
         Dim before = Application.OpenForms.OfType(Of T).Count
         item.PerformClick()
-        Application.DoEvents()
+        Pump()
         Dim opened = Application.OpenForms.OfType(Of T).ToList
         Assert.Equal(before + 1, opened.Count)
         Return opened.Last

@@ -167,9 +167,7 @@ Public Class UtilityWindowTests
             Using dl As New Dialogs(Answer("120,100"))
                 ps.新建ToolStripMenuItem.PerformClick()
             End Using
-            ps.证件制图ToolStripMenuItem.PerformClick()
-            Application.DoEvents()
-            Dim f = Application.OpenForms.OfType(Of Global.plugin.FormCertificate).Single
+            Dim f = Cmd.Open(Of Global.plugin.FormCertificate)(ps.证件制图ToolStripMenuItem)
             Try
                 Using dl As New Dialogs()
                     f.ToolStripButton_Save.PerformClick()
@@ -285,10 +283,7 @@ Public Class UtilityWindowTests
     ' ---------- 单位换算: temperatures, a unit file's lengths and number bases ----------
     <Fact>
     Public Sub UnitConversionTemperatureLengthAndRadix()
-        Dim main = Cmd.Main()
-        main.单位换算ToolStripMenuItem.PerformClick()
-        Application.DoEvents()
-        Dim f = Application.OpenForms.OfType(Of Global.plugin.FormUnitConversion).Single
+        Dim f = Cmd.Open(Of Global.plugin.FormUnitConversion)(Cmd.Main().单位换算ToolStripMenuItem)
         Try
             Dim boxes = CType(Field(f, "TextBox_obj"), TextBox())
             f.TextBox1.Text = "100"
@@ -344,9 +339,7 @@ Public Class UtilityWindowTests
         Dim f As Global.plugin.FormCom = Nothing
         Try
             Assert.True(WaitFor(Function() File.Exists(portA) AndAlso File.Exists(portB), 30))
-            Cmd.Main().串口调试ToolStripMenuItem.PerformClick()
-            Application.DoEvents()
-            f = Application.OpenForms.OfType(Of Global.plugin.FormCom).Single
+            f = Cmd.Open(Of Global.plugin.FormCom)(Cmd.Main().串口调试ToolStripMenuItem)
             f.ComboBox_com.SelectedIndex = f.ComboBox_com.Items.Add(portA)
             Using dl As New Dialogs()
                 f.Button_open.PerformClick()
@@ -411,9 +404,7 @@ Public Class UtilityWindowTests
                                                 Catch ex As Exception
                                                 End Try
                                             End Sub)
-        Cmd.Main().ToolStripMenuItem_web.PerformClick()
-        Application.DoEvents()
-        Dim f = Application.OpenForms.OfType(Of Global.plugin.FormWeb).Last
+        Dim f = Cmd.Open(Of Global.plugin.FormWeb)(Cmd.Main().ToolStripMenuItem_web)
         Try
             f.ComboBox_Method.SelectedIndex = 2
             f.ComboBox_time.SelectedIndex = 4
@@ -441,10 +432,7 @@ Public Class UtilityWindowTests
     ' ---------- 文本查找替换: find and replace in the text box ----------
     <Fact>
     Public Sub FindAndReplaceInText()
-        Dim main = Cmd.Main()
-        main.ToolStripButton_查找.PerformClick()
-        Application.DoEvents()
-        Dim f = Application.OpenForms.OfType(Of Global.plugin.Form_Reg).Last
+        Dim f = Cmd.Open(Of Global.plugin.Form_Reg)(Cmd.Main().ToolStripButton_查找)
         Try
             f.RichTextBox_Text.Text = "a1 b22 c333"
             f.RichTextBox_Reg.Text = "\d+"
@@ -581,7 +569,9 @@ Public Class UtilityWindowTests
             ' The point looked at is 20 px up-left of the pointer: the middle of the command box.
             Dim target = main.RichTextBox_math1
             Dim p = target.PointToScreen(New Point(target.Width \ 2, target.Height \ 2))
-            Raise(f.PictureBox_, "OnMouseMove", Mouse(p.X + 20, p.Y + 20))
+            MoveTo(f.PictureBox_, p.X + 20, p.Y + 20)
+            ' Pressed there: the picture holds the mouse while its click hides the form.
+            f.PictureBox_.Capture = True
             Raise(f.PictureBox_, "OnClick", EventArgs.Empty)
             ' The window comes back with its tree where it was.
             Assert.True(f.TreeView_.Visible)
@@ -591,8 +581,7 @@ Public Class UtilityWindowTests
             Assert.StartsWith("句柄:", root)
             Dim handle = New IntPtr(Long.Parse(root.Substring(3, root.IndexOf(","c) - 3)))
             Dim c = Control.FromChildHandle(handle)
-            Assert.NotNull(c)
-            Assert.Same(main, c.FindForm)
+            Assert.Same(target, c)
             Assert.Contains("可见:True", root)
         Finally
             f.Close()
