@@ -53,13 +53,22 @@ Friend Module Cmd
         Return f.Math1(i).K1
     End Function
 
-    ''' <summary>Clicks a toolbar button or menu item of the main window and returns the window it opened.</summary>
+    ''' <summary>
+    ''' Clicks a toolbar button or menu item of the main window and returns the window it opened. Show
+    ''' lists the window at once, so it is counted before messages are handled; if a handler then throws,
+    ''' the window is closed again.
+    ''' </summary>
     Friend Function Open(Of T As Form)(item As ToolStripItem) As T
         Dim before = Application.OpenForms.OfType(Of T).Count
         item.PerformClick()
-        Pump()
         Dim opened = Application.OpenForms.OfType(Of T).ToList
         Assert.Equal(before + 1, opened.Count)
+        Try
+            Pump()
+        Catch
+            opened.Last.Close()
+            Throw
+        End Try
         Return opened.Last
     End Function
 End Module
