@@ -252,15 +252,6 @@ Public Class CommandsNtoSTests
     End Sub
 
     <Fact>
-    Public Sub ComplexModeUnknownNameFromNtoZ()
-        Dim f = Cmd.Main(), box = f.RichTextBox_express
-        box.AppendText(vbCrLf & "xyz(1)")
-        box.SelectionStart = box.TextLength
-        f.RichTextBox_express_KeyDown(box, New KeyEventArgs(Keys.Enter))
-        Assert.Contains("无法识别的函数:xyz", box.Text)
-    End Sub
-
-    <Fact>
     Public Sub SymbolicVectorsAndMatrices()
         Cmd.Run("sv=symvectorcreate(""a"",""b"",""c"")")
         Assert.Contains("2.0000", Cmd.Run("symvectorfind(sv,""b"")"))

@@ -60,6 +60,11 @@ Public Class ComplexFunctionTests
     End Sub
 
     <Fact>
+    Public Sub UnknownNameFromNtoZ()
+        Assert.Contains("无法识别的函数:xyz", Express("xyz(1)"))
+    End Sub
+
+    <Fact>
     Public Sub RunB_BesselJOrderZero()
         AssertValue("besselj(0,1)", 0.765197686557967)
     End Sub
