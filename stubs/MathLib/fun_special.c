@@ -2,7 +2,7 @@
    ModuleFun.vb declares. They hand on to libm, GSL and libcerf; short formulas, series and
    numeric inversions fill the rest. Elliptic integrals take the parameter m = k^2 where the VB
    side names it m, and the modulus k where it names it k. */
-#include "mathlib.h"
+#include "fun2.h"
 #include <complex.h>
 #include <cerf.h>
 #include <gsl/gsl_errno.h>
@@ -150,7 +150,6 @@ API double math_ParabolicCylinderD(double v, double x) {
           M_SQRT2 * x * gsl_sf_hyperg_1F1((1 - v) / 2, 1.5, z) * gsl_sf_gammainv(-v / 2));
 }
 API double math_ParabolicCylinderU(double a, double x) { return math_ParabolicCylinderD(-a - 0.5, x); }
-double f2_fun2(double a, double x, int tp);
 API double math_ParabolicCylinderV(double a, double x) { return f2_fun2(a, x, 82); }   /* ParabolicCylinderV of fun2_apifun.c */
 
 /* Lambert W and Wright omega */
