@@ -184,11 +184,7 @@ Partial Public Class FormFIR
                 vLine1_.x(i) = i + vPlotDist_
                 vLine2_.x(i) = i
             Next
-            If Me.InvokeRequired Then
-                Me.Invoke(Refre, New Object() {True})
-            Else
-                Refre(True)
-            End If
+            Me.EndInvoke(Me.BeginInvoke(Refre, New Object() {True}))
         End If
 
         ' vIsDraw_ is cleared on every exit path. Any new early return here or in DrawCall must
@@ -238,8 +234,9 @@ Partial Public Class FormFIR
             End If
         End If
 
-        ' Drawing touches controls, so it must run on the UI thread. Invoke waits for the paint to
-        ' finish, so vIsDraw_ is cleared only after painting ends.
+        ' Drawing touches controls, so it must run on the UI thread: this thread always posts it there
+        ' (during Load, Mono's InvokeRequired is still False) and waits for the paint to finish, so
+        ' vIsDraw_ is cleared only after painting ends.
         Dim RefreshDraw As New Action(Of Boolean)(Sub(t As Boolean)
                                                       If (DrawCurve1.Lines(0) Is Nothing) Then Return
                                                       DrawCurve1.Initialization()
@@ -249,11 +246,7 @@ Partial Public Class FormFIR
                                                       DrawCurve1.UpData()
                                                   End Sub)
 
-        If Me.InvokeRequired Then
-            Me.Invoke(RefreshDraw, New Object() {True})
-        Else
-            RefreshDraw(True)
-        End If
+        Me.EndInvoke(Me.BeginInvoke(RefreshDraw, New Object() {True}))
 
         vIsDraw_ = False
     End Sub
