@@ -74,6 +74,9 @@ Partial Public Class FormNumber
 #Region "定义函数"
     '没有匹配的索引返回-1
     Private Function GetSymIndex(ByVal name_ As String) As Integer
+        ' An empty name (an argument left out) is no variable: it must not find, and so remove, the
+        ' unnamed first entry that Load_Main keeps for DeleteSym's one-entry rule.
+        If name_ = "" Then Return -1
         Dim i As Integer = SymValue_.Count
         '从后向前,查询最近添加的变量
         While i > 0
@@ -95,6 +98,8 @@ Partial Public Class FormNumber
 
     '返回PObjVar的索引, 不存在为-1
     Public Function GetObjIndex(ByVal name_ As String) As Integer
+        ' As in GetSymIndex: the unnamed first entry is kept for DeleteObj's rule.
+        If name_ = "" Then Return -1
         Dim i As Integer = ObjVar_.Count
         ' The loop runs backward so RemoveAt inside it does not skip entries, and a later
         ' definition of a name wins.

@@ -64,6 +64,16 @@ Public Class CommandLineTests
     End Sub
 
     <Fact>
+    Public Sub MatrixAnswerReplacesSymbolicAns()
+        ' nlinfitpso looks up its left-out start values as an empty name
+        Enter("x=[1;2;3]") : Enter("y=[2;4;6]")
+        Enter("nlinfitpso(""a*x"",""a"",""x"",y,x)")
+        Enter("bgadd(2,3)")
+        Enter("[1,2]*2")
+        Assert.Equal(New Double(,) {{2, 4}}, f_.Math1(f_.GetMathIndex("ans")).K1)
+    End Sub
+
+    <Fact>
     Public Sub MatrixAddMultiplyTranspose()
         Dim r As String = Enter("a=[1,2;3,4]")
         Assert.Equal(New Double() {1, 2, 3, 4}, Nums(r))
