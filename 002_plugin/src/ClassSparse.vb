@@ -423,7 +423,7 @@ Public Class ClassSparse
             For i = 0 To n
                 rot = rot + r(i) * rb(i)
             Next
-            If j <> 0 Then rau = rau0 / (rot1 * rot2)
+            If j <> 0 Then rau = rot / (rot1 * rot2)
             rau0 = rot
             For i = 0 To n
                 p(i) = rb(i) + rau * (p(i) - rot1 * S(i))

@@ -2424,7 +2424,7 @@ Public Class Plural
                     item2 = item4 / item3
 
                     item0 = item2 / a
-                    item6 = PluralAtan(item0, False)
+                    item6 = PluralAtan(item0, True)
                     item0 = s * item6
                     item6 = PluralSin(item0)
                     ' Dividing by cos²θ is the Jacobian of t = tan θ.
@@ -2454,7 +2454,7 @@ Public Class Plural
                         item2 = item4 / item3
 
                         item0 = item2 / a
-                        item6 = PluralAtan(item0, False)
+                        item6 = PluralAtan(item0, True)
                         item0 = s * item6
                         item6 = PluralSin(item0)
                         item0 = item3 * item3

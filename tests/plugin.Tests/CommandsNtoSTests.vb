@@ -246,6 +246,14 @@ Public Class CommandsNtoSTests
     End Sub
 
     <Fact>
+    Public Sub SparseBicgstabEndsA3x3InThreeSteps()
+        Cmd.Run("spb=sparsecreate([3,1,0;0,2,1;1,0,4])")
+        Assert.Matches("迭代次数:[0-2] ", Cmd.Run("sbx=solvesparsebicgs(spb,[1;2;3])"))
+        Dim x = Cmd.Matrix("sbx")
+        Assert.Equal(0.12, x(0, 0), 12) : Assert.Equal(0.64, x(1, 0), 12) : Assert.Equal(0.72, x(2, 0), 12)
+    End Sub
+
+    <Fact>
     Public Sub KdTreeRadiusPointShorterThanTheTree()
         Cmd.Run("krt=kdtreecreate([0,0;1,1;2,0])")
         Assert.Contains("第2个参数有误", Cmd.Run("kdtreesearchradius(krt,[1],2)"))
