@@ -101,6 +101,23 @@ Public Class CommandTests
         End Try
     End Sub
 
+    <Theory>
+    <InlineData("plot")>
+    <InlineData("sort")>
+    <InlineData("save")>
+    <InlineData("pinv")>
+    <InlineData("cloud")>
+    Public Sub HelpPageOfACommandWithoutUsageMessage(name As String)
+        Cmd.Run("help(" & name & ")")
+        Dim h = Application.OpenForms.OfType(Of Global.plugin.FormHelp).Last
+        Try
+            Assert.Equal("矩阵运算\" & name, h.TreeView_Contents.SelectedNode.ToolTipText)
+            Assert.StartsWith(name & "(", h.SplitContainer1.Panel2.Controls.OfType(Of RichTextBox).First.Text, StringComparison.OrdinalIgnoreCase)
+        Finally
+            h.Close()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub HelpBackThenForward()
         Cmd.Run("help(sum)")
