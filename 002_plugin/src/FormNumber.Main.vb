@@ -27,8 +27,14 @@ Partial Public Class FormNumber
             Try
                 Dim hdir As String = IO.Path.Combine(baseDir, "Calculator")
                 IO.Directory.CreateDirectory(hdir)
-                History = IO.Path.Combine(hdir, "History.txt")
-                HistoryPlural = IO.Path.Combine(hdir, "HistoryPlural.txt")
+                ' The files and the session line of the ini's history setting (LoadInformation), which a
+                ' closing saves: the next start reads the same file, and the session line ends the last
+                ' session's last command with the line break that LoadCommandLine needs to read it.
+                History = IO.Path.Combine(hdir, "HistoryMatrix.sk")
+                HistoryPlural = IO.Path.Combine(hdir, "HistoryPlural.sk")
+                Dim str As String = vbCrLf + "//" + Now.Year.ToString + "/" + Now.Month.ToString + "/" + Now.Day.ToString + " " + Now.Hour.ToString + ":" + Now.Minute.ToString + ":" + Now.Second.ToString + vbCrLf
+                My.Computer.FileSystem.WriteAllText(History, str, True)
+                My.Computer.FileSystem.WriteAllText(HistoryPlural, str, True)
             Catch ex As Exception
                 History = ""
             End Try
@@ -190,8 +196,8 @@ Partial Public Class FormNumber
 #Region "Case_i"
     ''' <summary>
     ''' Commands starting with i: inv(A) inverse, isprime(n) prime test (element by element),
-    ''' imag/integer helpers, int(A) rounding toward zero; anything else is tried as a variable
-    ''' index or reported as an unknown command by 命令2补充.
+    ''' imag/integer helpers, int(A) rounding to the nearest integer, halves to even (CLng);
+    ''' anything else is tried as a variable index or reported as an unknown command by 命令2补充.
     ''' </summary>
     Private Sub Case_i(ByRef comment As String, ByRef arry() As String, ByRef n As Integer, ByRef IsRun As Boolean, ByRef e As KeyEventArgs)
         Select Case comment

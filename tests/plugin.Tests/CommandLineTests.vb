@@ -182,6 +182,25 @@ Public Class CommandLineTests
     End Sub
 
     <Fact>
+    Public Sub CommandHistoryComesBackAfterARestart()
+        ' a start without the ini's history setting (the first one, or one after the program was killed)
+        IO.File.Delete(f_.ApplicationDirectoryName & "Calculator.ini")
+        Dim kd As MethodInfo = GetType(Global.plugin.FormNumber).GetMethod("RichTextBox_math1_KeyDown", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Using a As New Global.plugin.FormNumber, b As New Global.plugin.FormNumber
+            a.Show()
+            Dim box As RichTextBox = CType(a.Controls.Find("RichTextBox_math1", True).Single, RichTextBox)
+            For Each line As String In {"m7=[2,5;1,4]", "q=m7*2"}
+                box.SelectionStart = box.TextLength
+                box.AppendText(line)
+                kd.Invoke(a, New Object() {box, New KeyEventArgs(Keys.Enter)})
+            Next
+            b.Show()
+            Dim lines As List(Of String) = CType(GetType(Global.plugin.FormNumber).GetField("CommandLine", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(b), List(Of String))
+            Assert.Equal(lines.LastIndexOf("m7=[2,5;1,4]") + 1, lines.LastIndexOf("q=m7*2"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EditMenuClearsTheBox()
         Enter("w=1")
         GetType(Global.plugin.FormNumber).GetMethod("清空ToolStripMenuItem10_Click", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f_, New Object() {Nothing, EventArgs.Empty})
