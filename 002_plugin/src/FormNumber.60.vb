@@ -520,8 +520,9 @@ ERR0:
             For i = 1 To ObjVar_.Count - 1
                 DisposeObj(ObjVar_.Item(i))
             Next
-            SymValue_.Clear()
-            ObjVar_.Clear()
+            ' Item 0 of each store stays: it is the unnamed entry Load_Main adds for the one-entry rule.
+            SymValue_.RemoveRange(1, SymValue_.Count - 1)
+            ObjVar_.RemoveRange(1, ObjVar_.Count - 1)
             ' After clearing, a single 1×1 zero matrix named ans remains, and it is the only key
             ' tip left.
             ReDim Math1(0)

@@ -62,10 +62,11 @@ Partial Public Class FormNumber
             显示矩阵(Math1(i).K1, Math1(i).K1.GetLength(0), i)
             any = True
         Next
-        For i As Integer = 0 To SymValue_.Count - 1
+        ' Item 0 of SymValue_ and ObjVar_ is the unnamed entry Load_Main adds: no variable.
+        For i As Integer = 1 To SymValue_.Count - 1
             DispSyms(i) : any = True
         Next
-        For i As Integer = 0 To ObjVar_.Count - 1
+        For i As Integer = 1 To ObjVar_.Count - 1
             DispObj(i, True) : any = True
         Next
         If Not any Then DispContant("系统还没有变量", False)

@@ -74,6 +74,16 @@ Public Class CommandLineTests
     End Sub
 
     <Fact>
+    Public Sub ReplacingAfterClearAll()
+        ' a clear before each case: a symbol left from the other would let the one-entry rule pass
+        f_.清空全部变量ToolStripMenuItem.PerformClick() : Enter("bgadd(2,3)") : Enter("[1,2]*2")
+        Assert.Equal(New Double() {2, 4}, Nums(Enter("ans")))
+        f_.清空全部变量ToolStripMenuItem.PerformClick() : Enter("t6=""abc""") : Enter("t6=[1,2]")
+        Assert.DoesNotContain("bc", Enter("symmid(t6,2)"))
+        Assert.DoesNotContain(" = Nothing", Enter("disp(all)"))
+    End Sub
+
+    <Fact>
     Public Sub MatrixAddMultiplyTranspose()
         Dim r As String = Enter("a=[1,2;3,4]")
         Assert.Equal(New Double() {1, 2, 3, 4}, Nums(r))
