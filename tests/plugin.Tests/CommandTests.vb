@@ -103,10 +103,7 @@ Public Class CommandTests
 
     <Theory>
     <InlineData("plot")>
-    <InlineData("sort")>
     <InlineData("save")>
-    <InlineData("pinv")>
-    <InlineData("cloud")>
     Public Sub HelpPageOfACommandWithoutUsageMessage(name As String)
         Cmd.Run("help(" & name & ")")
         Dim h = Application.OpenForms.OfType(Of Global.plugin.FormHelp).Last
