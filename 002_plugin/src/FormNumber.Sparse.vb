@@ -41,7 +41,7 @@ Partial Public Class FormNumber
             Case 2 : r = sp.SolveLineEquation_BICG(bv, er, loopN, x, fi)
             Case 3 : r = sp.SolveLineEquation_BICGS(bv, er, loopN, x, fi)
             Case 4 : r = sp.SolveLineEquation_CGS(bv, x, loopD, er, fi)
-            Case 5 : r = sp.SolveLineEquationLDL(bv, x, er)
+            Case 5 : r = sp.SolveLineEquationLDL(bv, x, er) : If r = 0 Then DispContant("稀疏矩阵奇异", False) : Return
             Case 6 : r = sp.SolveLineEquation_CG(bv, er, loopN, x, fi) : If r = -1 Then DispContant("第1个参数必须为对称矩阵", False) : Return
             Case 7 : r = sp.SolveLineEquation_BICGS2(bv, x, loopD, er, fi)
             Case 8 : r = sp.SolveLineEquation_SOR(bv, x, p6, loopN, er, fi)
@@ -55,6 +55,7 @@ Partial Public Class FormNumber
             Case 16 : r = sp.SolveLineEquation_GCR(bv, x, m0, loopN, er, fi)
             Case Else : r = sp.SolveLineEquation_BCG(bv, x, loopN, er, fi)
         End Select
+        If r.Equals(False) OrElse r.Equals(0) OrElse r.Equals(-1) OrElse r.Equals(-2) Then DispContant("第1个参数必须为方阵", False) : Return
         DispContant("迭代次数:" & fi.ToString & "  误差:" & er.ToString, False)
         Dim k(x.Length - 1, 0) As Double
         For i As Integer = 0 To x.Length - 1

@@ -2394,7 +2394,7 @@ Public Class Plural
         Return e
     End Function
     ''' <summary>
-    ''' Hurwitz ζ(s, a), only for Re a ≥ 0 (otherwise Nothing). Re s ≤ 2 and Re s &gt; 2 use two
+    ''' Hurwitz ζ(s, a), only for Re a &gt; 0 (otherwise Nothing). Re s ≤ 2 and Re s &gt; 2 use two
     ''' different integrals over (0, ∞), each mapped to (0, π/2) by t = tan θ with about 2000
     ''' two-point panels. The Re s &gt; 2 form is ∫ t^(s−1) e^(−at)/(1 − e^(−t)) dt / Γ(s).
     ''' </summary>
@@ -2410,7 +2410,7 @@ Public Class Plural
         error1 = 0.211324865405187 * error_
         error2 = 0.788675134594813 * error_
         t = 0.0#
-        If a.Real >= 0.0# Then
+        If a.Real > 0.0# Then
             If Not (s.Real > 2.0#) Then
                 item.Real = (-s.Real) / 2.0#
                 item.Imag = (-s.Imag) / 2.0#

@@ -254,6 +254,14 @@ Public Class CommandsNtoSTests
     End Sub
 
     <Fact>
+    Public Sub SparseSolverRefusalShowsNoAnswer()
+        Dim r As String = Cmd.Run("solvesparsegmres(sparsecreate([1,2;3,4;5,6]),[1;2;3])")
+        Assert.Contains("第1个参数必须为方阵", r) : Assert.DoesNotContain("ans", r)
+        r = Cmd.Run("solvesparseldl(sparsecreate([0,1;1,0]),[1;2])")
+        Assert.Contains("稀疏矩阵奇异", r) : Assert.DoesNotContain("ans", r)
+    End Sub
+
+    <Fact>
     Public Sub KdTreeRadiusPointShorterThanTheTree()
         Cmd.Run("krt=kdtreecreate([0,0;1,1;2,0])")
         Assert.Contains("第2个参数有误", Cmd.Run("kdtreesearchradius(krt,[1],2)"))

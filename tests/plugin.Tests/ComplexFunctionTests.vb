@@ -94,5 +94,6 @@ Public Class ComplexFunctionTests
         AssertValue("hurwitzzeta(0.5+i,2.5)", -1.17300558748163, -0.514948309516485)
         AssertValue("hurwitzzeta(1.5,2)", 1.61237534868549)
         AssertValue("hurwitzzeta(0.3,1-0.5i)", -0.967421181440952, 0.571128230833742)
+        Assert.Equal("表达式有误!", Express("hurwitzzeta(1.5,i)"))
     End Sub
 End Class
