@@ -317,7 +317,9 @@ Partial Public Class FormNumber
         Try
             Process.Start(link)
         Catch ex As Exception
+            ' Only menu items and link clicks come here: the line is ended for the next command.
             DispContant("无法打开:" & link, True)
+            RichTextBox_math1.AppendText(vbCrLf)
         End Try
     End Sub
 
@@ -445,6 +447,7 @@ Partial Public Class FormNumber
             IO.File.Copy(d.FileName, target, True)
             LoadNotes(keyTipMatrix_, dir)
             DispContant("已添加:" & IO.Path.GetFileNameWithoutExtension(d.FileName), True)
+            RichTextBox_math1.AppendText(vbCrLf)
         End Using
     End Sub
 

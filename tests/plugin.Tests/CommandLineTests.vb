@@ -84,6 +84,14 @@ Public Class CommandLineTests
     End Sub
 
     <Fact>
+    Public Sub CommandAfterShowAllVariablesRuns()
+        ' 显示全部变量 ends its list's last line, so the next command is not read together with it
+        Enter("q7=[1,2;3,4]")
+        f_.显示全部变量ToolStripMenuItem2.PerformClick()
+        Assert.Equal(New Double() {2, 4, 6, 8}, Nums(Enter("q7*2")))
+    End Sub
+
+    <Fact>
     Public Sub MatrixAddMultiplyTranspose()
         Dim r As String = Enter("a=[1,2;3,4]")
         Assert.Equal(New Double() {1, 2, 3, 4}, Nums(r))
