@@ -593,17 +593,24 @@ Indent:
         '显示到窗体上
 
         If isHide_ = True Then
+            ' The names are passed as String: an Object argument would make the calls late-bound,
+            ' and late binding reads FormNumber as the class, not the main window, and throws.
             Dim Show As Action(Of Boolean) = Sub(s As Boolean)
-                                                 FormNumber.ShowMatrix(var, varList_(0))
+                                                 FormNumber.ShowMatrix(var, CStr(varList_(0)))
                                                  If varList_.Count > 1 Then
-                                                     FormNumber.ShowMatrix(cal_.GetBestError(), varList_(1))
+                                                     FormNumber.ShowMatrix(cal_.GetBestError(), CStr(varList_(1)))
                                                  End If
                                                  If varList_.Count > 2 Then
-                                                     FormNumber.ShowMatrix(cal_.GetLoopSum(), varList_(2))
+                                                     FormNumber.ShowMatrix(cal_.GetLoopSum(), CStr(varList_(2)))
                                                  End If
                                                  If varList_.Count > 3 Then
-                                                     FormNumber.ShowMatrix(cal_.GetCostTime(), varList_(3))
+                                                     FormNumber.ShowMatrix(cal_.GetCostTime(), CStr(varList_(3)))
                                                  End If
+                                                 ' The results come when the solve ends, after
+                                                 ' the typed command that started it has ended
+                                                 ' its line: end theirs, so the next typed
+                                                 ' command starts on a line of its own.
+                                                 FormNumber.RichTextBox_math1.AppendText(vbCrLf)
                                                  Dispose()
 
                                              End Sub
