@@ -42,17 +42,12 @@ Public Class ClassTime
         End If
     End Sub
 
-    ''' <summary>
-    ''' Runs the code once. What the run wrote into the command box (a command the code ran through
-    ''' RunCommand, a variable it set with API_SetMatrix, a compile error) comes between typed
-    ''' commands, so its line is ended here and the next typed command starts on a line of its own;
-    ''' a run that wrote nothing adds nothing.
-    ''' </summary>
+    ''' <summary>Runs the code once and ends the line of what it wrote into the command box.</summary>
     Private Sub RunTickCode()
         Dim box As System.Windows.Forms.RichTextBox = objFun.RichTextBox_math1
         Dim before As Integer = box.TextLength
         objFun.RunCode(code, False)
-        If Not box.IsDisposed AndAlso box.TextLength > before AndAlso Not box.Text.EndsWith(vbLf) Then
+        If box.TextLength > before AndAlso Not box.Text.EndsWith(vbLf) Then
             box.AppendText(vbCrLf)
         End If
     End Sub

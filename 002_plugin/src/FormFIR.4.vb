@@ -266,8 +266,6 @@ Partial Public Class FormFIR
                 If vMain.NameIsApply(name) Then
                     vMain.Names(0) = name
                     vMain.ShowMatrix(vK, 0)
-                    ' The listing ends without a line break: end it, so the next command typed in
-                    ' the command box starts on a line of its own.
                     vMain.RichTextBox_math1.AppendText(vbCrLf)
                     vMain.Show()
                     vMain.Focus()
@@ -308,7 +306,6 @@ Partial Public Class FormFIR
         vMain.ShowMatrix(vK1, 0)
         vMain.Names(0) = nameArry(1)
         vMain.ShowMatrix(vK2, 0)
-        ' As for FIR: the next typed command starts on a line of its own.
         vMain.RichTextBox_math1.AppendText(vbCrLf)
         vMain.Show()
         vMain.Focus()

@@ -507,10 +507,6 @@ ERR0:
             RichTextBox_express.AppendText(vbCrLf)
         End If
     End Sub
-    ''' <summary>
-    ''' The list ends with a line break, as a typed command's output does (RunCaretLine), so the
-    ''' next command typed starts a line of its own. ShowAllPluralVar ends its text with one.
-    ''' </summary>
     Private Sub 显示全部变量ToolStripMenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 显示全部变量ToolStripMenuItem2.Click
         If ToolStripComboBox_Type.SelectedIndex = 0 Then
             ShowAllMatrixVar()

@@ -317,7 +317,6 @@ Partial Public Class FormNumber
         Try
             Process.Start(link)
         Catch ex As Exception
-            ' Only menu items and link clicks come here: the line is ended for the next command.
             DispContant("无法打开:" & link, True)
             RichTextBox_math1.AppendText(vbCrLf)
         End Try

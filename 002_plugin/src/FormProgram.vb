@@ -1019,16 +1019,13 @@ isEnd2:
         ' All spaces are removed from the entered call, including those inside string arguments.
         Dim SomStr As String = ModuleFun.InputBoxStr("请输入测试函数与参数", "测试", m, Me.Font).Replace(" ", "")
 
-        ' What the tested code writes into the command box (a command run through RunCommand, a
-        ' variable set with API_SetMatrix) comes between typed commands: its line is ended after
-        ' the run, so the next typed command starts on a line of its own. A run that wrote nothing
-        ' there adds nothing.
+        ' What the tested code writes into the command box (RunCommand, API_SetMatrix) ends its line.
         Dim box As RichTextBox = FormNumber.RichTextBox_math1
         Dim before As Integer = box.TextLength
         With RichTextBox_Code
             ModuleExportFun.RunVBNetCode(.Text, SomStr, RichTextBox_Result)
         End With
-        If Not box.IsDisposed AndAlso box.TextLength > before AndAlso Not box.Text.EndsWith(vbLf) Then
+        If box.TextLength > before AndAlso Not box.Text.EndsWith(vbLf) Then
             box.AppendText(vbCrLf)
         End If
     End Sub
@@ -1315,8 +1312,6 @@ isEnd2:
             index = FormNumber.SymIndex(messageString)
             FormNumber.SymValue_(index).ArryValue.Add(RichTextBox_Code.SelectedText)
             FormNumber.DispSyms(index)
-            ' The shown value's line is ended, so the next command typed in the command box starts
-            ' on a line of its own; a value that ends with a line break has ended it already.
             If Not FormNumber.RichTextBox_math1.Text.EndsWith(vbLf) Then FormNumber.RichTextBox_math1.AppendText(vbCrLf)
         End If
     End Sub

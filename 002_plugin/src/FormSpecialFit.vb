@@ -593,8 +593,7 @@ Indent:
         '显示到窗体上
 
         If isHide_ = True Then
-            ' The names are passed as String: an Object argument would make the calls late-bound,
-            ' and late binding reads FormNumber as the class, not the main window, and throws.
+            ' The names go as String: an Object made the calls late-bound, reading FormNumber as the class.
             Dim Show As Action(Of Boolean) = Sub(s As Boolean)
                                                  FormNumber.ShowMatrix(var, CStr(varList_(0)))
                                                  If varList_.Count > 1 Then
@@ -606,10 +605,6 @@ Indent:
                                                  If varList_.Count > 3 Then
                                                      FormNumber.ShowMatrix(cal_.GetCostTime(), CStr(varList_(3)))
                                                  End If
-                                                 ' The results come when the solve ends, after
-                                                 ' the typed command that started it has ended
-                                                 ' its line: end theirs, so the next typed
-                                                 ' command starts on a line of its own.
                                                  FormNumber.RichTextBox_math1.AppendText(vbCrLf)
                                                  Dispose()
 

@@ -337,8 +337,6 @@ Public Class Form_Reg
                 Exit Sub
             End If
             FormNumber.显示矩阵(FormNumber.Math1(k).K1, FormNumber.Math1(k).m, k)
-            ' As 另存为符号变量 below: the listing's line is ended, so the next typed command
-            ' starts on a line of its own.
             objMain.RichTextBox_math1.AppendText(vbCrLf)
             objMain.RichTextBox_math1.SelectionStart = objMain.RichTextBox_math1.TextLength
         End If
