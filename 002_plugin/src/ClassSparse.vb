@@ -1075,9 +1075,13 @@ Public Class ClassSparse
                 tau = tau + Sxk(i) * Sxk(i)
                 om2 = om2 + R(i) * Sxk(i)
             Next
-            tau = tau - nu * nu / mu
-            om2 = (om2 - nu * om1 / mu) / tau
-            om1 = (om1 - tau * om2) / mu
+            ' mu = 0 when the two BiCG steps have already reached the answer (R = 0); om1 and om2
+            ' then stay 0.
+            If mu > 0 Then
+                tau = tau - nu * nu / mu
+                om2 = (om2 - nu * om1 / mu) / tau
+                om1 = (om1 - nu * om2) / mu
+            End If
             For i = 0 To n
                 Xm(i) = Xm(i) + om1 * R(i) + om2 * st(i) + aplha * p(i)
                 p(i) = p(i) - om1 * s(i) - om2 * r_t(i)
@@ -1097,7 +1101,7 @@ Public Class ClassSparse
             loopl = loopl + 1
         Loop
 
-        Error_ = qt_min : LoopSum = loopl
+        Error_ = qt_min : LoopSum = loopl : Return 1
     End Function
     ''' <summary>
     ''' Gauss–Seidel sweeps with relaxation w over a modified diagonal. Dg(i) is the divisor for row

@@ -893,9 +893,12 @@ isEnd2:
                 Dim index As Integer = RichTextBox_Code.SelectionStart
                 If index > 0 Then
                     If Mid(RichTextBox_Code.Text, index, 1) <> " " Then
+                        IsPop = -1
                         RichTextBox_Code.SelectedText = " = "
+                        IsPop = 0
                         RichTextBox_Code.SelectionLength = 0
                         RichTextBox_Code.SelectionStart = index + 3
+                        e.SuppressKeyPress = True
                     End If
                 End If
         End Select

@@ -259,6 +259,8 @@ Public Class CommandsNtoSTests
         Assert.Contains("第1个参数必须为方阵", r) : Assert.DoesNotContain("ans", r)
         r = Cmd.Run("solvesparseldl(sparsecreate([0,1;1,0]),[1;2])")
         Assert.Contains("稀疏矩阵奇异", r) : Assert.DoesNotContain("ans", r)
+        Assert.Matches("0\.0909090\d*\s+0\.6363636", Cmd.Run("solvesparsebicgs2(sparsecreate([4,1;1,3]),[1;2])"))
+        Assert.Matches("0\.4074074\d*\s+0\.2962962\d*\s+0\.4814814", Cmd.Run("solvesparsebicgs2(sparsecreate([1,2,0;3,1,1;0,2,5]),[1;2;3])"))
     End Sub
 
     <Fact>

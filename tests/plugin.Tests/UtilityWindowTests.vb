@@ -587,4 +587,17 @@ Public Class UtilityWindowTests
             f.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub CodeEditorEqualsKeyLeavesOneEquals()
+        Dim f = Cmd.Open(Of Global.plugin.FormProgram)(Cmd.Main().ToolStripButton_代码编辑)
+        Try
+            f.RichTextBox_Code.Text = "qz" : f.RichTextBox_Code.SelectionStart = 2
+            Dim e As New KeyEventArgs(Keys.Oemplus)
+            Raise(f.RichTextBox_Code, "OnKeyDown", e)
+            Assert.StartsWith("qz = ", f.RichTextBox_Code.Text) : Assert.True(e.SuppressKeyPress)
+        Finally
+            f.Close()
+        End Try
+    End Sub
 End Class
