@@ -74,6 +74,8 @@ Partial Public Class DrawCurve
     Dim valueIsShow As Boolean = False
     Dim valueLinePen As New Pen(Color.DarkOrange, 1)
 
+    Dim formIcon As Icon = Nothing
+
     Public Sub New()
         InitializeComponent()
     End Sub
@@ -88,9 +90,13 @@ Partial Public Class DrawCurve
 
     Private Sub FormShow()
         If formObj Is Nothing Then
-            Dim b As New Bitmap(16, 16)
-            ' The icon is made from a blank 16x16 bitmap.
-            formObj = New Form() With {.FormBorderStyle = FormBorderStyle.Sizable, .Width = 400, .Height = 300, .Icon = Icon.FromHandle(b.GetHicon)}
+            If formIcon Is Nothing Then
+                Dim b As New Bitmap(16, 16)
+                ' The icon is made once from a blank 16x16 bitmap and kept for every later window.
+                formIcon = Icon.FromHandle(b.GetHicon)
+                b.Dispose()
+            End If
+            formObj = New Form() With {.FormBorderStyle = FormBorderStyle.Sizable, .Width = 400, .Height = 300, .Icon = formIcon}
             formObj.Font = ContextMenuStripM.Font
             formObj.Text = "监视"
             AddHandler formObj.FormClosed, AddressOf FormClosed
@@ -384,7 +390,7 @@ Public    Function Data_Is_Incremental(ByRef x As Double()) As Boolean
                 My.Computer.FileSystem.DeleteFile(save.FileName)
             End If
 
-            Dim fs As New System.IO.FileStream(save.FileName, IO.FileMode.CreateNew)
+            Using fs As New System.IO.FileStream(save.FileName, IO.FileMode.CreateNew)
             Dim m As Byte = 0
             Dim bArr(0) As Byte
             ' Output is two bracketed, comma-separated lists, x then y. Numbers use the current
@@ -424,6 +430,7 @@ Public    Function Data_Is_Incremental(ByRef x As Double()) As Boolean
             bArr = System.Text.Encoding.UTF8.GetBytes(s)
             fs.Write(bArr, 0, bArr.Length)
             fs.Close()
+            End Using
             GotoFileAndSelectFile(save.FileName)
         End If
     End Sub
