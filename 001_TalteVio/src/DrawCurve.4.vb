@@ -32,7 +32,7 @@ Partial Public Class DrawCurve
         End If
 
 
-        ' If this curve's x and y lengths differ, both x and y are taken from Lines(0).
+        ' If this curve's x and y lengths differ, x is taken from Lines(0) and y from this curve.
         If Line.x.Length() = Line.y.Length() Then
             Line2 = Line
         Else
@@ -56,6 +56,9 @@ Partial Public Class DrawCurve
                 Exit For
             End If
         Next
+        If L > Max Then
+            L = Max
+        End If
 
         ' Max moves down to the last index whose x is at most the upper bound A, but never below
         ' L.
@@ -68,7 +71,7 @@ Partial Public Class DrawCurve
 
         ' When the range narrows to a single point, every statistic is that point's y.
         If L = Max Then
-            A = Line2.y(L)
+            A = Line.y(L)
         Else
             ' These cases must match the menu item texts exactly. Any other text falls through and
             ' shows the upper bound A unchanged.
@@ -83,7 +86,7 @@ Partial Public Class DrawCurve
                     Dim k As Double
                     ' Insertion sort on a copy, so the curve's own y array is not reordered.
                     For i = 0 To Len
-                        y(i) = Line2.y(i + L)
+                        y(i) = Line.y(i + L)
 
                         For j = i - 1 To 0 Step -1
                             If y(j + 1) < y(j) Then
@@ -100,25 +103,25 @@ Partial Public Class DrawCurve
                     ' two middle values is returned, with no averaging.
                     A = y(Len / 2)
                 Case "平均值"
-                    A = Line2.y(L)
+                    A = Line.y(L)
                     ' B is reused as the point count. For example, L = 3 and Max = 7 give 5.
                     B = Max - L + 1
                     For L = L + 1 To Max
-                        A = A + Line2.y(L)
+                        A = A + Line.y(L)
                     Next
                     A = A / B
                 Case "最大值"
-                    A = Line2.y(L)
+                    A = Line.y(L)
                     For L = L + 1 To Max
-                        If A < Line2.y(L) Then
-                            A = Line2.y(L)
+                        If A < Line.y(L) Then
+                            A = Line.y(L)
                         End If
                     Next
                 Case "最小值"
-                    A = Line2.y(L)
+                    A = Line.y(L)
                     For L = L + 1 To Max
-                        If A > Line2.y(L) Then
-                            A = Line2.y(L)
+                        If A > Line.y(L) Then
+                            A = Line.y(L)
                         End If
                     Next
             End Select
@@ -245,7 +248,15 @@ Partial Public Class DrawCurve
         LineType(p.Pen, Type_)
         ' Style code 128 means no line: the pen style is applied but the line is marked hidden.
         p.IsShowLine = (Type_ <> 128)
-        updateDraw(p)
+        ' Redrawn directly, because updateDraw would skip a curve whose line was just hidden.
+        If IsShowLabel Then
+            DrawLabel()
+        End If
+        AllCall()
+        If IsSelectArea Then
+            DrawSelect()
+        End If
+        UpData()
     End Sub
 
 
@@ -640,6 +651,7 @@ Partial Public Class DrawCurve
         Dim len As Integer = Line.x.Length - 1
         Dim fs As System.IO.FileStream = New System.IO.FileStream(SaveDlg.FileName, System.IO.FileMode.Create)
         Dim sw As System.IO.StreamWriter = New System.IO.StreamWriter(fs)
+        Try
 
         Dim i As Integer
         ' Element 0 is read before the loop, so x and y must each hold at least one value. The
@@ -672,9 +684,11 @@ Partial Public Class DrawCurve
         Next
         sw.WriteLine("];")
 
-        ' The writer is closed before the stream.
-        sw.Close()
-        fs.Close()
+        Finally
+            ' The writer is closed before the stream.
+            sw.Close()
+            fs.Close()
+        End Try
 
         If MessageBox.Show("导出成功,是否打开导出文件所在目录?", "成功", MessageBoxButtons.YesNo) = DialogResult.Yes Then
             GotoFileAndSelectFile(SaveDlg.FileName)
