@@ -38,6 +38,7 @@ Partial Public Class DrawCurve
         ' With nothing to show, the legend shrinks to a 1x1 bitmap, because Bitmap rejects a zero
         ' size.
         If j = 0 Then
+            Gx.Dispose()
             Bit_Label.Dispose()
             Bit_Label = New Bitmap(1, 1)
             Exit Sub
@@ -57,6 +58,7 @@ Partial Public Class DrawCurve
         ' the text. Both move down one row per drawn curve. Assigning H / 2 to an Integer rounds,
         ' so 21 gives 10.
         Y = H / 2
+        Gx.Dispose()
         Bit_Label.Dispose()
         Bit_Label = New Bitmap(W, k)
         Gx = Graphics.FromImage(Bit_Label)
@@ -68,7 +70,7 @@ Partial Public Class DrawCurve
         End With
 
         Dim PosY As Integer, j1 As Integer
-        If Me.X_IsSame Then
+        If Me.DrawType = 0 AndAlso Me.X_IsSame Then
             j = 1
         Else
             j = 0
@@ -169,6 +171,7 @@ Partial Public Class DrawCurve
             j += 1
         Loop
         Gx.Save()
+        Gx.Dispose()
     End Sub
 
     ''' <summary>
@@ -237,7 +240,7 @@ Partial Public Class DrawCurve
                 Min = R
                 StartV = Min
                 R = u * GetLong(Max / u)
-                Do While R < Max
+                Do While R <= Max
                     R += u
                 Loop
                 Max = R
@@ -581,6 +584,10 @@ Partial Public Class DrawCurve
         If M > v Then M -= 1
         v = (v - M) * 60 '小数换算为秒 
         S = v       '获取包含的整数
+        ' Seconds are rounded, so a value stored just below a whole minute carries on, as in
+        ' 9:59:59.9999 giving 10:0:0.
+        If S = 60 Then S = 0 : M += 1
+        If M = 60 Then M = 0 : H += 1
     End Sub
 
     ''' <summary>
@@ -599,7 +606,7 @@ Partial Public Class DrawCurve
         ' Days are counted in 1461-day blocks of four years from 1900, with the first year of each
         ' block being the 366-day one. Day 45000 falls 1170 days into the block starting 2020,
         ' which lands in 2023 with 74 days left, that is 15 March.
-        v2 = v1 \ 1461 '每四年出现1461天
+        v2 = (v1 - 1) \ 1461 '每四年出现1461天
         Y = 1900 + v2 * 4
         v1 -= 1461 * v2
         If v1 > 366 Then
