@@ -114,6 +114,7 @@ Partial Public Class DrawCurve
                 mFormat.FormatFlags = 0
                 ' A new Graphics is taken so the remaining drawing is not rotated. The quality
                 ' settings are set again because they belong to the Graphics object.
+                G.Dispose()
                 G = Graphics.FromImage(Bit_Axis)
                 G.CompositingQuality = Drawing.Drawing2D.CompositingQuality.HighQuality
                 G.InterpolationMode = InterpolationMode.HighQualityBilinear
@@ -163,6 +164,7 @@ Partial Public Class DrawCurve
 
                 G.DrawString(Axis_Y_Right_Text, AxisTextFont, AxisTextColor, DrawRightYAxis_x, i, mFormat)
                 mFormat.FormatFlags = 0
+                G.Dispose()
                 G = Graphics.FromImage(Bit_Axis)
                 G.CompositingQuality = Drawing.Drawing2D.CompositingQuality.HighQuality
                 G.InterpolationMode = InterpolationMode.HighQualityBilinear
@@ -189,7 +191,7 @@ Partial Public Class DrawCurve
                 i_value3 = i_value2
                 ' X ticks are also a fifth of X_Step. Labels are centred under their major tick
                 ' and formatted with Axis_X_Format.
-                For k = 1 To 5
+                For k = 1 To 4
                     i_value3 += i_value
                     If i_value3 <= MaxX Then
                         iii = CInt(Bit_Draw_x + (i_value3 - MinX) * Zoom_X)
@@ -215,6 +217,7 @@ Partial Public Class DrawCurve
         End If
 
         G.Save()
+        G.Dispose()
     End Sub
 
 
@@ -274,6 +277,7 @@ Partial Public Class DrawCurve
             End If
         Next
         G.Save()
+        G.Dispose()
     End Sub
 
     ''' <summary>
@@ -313,6 +317,7 @@ Partial Public Class DrawCurve
         End If
 aa:
         G.Save()
+        G.Dispose()
         GC.Collect()
     End Sub
 
@@ -423,6 +428,7 @@ aa:
             Next
             G.Save()
         End If
+        G.Dispose()
     End Sub
 
     ''' <summary>
@@ -640,6 +646,7 @@ aa:
             Next
             G.Save()
         End If
+        G.Dispose()
     End Sub
 
 End Class
