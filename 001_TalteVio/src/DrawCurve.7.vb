@@ -130,6 +130,7 @@ Partial Public Class DrawCurve
             End If
             g.Save()
         End If
+        g.Dispose()
     End Sub
 #End Region
 
@@ -606,6 +607,7 @@ Partial Public Class DrawCurve
             Next
             g.DrawLine(Me.valueLinePen, p.X, Me.Bit_Draw_y, p.X, Me.Bit_Draw_y + Me.Bit_Draw_h)
             g.Save()
+            g.Dispose()
         End If
         ' The old image is disposed only after the new bitmap has been built, then replaced.
         Me.P_Main.Image.Dispose()
