@@ -490,6 +490,7 @@ Partial Public Class DrawCurve
                 Y_Start = OldY_Start
                 Y_Step = OldY_Step
                 GetBitSize()
+                AllCall()
             End Try
 
             DrawAxis()
@@ -547,6 +548,8 @@ Partial Public Class DrawCurve
                         X_Start += X_Step
                     Loop
                     FindIndex(Lines(0).x, MaxX, MinX, Lines(0).StartIndex, Lines(0).EndIndex)
+                    If Lines(0).StartIndex > 0 Then Lines(0).StartIndex -= 1
+                    If Lines(0).EndIndex < TimeAddIndex Then Lines(0).EndIndex += 1  '超出边界一格补点
                     For i = 1 To Lines.Length - 1
                         Lines(i).StartIndex = Lines(0).StartIndex
                         Lines(i).EndIndex = Lines(0).EndIndex
@@ -591,6 +594,7 @@ Partial Public Class DrawCurve
                 g.DrawLine(Lines(i).Pen, x0, y0, x1, y1)
             End If
         Next
+        g.Dispose()
         If IsSelectArea Then DrawSelect()
         UpData()
     End Sub
