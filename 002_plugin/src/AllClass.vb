@@ -118,8 +118,8 @@ Public Class ClassWavelet1D
                     j -= 1
                 Next
                 c(i) = s
-                m += 1
             End If
+            m += 1
         Next
     End Sub
     Public Sub GetLowData(ByRef K(,) As Double)
