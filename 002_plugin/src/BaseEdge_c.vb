@@ -200,13 +200,14 @@ Public Class BaseEdge_c
                     v.setValue(x0_.x)
                     calculateError()
                     For i = 0 To errorCount_ - 1
-                        ' 500000 is 1/(2·1e-6): the stored value is (e(x−h) − e(x+h)) / 2h with h
+                        ' 500000 is 1/(2·1e-6): the stored value is (e(x+h) − e(x−h)) / 2h with h
                         ' = 1e-6.
-                        calJacobian_(i, currentIndexInJ) = (error_(i) - y2_.x(i)) * 500000.0
+                        jacobian_(index)(i, j) = (y2_.x(i) - error_(i)) * 500000.0
                     Next
                     currentIndexInJ += 1
                     x0_.x(j) = vTemp
                 Next
+                v.setValue(x0_.x)
 
             End If
         Next
