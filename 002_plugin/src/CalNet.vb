@@ -49,7 +49,7 @@ Partial Public Class CalNet
         inputLayer_.y_ = New Double(n - 1) {}
         inputLayer_.dy_ = New Double(n - 1) {}
     End Sub
-    Public Function TryToInit(ByVal tip As String) As Boolean
+    Public Function TryToInit(ByRef tip As String) As Boolean
         Dim num As Integer = 0
         ' Sizes flow from inputs to outputs, so one pass over mapNet_ may resolve only some
         ' layers. Passes repeat while each resolves more layers than the last. Example: 3 of 5
@@ -440,14 +440,14 @@ Partial Public Class CalNet
     End Sub
     ''' <summary>
     ''' Var ids are renumbered 0..n-1 in layer order. A var shared by several layers is registered
-    ''' once, because after its first renumbering its id is already a key. Only netType_ 0 layers
+    ''' once, because after its first renumbering it is already a value. Only netType_ 0 layers
     ''' carry a var.
     ''' </summary>
     Private Sub InitVarFromeLayer()
         Me.mapVar_.Clear()
         For Each current As KeyValuePair(Of Integer, Object) In Me.mapNet_
             Dim value As Object = current.Value
-            If value.netType_ = 0 AndAlso value.var_ IsNot Nothing AndAlso (Not Me.mapVar_.ContainsKey(value.var_.id_)) Then
+            If value.netType_ = 0 AndAlso value.var_ IsNot Nothing AndAlso (Not Me.mapVar_.ContainsValue(value.var_)) Then
                 value.var_.id_ = Me.mapVar_.Count
                 Me.mapVar_.Add(value.var_.id_, value.var_)
             End If
@@ -597,7 +597,7 @@ Partial Public Class CalNet
     ''' </summary>
     Private Sub GetLayer(ByRef p As Object)
         ' Stops at layers already numbered, so a layer reached by several paths is added once.
-        If Me.mapNet_.ContainsKey(p.id_) Then
+        If Me.mapNet_.ContainsValue(p) Then
             Return
         End If
         If p.funType_ = 255 Then
