@@ -103,7 +103,7 @@ Public Class ClassData2d
         ' does not match.
         Dim fr As FileStream = Nothing
         Try
-            fr = New FileStream(f, FileMode.Open)
+            fr = New FileStream(f, FileMode.Open, FileAccess.Read, FileShare.Read)
         Catch ex As Exception
             Return False
         End Try
