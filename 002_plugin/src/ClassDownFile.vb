@@ -26,6 +26,7 @@ Public Class ClassDownFile
     Private dataSize As Long = 0
     Private currentSize As Long = 0
     Private isPause As Boolean = False
+    Private worker As System.Threading.Thread = Nothing
     '更新 
     Private label2Text As String
     Private barValue As Integer
@@ -122,15 +123,20 @@ Public Class ClassDownFile
             pauseButton.Text = "继续"
         Else
             pauseButton.Text = "暂停"
-            If stopType = 1 Then
+            If worker IsNot Nothing AndAlso worker IsNot System.Threading.Thread.CurrentThread Then worker.Join()
+            If stopType = 1 AndAlso fw Is Nothing Then
+                stopType = 0
+            ElseIf stopType = 1 Then
                 stopType = 0
                 Dim objThread As New System.Threading.Thread(AddressOf Me.DownFile)
+                worker = objThread
                 objThread.Start()
             Else
                 stopType = 0
                 label2.Text = "  0%"
                 bar.Value = 0
                 Dim objThread As New System.Threading.Thread(AddressOf Me.run)
+                worker = objThread
                 objThread.Start()
             End If
         End If
@@ -149,6 +155,7 @@ Public Class ClassDownFile
         Try
 
 
+            worker = System.Threading.Thread.CurrentThread
             label2Text = "  0%"
             barValue = 0
             requ = CType(HttpWebRequest.Create(downLink), Net.HttpWebRequest)
@@ -177,7 +184,11 @@ Public Class ClassDownFile
             ' Any exception is swallowed and the UI is left as it was.
             DownFile()
         Catch ex As Exception
-
+            If resStream IsNot Nothing Then resStream.Close()
+            If res IsNot Nothing Then res.Close()
+            resStream = Nothing
+            If fw IsNot Nothing Then fw.Close()
+            fw = Nothing
         End Try
     End Sub
 
@@ -185,22 +196,23 @@ Public Class ClassDownFile
 
         Dim stTemp As Byte() = New Byte(1023) {}
 
-        Dim count As Integer, perc As Long, tmpDouble As Long
+        Dim count As Integer = -1, perc As Long, tmpDouble As Long
         Dim objInvokder As New VoidDelegate(AddressOf UpdateInfo)
-        ' Reads in 1 KB chunks until paused, stopped, or the reported length is reached.
+        ' Reads in 1 KB chunks until paused, stopped, the stream ends, or the reported length is reached.
         While stopType = 0
             count = resStream.Read(stTemp, 0, 1024)
+            If count = 0 Then Exit While
             fw.Write(stTemp, 0, count)
 
             currentSize += count
-            If currentSize < dataSize Then
-                If count > 0 Then
+            If dataSize < 0 OrElse currentSize < dataSize Then
+                If dataSize > 0 Then
                     ' perc is the percentage times 100. For example, 1234 shows as "12.34%".
                     perc = CLng(CDbl(currentSize * 10000) / CDbl(dataSize))
                     tmpDouble = perc Mod 100
                     perc = CLng((perc - tmpDouble) / 100)
                     If tmpDouble <> 0 Then
-                        label2Text = perc.ToString & "." & tmpDouble.ToString & "%"
+                        label2Text = perc.ToString & "." & tmpDouble.ToString("00") & "%"
                     Else
                         label2Text = perc.ToString & "%"
                     End If
@@ -208,7 +220,7 @@ Public Class ClassDownFile
                     ' Marshals to the UI thread only when the bar value rises.
                     If barValue < perc Then
                         barValue = CInt(perc)
-                        mainForm.Invoke(objInvokder)
+                        mainForm.BeginInvoke(objInvokder)
                     Else
                         barValue = CInt(perc)
                     End If
@@ -219,8 +231,8 @@ Public Class ClassDownFile
             End If
         End While
         ' On completion the streams are closed. On pause (1) they stay open for resume; on stop
-        ' (2) they are closed.
-        If currentSize >= dataSize Then
+        ' (2) or an early end of the stream they are closed.
+        If currentSize >= dataSize AndAlso (count = 0 OrElse dataSize >= 0) Then
             barValue = 100
             label2Text = "100%"
 
@@ -229,9 +241,9 @@ Public Class ClassDownFile
             resStream.Close()
             fw = Nothing
             resStream = Nothing
-            mainForm.Invoke(objInvokder)
+            mainForm.BeginInvoke(objInvokder)
         Else
-            If stopType = 2 Then
+            If stopType = 2 OrElse count = 0 Then
                 fw.Close()
                 resStream.Close()
                 fw = Nothing
@@ -243,7 +255,7 @@ Public Class ClassDownFile
     End Sub
 
     ''' <summary>
-    ''' Must run on the UI thread; DownFile calls it through mainForm.Invoke.
+    ''' Must run on the UI thread; DownFile calls it through mainForm.BeginInvoke.
     ''' </summary>
     Private Sub UpdateInfo()
         label2.Text = label2Text
