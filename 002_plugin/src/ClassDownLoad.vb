@@ -15,6 +15,9 @@ Public Class ClassDownLoadFile
         For i As Integer = 0 To vFiles.Count - 1
             ' vStop is checked only between files, so a file already started finishes first.
             If vStop Then
+                ' Keeps only the files not yet tried, so ContinueRun can resume them.
+                vUrls.RemoveRange(0, i)
+                vFiles.RemoveRange(0, i)
                 vIsDownLoad = False
                 Return
             End If
@@ -24,14 +27,18 @@ Public Class ClassDownLoadFile
                 vFailedFiles.Add(vUrls(i))
             End If
         Next
+        vUrls.Clear()
+        vFiles.Clear()
         ' Waits while a batch is being handed out, because AddThread reads the shared vDownLoader.
-        Do While vMain.vIsAdd
-            System.Threading.Thread.Sleep(16)
-        Loop
-        ' Asks for the next batch. AddThread starts a new thread for it, or marks this worker idle
-        ' when the queue is empty.
-        vMain.vDownLoader = Me
-        vMain.AddThread()
+        SyncLock vMain
+            Do While vMain.vIsAdd
+                System.Threading.Thread.Sleep(16)
+            Loop
+            ' Asks for the next batch. AddThread starts a new thread for it, or marks this worker idle
+            ' when the queue is empty.
+            vMain.vDownLoader = Me
+            vMain.AddThread()
+        End SyncLock
     End Sub
 End Class
 ''' <summary>
@@ -55,17 +62,24 @@ Public Class ClassDownLoad
         End If
     End Sub
     ''' <summary>
-    ''' Gives a batch only to idle workers, and only while queued URLs remain, starting where the
-    ''' queue stopped.
+    ''' Clears the stop flag, restarts idle workers on the files left from a stopped batch, and
+    ''' gives other idle workers a batch while queued URLs remain, starting where the queue stopped.
     ''' </summary>
     Public Sub ContinueRun()
         For Each x As ClassDownLoadFile In vWork_
-            If x.vIsDownLoad = False And vCurrentIndex_ < vUrls_.Count Then
-                Do While vIsAdd
-                    Thread.Sleep(16)
-                Loop
-                vDownLoader = x
-                AddThread()
+            x.vStop = False
+            If x.vIsDownLoad = False And x.vUrls.Count > 0 Then
+                x.vIsDownLoad = True
+                Dim thd As New Thread(AddressOf x.Run)
+                thd.Start()
+            ElseIf x.vIsDownLoad = False And vCurrentIndex_ < vUrls_.Count Then
+                SyncLock Me
+                    Do While vIsAdd
+                        Thread.Sleep(16)
+                    Loop
+                    vDownLoader = x
+                    AddThread()
+                End SyncLock
             End If
         Next
     End Sub
@@ -131,8 +145,10 @@ Public Class ClassDownLoad
         ' downloads.
         System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls Or System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls12
         For Each x In vWork_
-            vDownLoader = x
-            AddThread()
+            SyncLock Me
+                vDownLoader = x
+                AddThread()
+            End SyncLock
         Next
         '输出结果
         If obj IsNot Nothing Then
@@ -228,11 +244,15 @@ Public Class ClassDownLoad
         End Try
         ' Polls every 256 ms until no worker is busy, then shows the final counts and the end
         ' message.
-        Do While IsDownLoad()
-            Thread.Sleep(256)
+        Try
+            Do While IsDownLoad()
+                Thread.Sleep(256)
+                vObj.Invoke(disp, True)
+            Loop
             vObj.Invoke(disp, True)
-        Loop
-        vObj.Invoke(disp, True)
-        vObj.Invoke(disp1, True)
+            vObj.Invoke(disp1, True)
+        Catch ex As Exception
+            Return
+        End Try
     End Sub
 End Class
