@@ -73,22 +73,22 @@ Public Class ClassExcel
     End Sub
     Public Function WriteStringRow(ByVal x As Short, ByVal y As Short, ByRef v As ArrayList) As Boolean
         Dim n As Integer = v.Count - 1
-        Dim k As Short = y
+        Dim k As Integer = y
         ' Keeps every y index written, from y to y+n, within Short range.
         If x < 0 Or y < 0 Or y + n + 1 > 32768 Then Return False
         For i As Integer = 0 To n
-            WriteString(x, k, CStr(v(i)))
+            WriteString(x, CShort(k), CStr(v(i)))
             k += 1
         Next
         Return True
     End Function
     Public Function WriteStringCol(ByVal x As Short, ByVal y As Short, ByRef v As ArrayList) As Boolean
         Dim n As Integer = v.Count - 1
-        Dim k As Short = x
+        Dim k As Integer = x
         ' Keeps every x index written, from x to x+n, within Short range.
         If x < 0 Or y < 0 Or x + n + 1 > 32768 Then Return False
         For i As Integer = 0 To n
-            WriteString(k, y, CStr(v(i)))
+            WriteString(CShort(k), y, CStr(v(i)))
             k += 1
         Next
         Return True
@@ -99,12 +99,12 @@ Public Class ClassExcel
         ' = 4, with last index 3.
         Dim m As Integer = CInt(value.Length / n) - 1
         n -= 1
-        If x < 0 Or y < 0 Or x + n > 32768 Or y + m > 32768 Then Return False
-        Dim k1 As Short = x
+        If x < 0 Or y < 0 Or x + n > 32767 Or y + m > 32767 Then Return False
+        Dim k1 As Integer = x
         For i As Integer = 0 To n
-            Dim k2 As Short = y
+            Dim k2 As Integer = y
             For j As Integer = 0 To m
-                WriteDouble(k1, k2, value(i, j))
+                WriteDouble(CShort(k1), CShort(k2), value(i, j))
                 k2 += 1
             Next
             k1 += 1
