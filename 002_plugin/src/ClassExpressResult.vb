@@ -155,7 +155,7 @@ Public Class ClassExpressResult
     Public Sub CalY(ByRef data(,) As Double, ByRef y(,) As Double)
         Dim nstep As Integer = getMaxIndex()
         Dim n As Integer = data.GetLength(0) - 1
-        If y.Length <> n Then
+        If y.Length <> n + 1 Then
             ReDim y(n, 0)
         End If
         Dim x(0, 0) As Double
