@@ -32,7 +32,7 @@ Public Class ClassDefExpress
         For i As Integer = 0 To vecIndex.Length - 1
             ' The # placeholder keeps an inserted x1 from being matched again by a later argument
             ' name.
-            Dim rg As New Regex("\b" & vecArgs(vecIndex(i)).ToLower & "\b")
+            Dim rg As New Regex("\b" & vecArgs(vecIndex(i)).ToLower & "\b", RegexOptions.IgnoreCase)
             s = rg.Replace(s, "#" & (i + 1).ToString)
         Next
         Return s.Replace("#", "x")
@@ -109,9 +109,9 @@ Public Class ClassFindExpress
                 Dim ce As New ClassDefExpress
                 ' Spaces are removed first, then names are split on ASCII comma, full-width comma
                 ' or 、.
-                ce.vecArgs = rg1.Match(ss1).Value.Replace(" ", "").Replace("，", ",").Replace("、", ",").Split(",")
-                ce.vecVars = rg2.Match(ss1).Value.Replace(" ", "").Replace("，", ",").Replace("、", ",").Split(",")
-                ce.express = rg3.Match(ss1).Value
+                ce.vecArgs = rg1.Match(ss1).Value.TrimEnd(ControlChars.Cr).Replace(" ", "").Replace("，", ",").Replace("、", ",").Split(",")
+                ce.vecVars = rg2.Match(ss1).Value.TrimEnd(ControlChars.Cr).Replace(" ", "").Replace("，", ",").Replace("、", ",").Split(",")
+                ce.express = rg3.Match(ss1).Value.TrimEnd(ControlChars.Cr)
 
                 Dim l = ce.vecArgs.Length - 1
                 ReDim ce.vecIndex(l)
