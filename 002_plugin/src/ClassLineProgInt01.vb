@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Binary program: minimise a weighted sum of 0/1 variables subject to constraints. A negative
-''' coefficient is rewritten onto the complement element (pair, id negated), so every stored cost
+''' coefficient is rewritten onto the complement element (pair, id -id - 1), so every stored cost
 ''' and constraint coefficient is positive. zero = True means the element is 0; fixed means presolve
 ''' has settled it.
 ''' </summary>
@@ -27,7 +27,7 @@ Public Class ClassLineProgInt01
             ' the constant. Example: -3x gives weight 3 on the pair and minY_ -= 3.
             If a(i) < 0 Then
                 If ele.pair Is Nothing Then
-                    ele.pair = New LineProgInt01_Element_c(-ele.id, Not ele.zero)
+                    ele.pair = New LineProgInt01_Element_c(-ele.id - 1, Not ele.zero)
                     ele.pair.pair = ele
                 End If
                 AddFun(ele.pair, -a(i))
@@ -57,7 +57,7 @@ Public Class ClassLineProgInt01
             Dim kv As KeyValuePair(Of LineProgInt01_Element_c, Double)
             If a(i) < 0 Then
                 If ele.pair Is Nothing Then
-                    ele.pair = New LineProgInt01_Element_c(-ele.id, Not ele.zero)
+                    ele.pair = New LineProgInt01_Element_c(-ele.id - 1, Not ele.zero)
                     ele.pair.pair = ele
                 End If
                 minY_ += a(i)
@@ -247,7 +247,7 @@ Public Class ClassLineProgInt01
                     End If
                 ElseIf (Math.Sign(A(i, j))) < 0 Then
                     If e.pair Is Nothing Then
-                        e.pair = New LineProgInt01_Element_c(-e.id, Not e.zero)
+                        e.pair = New LineProgInt01_Element_c(-e.id - 1, Not e.zero)
                         e.pair.pair = e
                         e.pair.fixed = e.fixed
                     End If
@@ -625,7 +625,6 @@ Public Class ClassLineProgInt01
             For i As Integer = startIndex + 1 To minFun_.Count - 1
                 If FindBestValue(i, cv) Then
                     tmpMinf = True
-                    Exit For
                 End If
             Next
         End If
@@ -957,7 +956,7 @@ Public Class ClassLineProgInt01
     Private Sub opt_Diff(ByRef var() As Double, ByRef data() As Double, ByRef other As Object, ByRef jacob(,) As Double)
         Dim index As Integer = 0
         Dim sum As Double = 0
-        Dim weight As Double = 1000000
+        Dim weight As Double = 4000000
 
         For Each ele As KeyValuePair(Of LineProgInt01_Element_c, Double) In minFun_
             If ele.Key.id < 0 Then
@@ -968,14 +967,14 @@ Public Class ClassLineProgInt01
         Next
         If sum > 0.000000000001 Then
             weight *= sum
-            For Each ele As KeyValuePair(Of LineProgInt01_Element_c, Double) In minFun_
-                If ele.Key.id < 0 Then
-                    jacob(0, ele.Key.pair.id) = -ele.Value
-                Else
-                    jacob(0, ele.Key.id) = ele.Value
-                End If
-            Next
         End If
+        For Each ele As KeyValuePair(Of LineProgInt01_Element_c, Double) In minFun_
+            If ele.Key.id < 0 Then
+                jacob(0, ele.Key.pair.id) = -ele.Value
+            Else
+                jacob(0, ele.Key.id) = ele.Value
+            End If
+        Next
         index = 1
         For Each exp As LineProgInt01_Express_c In vecAllExpress_
             sum = 0
