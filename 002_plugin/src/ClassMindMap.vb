@@ -163,6 +163,7 @@ Public Class ClassMindMap
         ' Text height 15 gives a radius of 5, so verInterval = min(10,16)+10 = 20 and horInterval
         ' = min(40,66)+10 = 50. The radius is never below 4.
         borderRadius_ = g.MeasureString("H", f).Height \ 3
+        g.Dispose()
         bmp.Dispose()
         If borderRadius_ < 4 Then borderRadius_ = 4
         verInterval = Math.Min(borderRadius_ * 2, 16) + borderRadius_ * 2
@@ -188,6 +189,7 @@ Public Class ClassMindMap
         root.DrawStr(g)
         If flag Then root.DrawSwitch(g)
         g.Save()
+        g.Dispose()
 
         Draw = bmp
     End Function
@@ -218,6 +220,7 @@ Public Class ClassMindMap
                     root.textY = root.posY
                 End If
         End Select
+        g.Dispose()
         bmp.Dispose()
     End Sub
 
