@@ -21,7 +21,7 @@ Private Function ReadData(ByRef f As String) As Boolean
     'open file
     Dim f1 As FileStream
     Try
-          f1 = New FileStream(f, FileMode.Open)
+          f1 = New FileStream(f, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
     Catch ex As Exception
           Return False
     End Try
@@ -40,7 +40,12 @@ Private Function ReadData(ByRef f As String) As Boolean
 
     Dim nType As Byte = f1.ReadByte
 
-    mind_.ReadData(f1)
+    Try
+        mind_.ReadData(f1)
+    Catch ex As Exception
+        f1.Close()
+        Return False
+    End Try
 
     '设置节点类型
     If nType Then
@@ -548,7 +553,7 @@ Private Sub Mouse_Move()
         Return
     End If
 
-    If tTime_ + 64 < Environment.TickCount Then
+    If tTime_ + 64 > Environment.TickCount Then
         Return
     End If
 
