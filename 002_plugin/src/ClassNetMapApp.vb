@@ -135,7 +135,7 @@ Friend Class ClassNetMapApp
     Private Function ReadData(ByRef f As String) As Boolean
         Dim reader As FileStream
         Try
-            reader = New FileStream(f, FileMode.Open)
+            reader = New FileStream(f, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
         Catch ex As Exception
             Return False
         End Try
@@ -148,7 +148,12 @@ Friend Class ClassNetMapApp
             reader.Close()
             Return False
         End If
-        mind_.ReadData(reader)
+        Try
+            mind_.ReadData(reader)
+        Catch ex As Exception
+            reader.Close()
+            Return False
+        End Try
         reader.Close()
         Return True
     End Function
@@ -1699,14 +1704,14 @@ Ends:
             MessageBox.Show("滑动窗口高不能大于图像高")
             Return
         End If
+        upTextVar_ = Trim(upTextVar_)
+        If upTextVar_ = "" OrElse NameIsExit() Then Return
+
         ' Values land in otherStr(2) to otherStr(8), in the same order DispSimple joins them
         ' back.
         For i As Integer = 0 To 6
             node_.otherStr(i + 2) = ls(i).ToString
         Next
-
-        upTextVar_ = Trim(upTextVar_)
-        If upTextVar_ = "" OrElse NameIsExit() Then Return
 
         setName_.Remove(oldName_.ToLower)
         setName_.Add(upTextVar_.ToLower)
@@ -1859,6 +1864,7 @@ Ends:
         ElseIf node_.type = MapNodeType_E.SampleLayer_E Then
             Type11KeyDown()
         ElseIf node_.type = MapNodeType_E.Net_E Then
+            oldName_ = node_.otherStr(1)
             upTextVar_ = Trim(upTextVar_)
             If upTextVar_ <> "" And Not NameIsExit() Then
                 setName_.Remove(oldName_.ToLower)
@@ -2201,11 +2207,14 @@ Ends:
             For Each nd In setNodes
                 If nd.type = MapNodeType_E.WeightLayer_E Or nd.type = MapNodeType_E.Quadratic_E Or nd.type = MapNodeType_E.DirectLayer_E Or
                         nd.type = MapNodeType_E.DoubleLayer_E Or nd.type = MapNodeType_E.SampleLayer_E Or nd.type = MapNodeType_E.OutputLayer_E Or
+                        nd.type = MapNodeType_E.MaxoutLayer_E Or nd.type = MapNodeType_E.InputLayer_E Or
                         nd.type = MapNodeType_E.Action_E Or nd.type = MapNodeType_E.Set_E Then
                     Dim str = nd.otherStr(0).ToLower
                     If setName_.Contains(str) Then
                         setName_.Remove(str)
                     End If
+                ElseIf nd.type = MapNodeType_E.Net_E Then
+                    setName_.Remove(nd.otherStr(1).ToLower)
                 End If
             Next
 
@@ -2509,7 +2518,7 @@ Ends:
         If root.type = MapNodeType_E.InputLayer_E Or root.type = MapNodeType_E.WeightLayer_E Or
                 root.type = MapNodeType_E.Quadratic_E Or root.type = MapNodeType_E.DirectLayer_E Or
                 root.type = MapNodeType_E.DoubleLayer_E Or root.type = MapNodeType_E.SampleLayer_E Or
-                root.type = MapNodeType_E.Action_E Then
+                root.type = MapNodeType_E.MaxoutLayer_E Or root.type = MapNodeType_E.Action_E Then
             setName_.Add(root.otherStr(0).ToLower())
         ElseIf root.type = MapNodeType_E.Net_E Then
             setName_.Add(root.otherStr(1).ToLower())
@@ -2555,7 +2564,7 @@ Ends:
     ''' </summary>
     Private Sub CM_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs)
         Dim addLayer As Boolean = False
-        If sender Is sConter_.Panel1 Then
+        If cmStrip_.SourceControl Is sConter_.Panel1 Then
             node_ = Nothing
         Else
             node_ = mind_.FindNodeByPosition(x_, y_)
@@ -2672,6 +2681,7 @@ Ends:
         node_.AddNode(nodeExit)
         nodeExit.otherStr.Add("输出层: ")
         nodeExit.text = nodeExit.otherStr(0) & nodeExit.father.otherStr(0)
+        netIsChange_ = True
 
         UpdateDraw()
     End Sub
@@ -2705,7 +2715,7 @@ Ends:
     ''' <summary>
     ''' Breadth search from the two inputs of a two-input layer. Each reached node climbs its
     ''' tree parents until an input layer. For two-input layers it follows inputNode(0) and
-    ''' inputNode(1) instead. Reaching the node under test through a parent link means the new
+    ''' inputNode(1) instead. Reaching the node under test through a parent or input link means the new
     ''' wiring forms a cycle. nOld stops revisits, so shared ancestors are walked once.
     ''' </summary>
     Private Function TestIsLoop(node As ClassMindMapNode) As Boolean
@@ -2716,6 +2726,7 @@ Ends:
         Dim i1 As Integer = 0
         While i1 < setInput.Count
             Dim nd As ClassMindMapNode = setInput(i1)
+            If Object.ReferenceEquals(nd, node) Then Return True
             If Not nOld.Contains(nd) Then
                 nOld.Add(nd)
 
