@@ -251,7 +251,7 @@ Partial Public Class ClassNonOptimizer
                 Return "缺少ErrorFun函数定义"
             End If
 
-            errorFun_ = info.GetMethod("ErrorFun")
+            errorFun_ = info.GetMethod("ErrorFun", BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.IgnoreCase)
 
             ' ErrorJacobi is required only when autoDiff is off, and Update only when autoUpdate
             ' is off. The remaining hooks are optional and stay Nothing when absent.
@@ -259,7 +259,7 @@ Partial Public Class ClassNonOptimizer
                 If mList.ContainsKey("errorjacobi") = False Then
                     Return "非自动求导时缺少ErrorJacobi函数定义"
                 End If
-                errorJacobiFun_ = info.GetMethod("ErrorJacobi")
+                errorJacobiFun_ = info.GetMethod("ErrorJacobi", BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.IgnoreCase)
             Else
                 errorJacobiFun_ = Nothing
             End If
@@ -268,30 +268,30 @@ Partial Public Class ClassNonOptimizer
                 If mList.ContainsKey("update") = False Then
                     Return "非自动更新时缺少Update函数定义"
                 End If
-                updateVarFun_ = info.GetMethod("Update")
+                updateVarFun_ = info.GetMethod("Update", BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.IgnoreCase)
             Else
                 updateVarFun_ = Nothing
             End If
 
             If mList.ContainsKey("normvar") = True Then
-                normVarFun_ = info.GetMethod("NormVar")
+                normVarFun_ = info.GetMethod("NormVar", BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.IgnoreCase)
             Else
                 normVarFun_ = Nothing
             End If
             If mList.ContainsKey("targetfun") = True Then
-                targetFun_ = info.GetMethod("TargetFun")
+                targetFun_ = info.GetMethod("TargetFun", BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.IgnoreCase)
             Else
                 targetFun_ = Nothing
             End If
 
             If mList.ContainsKey("runstart") = True Then
-                runStartFun_ = info.GetMethod("RunStart")
+                runStartFun_ = info.GetMethod("RunStart", BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.IgnoreCase)
             Else
                 runStartFun_ = Nothing
             End If
 
             If mList.ContainsKey("runend") = True Then
-                runEndFun_ = info.GetMethod("RunEnd")
+                runEndFun_ = info.GetMethod("RunEnd", BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.IgnoreCase)
             Else
                 runEndFun_ = Nothing
             End If
@@ -310,7 +310,7 @@ Partial Public Class ClassNonOptimizer
                 Next
                 mapFun_.Clear()
                 For Each s In mapKey
-                    mapFun_.Add(s, info.GetMethod(s))
+                    mapFun_.Add(s, info.GetMethod(s, BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.IgnoreCase))
                 Next
             End If
         Catch ex As Exception
@@ -517,7 +517,7 @@ Partial Public Class ClassNonOptimizer
     End Function
 
     Public Sub SetStatus(v As Boolean)
-        isRun_ = True
+        isRun_ = v
     End Sub
 
 
