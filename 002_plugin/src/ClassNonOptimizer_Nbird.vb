@@ -306,11 +306,11 @@ Public Class ClassNonOptimizer_Nbird
 
 
     Private Function GetRandIndex(dstIndex As Integer) As Integer
-        ' Row count minus one, that is nBird_ − 1; Next(0, a) draws from 0 to a − 1.
+        ' Row count minus one, that is nBird_ − 1; Next(0, a + 1) draws from 0 to a.
         Dim a As Integer = CInt((nbirdx_.Length / varSize_) - 1)
         Dim i As Integer = 1
         While i <= 64
-            Dim j As Integer = r_.Next(0, a)
+            Dim j As Integer = r_.Next(0, a + 1)
             If j <> dstIndex Then
                 Return j
             End If
