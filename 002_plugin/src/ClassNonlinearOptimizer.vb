@@ -66,7 +66,7 @@ Public Class ClassNonOptimizer_DogLeg : Inherits ClassNonOptimizer_Dense
         ctnp = 0
         ctnn = 0
 
-        tempalpha = alpha_ * alpha_
+        tempalpha = alpha_
         For i As Integer = 0 To varSize_
             tempvalue_p = tempalpha * g_(i)
             ctp = tempvalue_p * tempvalue_p
@@ -104,13 +104,13 @@ Public Class ClassNonOptimizer_DogLeg : Inherits ClassNonOptimizer_Dense
         Dim tempsum As Double, leng As Double, tempalpha As Double, tempvalue_p As Double
         tempsum = SquaredNorm(g_)
 
-        leng = (Math.Pow(alpha_, 4)) * tempsum
+        leng = (Math.Pow(alpha_, 2)) * tempsum
         If leng >= (thres_ * thres_) Then
             ' Gradient step scaled to exactly thres_ in length, with the sign of -alpha_; 1e-16
             ' avoids division by zero when g_ is zero.
             AmulBtoC_g(g_, (-1.0 * alpha_ * thres_) / (Math.Abs(alpha_) * (Math.Sqrt(tempsum)) + 0.0000000000000001), dvar_)
         Else
-            tempalpha = alpha_ * alpha_
+            tempalpha = alpha_
             CalBeta()
             For i As Integer = 0 To varSize_
                 tempvalue_p = tempalpha * g_(i)
@@ -130,7 +130,7 @@ Public Class ClassNonOptimizer_DogLeg : Inherits ClassNonOptimizer_Dense
         Dim predictedError As Double, currentError As Double, iterValue As Double
         Dim thres2 As Double
         ' Initial radius; varSize_ is the last index, so three variables give 20000.
-        thres_ = varSize_ * (10000)
+        thres_ = Math.Max(varSize_, 1) * (10000)
         iter_ = 1
         NormVar(bestVar_)
 
@@ -205,24 +205,24 @@ Public Class ClassNonOptimizer_DogLeg : Inherits ClassNonOptimizer_Dense
                 Exit Do
             End If
 
-            ' Relative drop: error 10 to 8 gives 0.2, so thres_ shrinks by 0.86; a rise of over
-            ' 10% or over 100% enlarges thres_ by 1.5 or 2.
+            ' Relative drop: error 10 to 8 gives 0.2, so thres_ grows by 1.5; a rise of over
+            ' 10% or over 100% shrinks thres_ by 0.86 or 0.5.
             iterValue = iterValue / (Math.Abs(currentError) + 0.000000000001)
 
-            If iterValue > 1 Then
+            If iterValue < -1 Then
                 thres_ *= 0.5
                 If (thres_ * thres_) < thres2 Then
                     Exit Sub
                 End If
-            ElseIf iterValue > 0.1 Then
+            ElseIf iterValue < -0.1 Then
                 thres_ *= 0.86
                 If (thres_ * thres_) < thres2 Then
                     Exit Sub
                 End If
             Else
-                If iterValue < -1 Then
+                If iterValue > 1 Then
                     thres_ += thres_
-                ElseIf iterValue < -0.1 Then
+                ElseIf iterValue > 0.1 Then
                     thres_ *= 1.5
                 End If
             End If
