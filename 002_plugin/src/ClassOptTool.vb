@@ -734,7 +734,7 @@ Public Class ClassOptTool
         Dim objName As New Dictionary(Of IntPtr, OptVar)
         Dim c As String = GetCode(code, "Constraint")
         If c <> "" Then
-            Dim cs() As String = c.Split(";")
+            Dim cs() As String = c.ToLower().Split(";")
             Dim t As String
             Dim rows As Integer
             Dim keyValue As KeyValuePair(Of Integer, LineProgEquation_E)
@@ -766,8 +766,7 @@ Public Class ClassOptTool
                 Do While keyValue.Key <> -1
                     If keyValue.Key + 1 <> k.Length Then
                     Else
-                        MessageBox.Show("表达式有误:" & k)
-                        Return False
+                        Return "表达式有误:" & k
                     End If
                     t = Mid(k, rows + 2, keyValue.Key - rows - 1)
                     listType.Add(keyValue.Value)
@@ -820,7 +819,7 @@ Public Class ClassOptTool
                     ' variable appearing in several constraints is added once.
                     t = op.GetAllVar(objName)
                     If t = "" Then
-                        allConstraint.Add(op)
+                        If op.ptr IsNot Nothing Then allConstraint.Add(op)
                     Else
                         Return "表达式有误:" & k
                     End If
