@@ -142,6 +142,7 @@ Public Class ClassOptimizer_c
             ' Gain ratio: actual reduction over the reduction predicted by calL0HlmOfLM.
             Dim u As Double = (Fx - FxNew) / calL0HlmOfLM(uk)
             If (u > 0) Then
+                Fx = FxNew
                 calculateJacobian()
                 If (JTerrorF_.maxNorm() < stopInfError_) Then
                     Exit While
@@ -530,7 +531,7 @@ Public Class ClassOptimizer_c
         ''     a=dx_
         ''     b=JTerrorF_
         ''     c=x2_
-        vectorMulValue(JTerrorF_, -alpha * alpha, n, x2_) ''产生第二部分
+        vectorMulValue(JTerrorF_, -alpha, n, x2_) ''产生第二部分
         Dim c As Double = 0.0
         Dim b As Double = 0.0
         Dim a As Double = 0.0
@@ -552,7 +553,7 @@ Public Class ClassOptimizer_c
         End If
 
         ''每个dx 分别加上对应的部分
-        tmp = -alpha * (alpha - beta2 * alpha)
+        tmp = -(alpha - beta2 * alpha)
         ' dx becomes beta2 times the Gauss-Newton step plus (1 - beta2) times the point held in
         ' x2_.
         For i_ As Integer = 0 To n - 1
