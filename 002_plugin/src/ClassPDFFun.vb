@@ -115,6 +115,7 @@ Public Class ClassPDFFun
     ''' <remarks></remarks>
     Public Function CalcPDF(ByVal x() As Double) As Double()
         Dim res(x.Length - 1) As Double
+        If x.Length = 0 Then Return res
         If vPtr_ = IntPtr.Zero Then Return res
         Call pdf_calcPDF(vPtr_, x(0), res(0), x.Length)
         Return res
@@ -127,6 +128,7 @@ Public Class ClassPDFFun
     ''' <remarks></remarks>
     Public Function CalcCDF(ByVal x() As Double) As Double()
         Dim res(x.Length - 1) As Double
+        If x.Length = 0 Then Return res
         If vPtr_ = IntPtr.Zero Then Return res
         Call pdf_calcCDF(vPtr_, x(0), res(0), x.Length)
         Return res
