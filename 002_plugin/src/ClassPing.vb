@@ -16,7 +16,7 @@ Public Class ClassPing
     Public ip As String
     Public returnIP As String
     Public Sub Run()
-        Dim ping1 As Ping = New Ping()
+        Using ping1 As Ping = New Ping()
         Dim netInfo_ As PingReply
         Dim options_ As PingOptions = New PingOptions()
         Dim buftest As Byte() = System.Text.Encoding.ASCII.GetBytes("ping")
@@ -33,6 +33,7 @@ Public Class ClassPing
             returnIP = netInfo_.Address.ToString
             returnTime = CInt(netInfo_.RoundtripTime)
         End If
+        End Using
 
     End Sub
 
