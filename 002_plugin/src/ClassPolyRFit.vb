@@ -127,5 +127,7 @@ Public Class ClassPolyRFit
             api_FreeHandle(handle_)
             handle_ = IntPtr.Zero
         End If
+        minError_ = 1.0E+300
+        bestTheta_ = 0
     End Sub
 End Class
