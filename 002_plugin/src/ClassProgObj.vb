@@ -48,6 +48,7 @@ Public Class ClassProgObj
         RE = New Regex("[a-z][a-z\d_]*", RegexOptions.IgnoreCase)
         For Each item In strTmp.Split(","c)
             strTmp = item
+            If strTmp.Length = 0 Then Continue For
             ' The match must cover the whole item: "x1" passes, while "1x" and "a-b" fail.
             If RE.Match(strTmp).Length <> strTmp.Length Then
                 Return "[" & key & "]变量中[" & strTmp & "]定义有误"
@@ -77,7 +78,7 @@ Public Class ClassProgObj
         If strTmp.EndsWith(";") Then strTmp = Mid(strTmp, 1, strTmp.Length - 1)
         If strTmp.StartsWith(";") Then strTmp = Mid(strTmp, 2, strTmp.Length - 1)
         RE = New Regex("\b[a-z][a-z\d_]* *(?=\()", RegexOptions.IgnoreCase)
-        Dim RE1 As New Regex("\b[a-z][a-z\d_]*\b(?=\()", RegexOptions.IgnoreCase)
+        Dim RE1 As New Regex("\b[a-z][a-z\d_]*\b(?!\()", RegexOptions.IgnoreCase)
         For Each item In strTmp.Split(";"c)
             strTmp = item
             Dim addVar As String = RE.Replace(strTmp, AddressOf replaceFun)
