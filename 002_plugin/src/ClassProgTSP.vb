@@ -22,10 +22,10 @@ Public Class ClassProgTSP
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function InitByWeight(ByRef weight(,) As Double) As Boolean
+        If weight.GetLength(0) * weight.GetLength(0) <> weight.Length Then Return False
         vDim_ = weight.GetLength(0)
-        If vDim_ * vDim_ <> weight.Length Then Return False
         vHandle_ = api_TSP_initByWeight(weight(0, 0), vDim_)
-        Return True
+        Return vHandle_ <> IntPtr.Zero
     End Function
 
     ''' <summary>
@@ -35,10 +35,10 @@ Public Class ClassProgTSP
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function InitBy2DPosition(ByRef xyPos(,) As Double) As Boolean
+        If xyPos.GetLength(0) * 2 <> xyPos.Length Then Return False
         vDim_ = xyPos.GetLength(0)
-        If vDim_ * 2 <> xyPos.Length Then Return False
         vHandle_ = api_TSP_initBy2DPosition(xyPos(0, 0), vDim_)
-        Return True
+        Return vHandle_ <> IntPtr.Zero
     End Function
 
     ''' <summary>
@@ -48,10 +48,10 @@ Public Class ClassProgTSP
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function InitBy3DPosition(ByRef xyzPos(,) As Double) As Boolean
+        If xyzPos.GetLength(0) * 3 <> xyzPos.Length Then Return False
         vDim_ = xyzPos.GetLength(0)
-        If vDim_ * 3 <> xyzPos.Length Then Return False
         vHandle_ = api_TSP_initBy3DPosition(xyzPos(0, 0), vDim_)
-        Return True
+        Return vHandle_ <> IntPtr.Zero
     End Function
 
     ''' <summary>
