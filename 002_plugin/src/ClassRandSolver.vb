@@ -125,6 +125,7 @@ Public Class ClassRandSolver
     ''' </summary>
     Public Function Load(ByRef f As String) As Boolean
         Dim fb As New IO.FileStream(f, IO.FileMode.Open)
+        Try
 
         If fb.Length < 10 Then
             fb.Close()
@@ -160,6 +161,7 @@ Public Class ClassRandSolver
         ReadDouble1D(vVarMax, fb)
         ReadDouble1D(vVarMin, fb)
         '-----------------
+        vInitValue.Clear()
         If fb.ReadByte <> 0 Then
             Dim tm(0) As Double
             ReadDouble1D(tm, fb)
@@ -172,6 +174,9 @@ Public Class ClassRandSolver
         fb.Close()
 
         Return True
+        Finally
+            fb.Close()
+        End Try
     End Function
 
     ''' <summary>
@@ -273,6 +278,7 @@ Public Class ClassRandSolver
         api_copy(x, vVar_(0), CInt(vVarDim))
         '-------------------------------------
         vTargetDiff_.Invoke(vType_, vDiffObj_)
+        api_copy(vDvar_(0), dx, CInt(vVarDim))
         '-------------------------------------------
     End Sub
 
@@ -670,32 +676,32 @@ Public Class ClassRandSolver
             '-----------------------------------
             If dic.ContainsKey("targetfun") = False Then Return "缺少TargetFun函数定义"
 
-            vTargetFun_ = atype.GetMethod("TargetFun")
+            vTargetFun_ = atype.GetMethod("TargetFun", BindingFlags.Public Or BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
             '-----------------------
             If bHasTargetDiff And dic.ContainsKey("targetdiff") Then
-                vTargetDiff_ = atype.GetMethod("TargetDiff")
+                vTargetDiff_ = atype.GetMethod("TargetDiff", BindingFlags.Public Or BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
             End If
             '-----------------------
             If dic.ContainsKey("normvar") Then
-                vNormVar_ = atype.GetMethod("NormVar")
+                vNormVar_ = atype.GetMethod("NormVar", BindingFlags.Public Or BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
             Else
                 vNormVar_ = Nothing
             End If
             '-----------------------
             If dic.ContainsKey("runstart") Then
-                vRunStartFun_ = atype.GetMethod("RunStart")
+                vRunStartFun_ = atype.GetMethod("RunStart", BindingFlags.Public Or BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
             Else
                 vRunStartFun_ = Nothing
             End If
             '---------------
             If dic.ContainsKey("runend") Then
-                vRunEndFun_ = atype.GetMethod("RunEnd")
+                vRunEndFun_ = atype.GetMethod("RunEnd", BindingFlags.Public Or BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
             Else
                 vRunEndFun_ = Nothing
             End If
             '---------------
             If dic.ContainsKey("progmaxexpress") Then
-                vMaxExpressFun_ = atype.GetMethod("ProgMaxExpress")
+                vMaxExpressFun_ = atype.GetMethod("ProgMaxExpress", BindingFlags.Public Or BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
             Else
                 vMaxExpressFun_ = Nothing
             End If
