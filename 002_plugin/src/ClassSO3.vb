@@ -96,6 +96,7 @@ Public Class ClassSO3
 
     Public Sub UpdateLeftDx(ByRef dx() As Double)
         slam_SO3_updateLeftDx(vHandle_, dx(0))
+        slam_SO3_toR(vHandle_, vR_(0, 0))
     End Sub
 
     Public Function Inverse() As ClassSO3
@@ -141,6 +142,7 @@ Public Class ClassSO3
         Next
 
         slam_SO3_setByR(so3.vHandle_, vR(0, 0))
+        slam_SO3_toR(so3.vHandle_, so3.vR_(0, 0))
 
         Return so3
     End Operator
