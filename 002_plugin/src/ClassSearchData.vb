@@ -30,7 +30,7 @@ Public Class ClassSearchData
             n += it.Value
         Next
 
-        vec.Sort(Function(a, b) a.Key < b.Key)
+        vec.Sort(Function(a, b) String.CompareOrdinal(a.Key, b.Key))
         '开始生成名称
         For Each k In vec
             name &= k.Key
