@@ -55,6 +55,15 @@ Public Class ClassSearchManger
         Dim vec As Generic.List(Of ClassSearchData) = GetNData(m - 1)
         For Each v In vec
             For k = 0 To nm
+                '只与不小于当前项中最大变量序号的基础项相乘，避免重复组合
+                Dim skip As Boolean = False
+                For j = k + 1 To nm
+                    Dim laterName As String = vecBaseData(j).mapName.ElementAt(0).Key
+                    For Each d In v.mapName
+                        If d.Key = laterName Then skip = True
+                    Next
+                Next
+                If skip Then Continue For
                 Dim pv As ClassSearchData = vecBaseData(k)
                 Dim cd As New ClassSearchData
                 Dim keyPair = pv.mapName.ElementAt(0)
