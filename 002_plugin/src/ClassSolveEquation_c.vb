@@ -112,7 +112,7 @@ LB3:
 
                 ' L(x,z) is A(x,z) minus the sum of L(z,k)·L(x,k)·d_k, divided by pivot d_z.
                 pA.value = (A.value(x, z) - num) * invd_.x(z)
-                num2 += pA.value * pA.value
+                num2 += pA.value * pA.value * L.col_(z).value
                 pA = pA.rowNextElement
             End While
             ' The row walk stops on the diagonal element, so every row must store one; it receives
