@@ -192,7 +192,7 @@ Public Class ClassSparseMatrix_c
         For i = 0 To rowNum_ - 1
             pre = row_(i)
             e = pre.rowNextElement
-            Do While pre.colIndex < i
+            Do While e IsNot Nothing
                 If e.value < v Then
                     e = e.rowNextElement
                     pre.rowNextElement = e
