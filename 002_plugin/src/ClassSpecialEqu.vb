@@ -191,7 +191,7 @@ Public Class ClassSpecialEqu
             Return True
         Else
             obj.DispContant("求解出错", False)
-            Return True
+            Return False
         End If
 
 
