@@ -69,6 +69,7 @@ Public Class ClassSymInit
     ''' </summary>
     Public Function getValue4(ByVal s As String) As ClassSymVar
 
+        Dim xStart As Integer = xCount
         s = s.ToLower().Replace(" ", "")
 
         s = s.Replace("/", "*/")
@@ -86,7 +87,8 @@ Public Class ClassSymInit
             s = rep1_Call("", s)
         End If
 
-        If xCount = 0 Then
+        If xCount = xStart Then
+            If s = "e" OrElse s = "pi" Then Return getV(s)
 
             reg2 = New System.Text.RegularExpressions.Regex("[a-z][a-z\d_]*")
             If reg2.IsMatch(s) Then
@@ -99,7 +101,7 @@ Public Class ClassSymInit
             End If
 
             Dim d As Double
-            If Double.TryParse(s, d) Then
+            If Double.TryParse(s, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, d) Then
                 Dim v As New ClassSymVar
                 v.d = d
                 v.type = 0
@@ -149,6 +151,7 @@ Public Class ClassSymInit
 
         ' No placeholder was made, so the whole input is one name or one number.
         If xCount = 0 Then
+            If s = "e" OrElse s = "pi" Then Return getV(s)
 
             reg2 = New System.Text.RegularExpressions.Regex("[a-z][a-z\d_]*")
             If reg2.IsMatch(s) Then
@@ -161,7 +164,7 @@ Public Class ClassSymInit
             End If
 
             Dim d As Double
-            If Double.TryParse(s, d) Then
+            If Double.TryParse(s, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, d) Then
                 Dim v As New ClassSymVar
                 v.type = 0
                 v.d = d
@@ -191,7 +194,7 @@ Public Class ClassSymInit
             Case "abs", "acos", "asin", "atan", "cos", "cosh", "exp", "log", "log10", "round", _
                 "sign", "sin", "sinh", "sqrt", "tan", "tanh", _
                 "cot", "acot", "acoth", "csc", "sec", "asinh", "acosh", "atanh", "asec", "acsc", _
-                "asech", "acsch", "sech", "csch", "erf", "gamma", "digamma"
+                "asech", "acsch", "sech", "csch", "coth", "erf", "gamma", "digamma"
 
                 Return ""
             Case Else
@@ -457,7 +460,9 @@ Public Class ClassSymInit
 
         ' Both operands of "^" must each be a single number, name or placeholder, which holds
         ' because the groups are already reduced.
-        s = regPower.Replace(s, AddressOf rep2)
+        Do While regPower.IsMatch(s)
+            s = regPower.Replace(s, AddressOf rep2)
+        Loop
 
         Dim m(0) As Boolean
         Dim p() As String = s.Split("*"c)
@@ -581,7 +586,7 @@ Public Class ClassSymInit
         If index = 0 Then
             Dim v As New ClassSymVar
             Dim d As Double
-            If Double.TryParse(s, d) = True Then
+            If Double.TryParse(s, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, d) = True Then
                 v.type = 0
                 v.d = d
             Else
