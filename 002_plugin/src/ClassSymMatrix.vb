@@ -449,7 +449,7 @@ Public Class ClassSymMatrix
     '替换到表达式里的数字
     Private Function repNumber(ByVal m As Match) As String
         Dim v As Double
-        If Double.TryParse(m.Value, v) Then
+        If Double.TryParse(m.Value, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, v) Then
             Return AddParam(sym_createDouble(v))
         End If
         state_ = False : Return ""
@@ -535,7 +535,7 @@ Public Class ClassSymMatrix
             state_ = False : Return IntPtr.Zero
         End If
         Dim v As Double
-        If Double.TryParse(s, v) Then
+        If Double.TryParse(s, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, v) Then
             Return sym_createDouble(v)
         End If
         ' The whole piece must be one identifier. "2x" fails because the match covers only "x".
@@ -656,7 +656,7 @@ Public Class ClassSymMatrix
     Private Function expressIsOK(ByRef src As String) As Boolean
         ' Numbers collapse to the operand "s". A minus right after "(" or "," is dropped, so a
         ' signed argument such as "sin(-x)" passes.
-        Dim s = regNumber_.Replace(src, "s").Replace(" ", "").Replace("(-", "(").Replace(",-", ",")
+        Dim s = regNumber_.Replace(src.ToLower, "s").Replace(" ", "").Replace("(-", "(").Replace(",-", ",")
         If s.StartsWith("-") Then
             If s.Length = 1 Then Return False
             s = Mid(s, 2, s.Length - 1)
