@@ -552,7 +552,7 @@ Public Class ClassSymVar
                             If Me.x(h).x(0).express = Me.x(i).x(0).express Then
                                 Me.x(i).type = 21
                                 Me.x(i).ToExpress()
-                                Me.x(j) = Me.x(h)
+                                Me.x(h) = Me.x(j)
                                 j -= 1
                                 ReDim Preserve Me.x(j)
                                 Exit For
@@ -563,8 +563,8 @@ Public Class ClassSymVar
                                 Me.type = 0
                                 Exit Sub
                             End If
-                            Me.x(i) = Me.x(j - 1)
-                            Me.x(h) = Me.x(j)
+                            Me.x(Math.Max(i, h)) = Me.x(j)
+                            Me.x(Math.Min(i, h)) = Me.x(j - 1)
                             j -= 2
                             ReDim Preserve Me.x(j)
                             If i > h Then
@@ -1145,7 +1145,9 @@ Confronta:
                             GoTo Rimuovi
                         End If
                         If va(c).type <> 5 Then
-                            ReDim Preserve va(c).x(1)
+                            Dim pb As ClassSymVar = va(c).Copy
+                            ReDim va(c).x(1)
+                            va(c).x(0) = pb
                             va(c).type = 5
                         End If
                         va(c).x(1) = x2
@@ -1366,6 +1368,7 @@ Fine:
                 ElseIf j = 0 Then
                     Me.x(0) = va(0).Copy
                 Else
+                    Me.x(0) = New ClassSymVar
                     Me.x(0).type = 3
                     Me.x(0).d = 1
                     Me.x(0).x = va
@@ -1430,6 +1433,7 @@ Fine:
                 Try
                     Dim y As Double
                     y = Me.x(0).d ^ Me.x(1).d
+                    If Double.IsNaN(y) Then GoTo AVANTI
                     ReDim Me.x(0)
                     Me.type = 0
                     Me.d *= y
@@ -1518,6 +1522,7 @@ AVANTI:
                     If Me.x(j).type <> 5 Then
                         If Me.x(j).expressoNOd = Me.x(i).expressoNOd Then
                             Me.x(i).d += Me.x(j).d
+                            Me.x(i).ToExpress()
                             k -= 1
                             Me.x(j) = Me.x(k)
                         Else
@@ -1535,6 +1540,7 @@ AVANTI:
                     If Me.x(j).type = 5 Then
                         If Me.x(j).expressType5Tostr = s Then
                             Me.x(i).d += Me.x(j).d
+                            Me.x(i).ToExpress()
                             k -= 1
                             Me.x(j) = Me.x(k)
                         Else
@@ -1778,7 +1784,10 @@ AVANTI:
                 Case 25 'tanh
                     Me.d *= Math.Tanh(Me.x(0).d)
                 Case 26 'cot
-                    Me.d /= My.Forms.FormNumber.Run_Function.Tan(Me.x(0).d)
+                    Dim q As Double
+                    q = My.Forms.FormNumber.Run_Function.Tan(Me.x(0).d)
+                    If q = 0 Then GoTo Fine
+                    Me.d /= q
                 Case 28 'acot
                     If Me.x(0).d <> 0 Then
                         Me.d *= Math.Atan(1 / Me.x(0).d)
@@ -1883,8 +1892,10 @@ AVANTI:
                 Case 39 'sech
                     Me.d /= Math.Cosh(Me.x(0).d)
                 Case 40 'csch
+                    If Me.x(0).d = 0 Then GoTo Fine
                     Me.d /= Math.Sinh(Me.x(0).d)
                 Case 41 'coth
+                    If Me.x(0).d = 0 Then GoTo Fine
                     Me.d /= Math.Tanh(Me.x(0).d)
                 Case 51 'erf
                     Me.d *= My.Forms.FormNumber.Run_Function.Erf(Me.x(0).d)
@@ -2142,6 +2153,8 @@ Fine:
                         ReDim dyl1.x(2)
                         dyl1.x(0) = F2
                         dyl1.x(1) = Me.Copy
+                        dyl1.x(1).d = 1
+                        dyl1.x(1).ToExpress()
                         dyl1.x(2) = F0
                         dyl1.Norm()
                         If F1.IsZero() Then
@@ -2626,7 +2639,7 @@ Fine:
                 u = New ClassSymVar
                 u.type = 16
                 u.d = 1.12837916709551
-                u.x(0) = Me.x(0).Square(-1)
+                u.x(0) = Me.Square(-1)
                 u.Norm()
             Case 52 'gamma
                 'digamma(x)*gamma(x)
