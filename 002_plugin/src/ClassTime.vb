@@ -5,18 +5,22 @@ Public Class ClassTime
     Public isFixedTime As Boolean = False
     Private timeObj As New System.Windows.Forms.Timer
     Private isStop As Boolean = False
+    Private isHandlerAdded As Boolean = False
     Public Sub SetTime(t As Integer)
         timeInterval = t
         If timeInterval > 0 Then
             timeObj.Interval = timeInterval
         Else
-            timeObj.Interval = 0
+            timeObj.Interval = 1
         End If
     End Sub
     Public Sub RunTime()
         isStop = False
-        ' The handler is added on every call.
-        AddHandler timeObj.Tick, AddressOf TimeTick
+        ' The handler is added on the first call only.
+        If Not isHandlerAdded Then
+            AddHandler timeObj.Tick, AddressOf TimeTick
+            isHandlerAdded = True
+        End If
         timeObj.Enabled = True
     End Sub
     Public Sub StopTime()
