@@ -55,6 +55,7 @@ Public Class ClassWeb
         Dim s As New GZipStream([st], CompressionMode.Decompress)
         Dim msGzip As New MemoryStream()
         s.CopyTo(msGzip)
+        msGzip.Seek(0, SeekOrigin.Begin)
         Return msGzip
     End Function
 
@@ -75,6 +76,7 @@ Public Class ClassWeb
         If Not st.CanRead Then Exit Sub
         Dim ms As New MemoryStream()
         st.CopyTo(ms)
+        st.Close()
         responseStream_ = ms.ToArray()
     End Sub
 
@@ -277,7 +279,7 @@ Public Class ClassWeb
                 If charset = "utf8" Then
                     b = System.Text.Encoding.UTF8.GetBytes(data)
                 ElseIf charset = "gbk" Then
-                    b = System.Text.Encoding.ASCII.GetBytes(data)
+                    b = System.Text.Encoding.GetEncoding("gbk").GetBytes(data)
                 Else
                     Try
                         ' Names are tried after hyphens are removed. Any name GetEncoding rejects
@@ -307,11 +309,16 @@ Public Class ClassWeb
         stream.Close()
 
         '读取结果
-        response_ = request.GetResponse()
+        Try
+            response_ = request.GetResponse()
+        Catch ex As WebException When ex.Response IsNot Nothing
+            response_ = ex.Response
+        End Try
         If responseIsSuccess() Then
             CopyResponseStream()
             Return True
         Else
+            response_.GetResponseStream().Close()
             Return False
         End If
     End Function
@@ -345,12 +352,17 @@ Public Class ClassWeb
 
         request.Method = "GET"
 
-        response_ = request.GetResponse()
+        Try
+            response_ = request.GetResponse()
+        Catch ex As WebException When ex.Response IsNot Nothing
+            response_ = ex.Response
+        End Try
 
         If responseIsSuccess() Then
             CopyResponseStream()
             Return True
         Else
+            response_.GetResponseStream().Close()
             Return False
         End If
     End Function
@@ -374,24 +386,27 @@ Public Class ClassWeb
         If Not ms.CanRead Then Return ""
         If ms.CanSeek Then ms.Seek(0, SeekOrigin.Begin)
         Dim encoding As System.Text.Encoding = System.Text.Encoding.UTF8
-        ' Without a Content-Encoding header the text is read as UTF-8. A name GetEncoding rejects
-        ' also keeps UTF-8.
+        ' Without a charset in the Content-Type header the text is read as UTF-8. A name
+        ' GetEncoding rejects also keeps UTF-8.
         If response_.ContentEncoding <> "" Then
             Dim contentEncoding As String = response_.ContentEncoding.ToLower()
             contentEncoding = contentEncoding.Replace(" ", "")
             If contentEncoding = "gzip" Then
                 ms = UGzip(ms)
-            ElseIf contentEncoding = "gbk" Then
-                encoding = System.Text.Encoding.ASCII
-            ElseIf contentEncoding = "utf-8" Then
-                ' Do nothing
-            Else
-                Try
-                    encoding = System.Text.Encoding.GetEncoding(response_.ContentEncoding)
-                Catch ex As Exception
-
-                End Try
             End If
+        End If
+        Dim regexCharset As New Regex("(?i)(?<=charset *\= *)[a-z\d\-]+")
+        Dim charset As String = regexCharset.Match(response_.ContentType).Value.ToLower()
+        If charset = "gbk" Then
+            encoding = System.Text.Encoding.GetEncoding("gbk")
+        ElseIf charset = "utf-8" Or charset = "" Then
+            ' Do nothing
+        Else
+            Try
+                encoding = System.Text.Encoding.GetEncoding(charset)
+            Catch ex As Exception
+
+            End Try
         End If
         Dim reader As New StreamReader(ms, encoding)
         Dim ret As String = reader.ReadToEnd()
@@ -428,13 +443,10 @@ Public Class ClassWeb
             If ms Is Nothing Then Return False
             If Not ms.CanRead Then Return False
             If ms.CanSeek Then ms.Seek(0, SeekOrigin.Begin)
-            Dim reader As New StreamReader(ms)
             ' FileMode.Append creates the file if it is missing and otherwise adds to its end.
-            Dim fs As New FileStream(f, FileMode.Append)
-            While Not reader.EndOfStream
-                fs.WriteByte(CByte(reader.Read()))
-            End While
-            fs.Close()
+            Using fs As New FileStream(f, FileMode.Append)
+                ms.CopyTo(fs)
+            End Using
             Return True
         Catch ex As Exception
             Return False
@@ -476,6 +488,8 @@ Public Class ClassWeb
         End If
         If domIndex <> -1 Then cookie.Domain = data(domIndex)(1)
         If pathIndex <> -1 Then cookie.Path = data(pathIndex)(1)
+        Dim exp As DateTime
+        If expiresIndex <> -1 AndAlso DateTime.TryParse(Trim(CStr(data(expiresIndex)(1))), System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, exp) Then cookie.Expires = exp
         If portIndex <> -1 Then cookie.Port = data(portIndex)(1)
         If commentIndex <> -1 Then cookie.Comment = data(commentIndex)(1)
         keyIndex = -1
