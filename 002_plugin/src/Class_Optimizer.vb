@@ -92,8 +92,6 @@ Public Class ClassNonOptimizer_Adma
                     ' iterations in a row without improvement, at the stop error, on isStop_, or
                     ' when iter_ reaches iterCount_.
                     itercount = 0
-                    B1T = beta1_
-                    B2T = beta2_
                     Return 1
                 ElseIf Math.Abs(lerror_ - lerror) < 0.001 Then
                     Return 2
@@ -120,6 +118,8 @@ Public Class ClassNonOptimizer_Adma
             ' Subclass constructors run after the base one and replace this delegate, so each
             ' variant turns the gradient in dvar_ into its own step direction here.
             funNorm_(B1T, B2T)
+            B1T *= beta1_
+            B2T *= beta2_
             'update
             lerror = 1.0E+300
             Dim t As Double = alpha_, result_code As Byte = 0
@@ -252,7 +252,7 @@ Public Class ClassNonOptimizer_Adadelta
             Else
                 dvar_(i) *= Math.Sqrt(dv2_(i) / (dv1_(i) + 1.0E-16)) '学习率 调整梯度
             End If
-            dv2_(i) = beta2_ * dv2_(i) + beta2_ * dvar_(i) ^ 2 '累加dx^2
+            dv2_(i) = beta2_ * dv2_(i) + (1 - beta2_) * dvar_(i) ^ 2 '累加dx^2
         Next
 
     End Sub
