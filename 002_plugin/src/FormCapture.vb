@@ -18,7 +18,9 @@ Public Class FormCapture
     Dim nodes_ As New List(Of TreeNode)
     Dim vecHandle_ As New List(Of IntPtr)
     Dim fatherNode_ As TreeNode
+    Dim fatherHandle_ As IntPtr
     Dim gPen_ As New Pen(Brushes.Red, 2)
+    Private Declare Function GetAncestor Lib "user32" (ByVal hWnd As IntPtr, ByVal gaFlags As UInteger) As IntPtr
     Private Sub PictureBox__Click(sender As Object, e As EventArgs) Handles PictureBox_.Click
         ' The form is hidden before Run, so that WindowFromPoint, which skips hidden windows,
         ' finds the window underneath.
@@ -59,6 +61,7 @@ Public Class FormCapture
         g.DrawLine(gPen_, 0, y_, srcBit_.Width, y_)
         If PictureBox_.Image IsNot Nothing Then PictureBox_.Image.Dispose()
         g.Save()
+        g.Dispose()
         PictureBox_.Image = b
         time_ = Environment.TickCount + 64
 
@@ -127,6 +130,7 @@ Public Class FormCapture
             ptr = vecHandle_(0)
             nodes_.RemoveAt(0)
             vecHandle_.RemoveAt(0)
+            fatherHandle_ = ptr
             EnumChildWindowsRecursive(ptr)
         Loop
         TreeView_.Nodes.Add(root)
@@ -162,9 +166,10 @@ Public Class FormCapture
     Private Function EnumProc(ByVal hWnd As IntPtr, ByVal lParam As IntPtr) As Boolean
         ' 递归枚举子窗口的逻辑
         Dim depth As Integer = lParam.ToInt32()
+        ' EnumChildWindows also reports deeper descendants; only direct children are queued here.
+        If GetAncestor(hWnd, 1) <> fatherHandle_ Then Return True
         vecHandle_.Add(hWnd)
         nodes_.Add(fatherNode_.Nodes.Add(GetWindowInfo(hWnd)))
-        EnumChildWindowsRecursive(hWnd, depth + 1)
         Return True
     End Function
 

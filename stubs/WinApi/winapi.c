@@ -5,7 +5,7 @@
  *  - winmm mciSendStringA: a plain stand-in for the MCI media player (a whole playback device).
  *    It keeps the devices the commands open (alias, file, mode, position by the clock, volume)
  *    and reads a WAV file's length from its header, but sends no sound to a speaker.
- *  - user32 WindowFromPoint, EnumChildWindows, GetWindowTextA, GetClassNameA, IsWindowVisible:
+ *  - user32 WindowFromPoint, EnumChildWindows, GetAncestor, GetWindowTextA, GetClassNameA, IsWindowVisible:
  *    real window finding over the X server (libX11 loaded with dlopen).
  *  - user32 LockWindowUpdate: a plain stand-in; X11 has no such lock, the window keeps redrawing.
  *  - kernel32 LoadLibraryA, GetProcAddress, FreeLibrary: a user's own library loaded with dlopen. */
@@ -281,6 +281,20 @@ int EnumChildWindows(void *hWndParent, int (*cb)(void *, void *), void *lParam)
         if (!cb((void *)kids[i], lParam)) break;
     if (kids) xfree(kids);
     return 1;
+}
+
+/* GetAncestor with GA_PARENT (the only flag the program passes): the X parent of the window. */
+void *GetAncestor(void *hWnd, unsigned gaFlags)
+{
+    void *wd = wdisplay();
+    XQueryTree_t qt = (XQueryTree_t)x11sym("XQueryTree");
+    XFree_t xfree = (XFree_t)x11sym("XFree");
+    if (!wd || !qt || !xfree || !hWnd) return NULL;
+    unsigned long rootw, parent = 0, *kids = NULL;
+    unsigned n = 0;
+    if (!qt(wd, (unsigned long)hWnd, &rootw, &parent, &kids, &n)) return NULL;
+    if (kids) xfree(kids);
+    return (void *)parent;
 }
 
 static int copy_out(char *dst, int n, const char *s)
