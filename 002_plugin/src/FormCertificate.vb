@@ -202,10 +202,10 @@ Public Class FormCertificate
                 ' Width is derived back from the height so the fixed box keeps the ratio. Example:
                 ' height 140 at 25 by 35 gives width 100.
                 Me.width_ = Me.height_ * 1.0 * Me.rWidth_ / Me.rHeight_
-                ' mouseX_ and mouseY_ still hold the last move position, so Min picks the upper
+                ' The corner is taken from the anchor and the drag direction, so it is the upper
                 ' left corner whichever way the drag went.
-                Me.topX_ = Math.Min(mouseX_, topX_)
-                Me.topY_ = Math.Min(mouseY_, topY_)
+                Me.topX_ = If(mouseX_ > topX_, topX_, topX_ - Me.width_)
+                Me.topY_ = If(mouseY_ > topY_, topY_, topY_ - Me.height_)
                 Me.time_ += 200000
                 Application.DoEvents()
                 Me.bit_.Dispose()
@@ -213,6 +213,7 @@ Public Class FormCertificate
                 Dim g As Graphics = Graphics.FromImage(Me.bit_)
                 g.DrawRectangle(Me.pen_, Me.topX_, Me.topY_, Me.width_, Me.height_)
                 g.Save()
+                g.Dispose()
                 Me.PictureBox_Img.Image = Me.bit_
                 GC.Collect()
                 Me.time_ = Environment.TickCount
@@ -241,6 +242,7 @@ Public Class FormCertificate
             g.DrawLine(Me.pen_, New Point(0, Me.mouseY_), New Point(Me.bit_.Width, Me.mouseY_))
             g.DrawLine(Me.pen_, New Point(Me.mouseX_, 0), New Point(Me.mouseX_, Me.bit_.Height))
             g.Save()
+            g.Dispose()
             Me.PictureBox_Img.Image = Me.bit_
             GC.Collect()
         ElseIf Me.width_ = -1 AndAlso (Me.rWidth_ <> 0 And Me.rHeight_ <> 0) Then
@@ -265,6 +267,7 @@ Public Class FormCertificate
             g.DrawLine(Me.pen_, New Point(0, Me.mouseY_), New Point(Me.bit_.Width, Me.mouseY_))
             g.DrawLine(Me.pen_, New Point(Me.mouseX_, 0), New Point(Me.mouseX_, Me.bit_.Height))
             g.Save()
+            g.Dispose()
             Me.PictureBox_Img.Image = Me.bit_
             GC.Collect()
         End If
@@ -289,7 +292,7 @@ Public Class FormCertificate
     End Sub
 
     Private Sub ToolStripButton_Save_Click(sender As Object, e As EventArgs) Handles ToolStripButton_Save.Click
-        If Me.zoomBit_ Is Nothing Then
+        If Me.zoomBit_ Is Nothing Or Me.srcImg Is Nothing Then
             MessageBox.Show("没有数据可以保存", "出错")
             Return
         End If
@@ -306,9 +309,11 @@ Public Class FormCertificate
         Dim sectHeight As Integer = Math.Round(sectWidth * 1.0 * Me.rHeight_ / Me.rWidth_)
         ' 裁剪出所绘制的图像
         Dim sectBit As New Bitmap(sectWidth, sectHeight)
+        Try
         Dim sg As Graphics = Graphics.FromImage(sectBit)
         sg.DrawImage(Me.srcImg, 0, 0, New Rectangle(sectX, sectY, sectWidth, sectHeight), GraphicsUnit.Pixel)
         sg.Save()
+        sg.Dispose()
         Dim dlg = New SaveFileDialog
         dlg.Filter = "*.png|*.png|*.jpeg|*.jpeg"
         dlg.FileName = "Cut-" + ModuleFun.GetTimeString()
@@ -322,7 +327,9 @@ Public Class FormCertificate
             End If
             MessageBox.Show("保存成功", "成功")
         End If
+        Finally
         sectBit.Dispose() '释放资源
+        End Try
         GC.Collect() '回收资源
     End Sub
 
@@ -360,6 +367,7 @@ Public Class FormCertificate
             Dim g As Graphics = Graphics.FromImage(Me.bit_)
             g.DrawRectangle(Me.pen_, Me.topX_, Me.topY_, Me.width_, Me.height_)
             g.Save()
+            g.Dispose()
             Me.PictureBox_Img.Image = Me.bit_
             GC.Collect()
             Me.time_ = Environment.TickCount
