@@ -23,17 +23,18 @@ Public Class FormColorForHtml
                 bRs.Append(colorCPPLine(Mid(s, 1, index)))
             End If
 
-            s = Mid(s, index + 1)
+            s = Mid(s, index + 2)
             index = s.IndexOf("""")
             If index >= 0 Then
-                bRs.Append("&quot;<a Class=""cTxt"">" & replaceStr(Mid(s, index)) & "</a>")
-                s = Mid(s, index + 1)
+                bRs.Append("&quot;<a Class=""cTxt"">" & replaceStr(Mid(s, 1, index)) & "</a>&quot;")
+                s = Mid(s, index + 2)
                 index = s.IndexOf("""")
             Else
                 bRs.Append(replaceStr("""" & s))
                 Return bRs.ToString()
             End If
         End While
+        bRs.Append(replaceStr(s))
         Return bRs.ToString()
     End Function
 
