@@ -60,7 +60,6 @@ Public Class FormCom
             Dim btarr(lReadNumber_ - 1) As Byte
 
             vCom_.Read(btarr, 0, lReadNumber_)
-            vCom_.DiscardInBuffer()
 
             sb.Append(vbCrLf)
             sb.Append("接收字节内容:")
@@ -74,9 +73,13 @@ Public Class FormCom
         sb.Append(vbCrLf)
         sb.Append(vbCrLf)
 
-        RichTextBox_get.AppendText(sb.ToString)
-        RichTextBox_get.SelectionStart = RichTextBox_get.TextLength
-        RichTextBox_get.ScrollToCaret()
+        Dim sText As String = sb.ToString
+        Me.BeginInvoke(New MethodInvoker(
+            Sub()
+                RichTextBox_get.AppendText(sText)
+                RichTextBox_get.SelectionStart = RichTextBox_get.TextLength
+                RichTextBox_get.ScrollToCaret()
+            End Sub))
 
     End Sub
 
@@ -147,6 +150,9 @@ Public Class FormCom
     ''' the copy, which still has the old name, becomes vCom_. Otherwise the copy is disposed.
     ''' </summary>
     Private Sub ComboBox_com_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox_com.SelectedIndexChanged
+        If vCom_.IsOpen Then
+            vCom_.Close()
+        End If
         Dim vComTmp = CopyCom()
         Try
             vCom_.PortName = ComboBox_com.SelectedItem
@@ -215,13 +221,15 @@ Public Class FormCom
             End If
         End If
 
-        ' The snapshot is taken before Open. If Open throws, vCom_ is replaced by a closed copy
-        ' and the sub exits without showing any message.
+        ' The snapshot is taken before Open. If Open throws, vCom_ is replaced by a closed copy,
+        ' the failure is shown and the sub exits.
         Dim vComTmp As IO.Ports.SerialPort = CopyCom()
         Try
             vCom_.Open()
         Catch ex As Exception
+            vCom_.Dispose()
             vCom_ = Nothing
+            MessageBox.Show("开启串口失败" & vbCrLf & ex.Message, "失败", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         If vCom_ Is Nothing Then
