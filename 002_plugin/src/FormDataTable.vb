@@ -46,7 +46,6 @@ Public Class FormDataTable
         Dim r As New List(Of String())
         Dim cnt As Integer = 0
         For j = i To sCnt
-            If s(j).EndsWith(vbCr) Then s(j) = Mid(s(j), 1, s(j).Length - 1)
             r.Add(s(j).Split(vbCr))
             ' The first row sets the column count. A row of any other width aborts before the grid
             ' is touched.
