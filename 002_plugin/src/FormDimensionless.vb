@@ -71,7 +71,7 @@ Public Class FormDimensionless
         Dim P As ClassDimensionlessForm = Nothing
         If Not My.Computer.FileSystem.FileExists(sF) Then
             MessageBox.Show("文件丢失:" & sF)
-            Me.Dispose()
+            Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
             Exit Sub
         End If
         sF = My.Computer.FileSystem.ReadAllText(sF, System.Text.Encoding.Default)
@@ -79,7 +79,7 @@ Public Class FormDimensionless
         sF = Rgc.Replace(sF, "")
         If Rgm.IsMatch(sF) Then GoTo 2
 1:      MessageBox.Show("单位量纲文件有误")
-        Me.Dispose()
+        Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
         Exit Sub
 2:      m = Rgm.Match(sF)
         Rgm = New System.Text.RegularExpressions.Regex("\n")
