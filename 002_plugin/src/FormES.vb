@@ -8,6 +8,7 @@ Public Class FormES
 
     Public objForm As FormNumber
     Dim isWork_ As Boolean = False
+    Dim dispThread_ As System.Threading.Thread = Nothing
 
     ''' <summary>
     ''' These solver and bird settings are copied into each new search object in Run. Menu changes
@@ -69,6 +70,7 @@ Public Class FormES
             arr(ix) = obj
             ix += 1
         Next
+        formTem.Dispose()
         Panel_fun.Controls.AddRange(arr)
     End Sub
 
@@ -182,6 +184,7 @@ Public Class FormES
         obj_.run(theardNum)
 
         Dim thread = New System.Threading.Thread(AddressOf DispFun)
+        dispThread_ = thread
         thread.Start()
         Me.Show()
     End Sub
@@ -433,6 +436,17 @@ Public Class FormES
     End Function
 
     Private Sub FormES_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        ' While the display thread is alive the search is stopped and the thread is waited for.
+        ' DoEvents keeps the UI thread pumping messages so its Invoke calls can finish.
+        If dispThread_ IsNot Nothing AndAlso dispThread_.IsAlive Then
+            If obj_ IsNot Nothing AndAlso obj_.isRun Then
+                obj_.stopRun(1)
+            End If
+            While dispThread_.IsAlive
+                Threading.Thread.Sleep(64)
+                Application.DoEvents()
+            End While
+        End If
         ' Frees the search object when the form closes.
         If obj_ IsNot Nothing Then
             obj_.free()
