@@ -346,6 +346,7 @@ Public Class FormExpress
         Me.maxNum_ = maxNum
         Me.updateNum_ = updateNum
         Me.isRun_ = True
+        Me.isStop_ = False
         Me.isDone_ = False
 
         If isShow Then
@@ -381,6 +382,15 @@ Public Class FormExpress
                 ' order they were found.
                 If (vecAllExpress.Count < 1024) Then
                     SortByError()
+                    For i As Integer = 0 To Me.ListView_Express.Items.Count - 1
+                        Dim res As ClassFindExpressResult = Me.vecAllExpress(i)
+                        Dim row As ListViewItem = Me.ListView_Express.Items(i)
+                        row.SubItems(0).Text = res.ID.ToString
+                        row.SubItems(1).Text = res.varNum.ToString
+                        row.SubItems(2).Text = res.SquaredError.ToString
+                        row.SubItems(3).Text = res.VE.ToString
+                        row.SubItems(4).Text = res.express
+                    Next
                 End If
 
                 Me.isRun_ = False
@@ -528,8 +538,9 @@ Public Class FormExpress
                                              Me.ListView_Express.Items.AddRange(vec)
                                          End Sub
 
-        ' isAdd_ serialises callers, so result IDs keep counting from the current total. For
-        ' example, with 10 results, 3 new ones get IDs 11, 12 and 13.
+        ' A lock on vecAllExpress serialises callers, so result IDs keep counting from the current
+        ' total. For example, with 10 results, 3 new ones get IDs 11, 12 and 13.
+        SyncLock Me.vecAllExpress
         Do While Me.isAdd_
             Threading.Thread.Sleep(6)
         Loop
@@ -555,6 +566,7 @@ Public Class FormExpress
             End If
         End If
         Me.isAdd_ = False
+        End SyncLock
     End Sub
     ''' <summary>
     ''' 用于保存数据
@@ -650,7 +662,7 @@ Public Class FormExpress
                 Dim maxnum As Integer = Me.fx_.Count
                 ' Placeholder numbering is 1-based: #k takes fx_(k - 1).
                 For index = 1 To maxnum
-                    replaceRegex = New Regex("\b#" & index.ToString & "\b")
+                    replaceRegex = New Regex("#" & index.ToString & "\b")
                     express = replaceRegex.Replace(express, Me.fx_(index - 1))
                 Next
 
@@ -1309,6 +1321,7 @@ Public Class FormExpress
             Dim obj As ClassFindExpressResult = Me.vecAllExpress(index)
             obj.ID = index + 1
             Dim item As ListViewItem = Me.ListView_Express.Items(index)
+            item.SubItems(0).Text = obj.ID.ToString
             item.SubItems(1).Text = obj.varNum.ToString
             item.SubItems(2).Text = obj.SquaredError.ToString
             item.SubItems(3).Text = obj.VE.ToString
