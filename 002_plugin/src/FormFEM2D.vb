@@ -75,6 +75,7 @@ Public Class FormFEM2D
                 ' from an earlier model never reach the new one.
                 ReDim LoadForce(0)
                 ReDim LoadDisplacement(0)
+                IsSimlationOK = False
                 If M.ImportNodeElement(O1.FileName, O2.FileName, Node, Element) = False Then
                     MessageBox.Show("导入数据格式有误")
                 Else
@@ -369,8 +370,12 @@ Public Class FormFEM2D
         ReDim LoadP(Node.Length * 2)
         ReDim LoadU(Node.Length * 2)
         ReDim IsLoad(Node.Length * 2)
-        ' Relies on the text filter to leave a numeric string; the empty case is rejected above.
-        Thickness = TextBox_Thickss.Text
+        ' The empty case is rejected above; text the filter keeps that is not yet a full number is
+        ' rejected here.
+        If Double.TryParse(TextBox_Thickss.Text, Thickness) = False Then
+            MessageBox.Show("请填写模型厚度")
+            Exit Sub
+        End If
         IsPlaneStress = RadioButton_IsStress.Checked
         ' Order matters here. GetLoadU and GetLoadF fill IsLoad, LoadU and LoadP, which PTromU
         ' reads, and PTromU works on L before LLT receives it.
@@ -562,7 +567,7 @@ Public Class FormFEM2D
         Else
             ' DispZoom scales only the displacement added to each node. Zoom still maps the
             ' undeformed extent, so a large factor can push the shape past the edges.
-            DispZoom = TextBox_Zoom.Text
+            If Double.TryParse(TextBox_Zoom.Text, DispZoom) = False Then DispZoom = 1
         End If
         GetMaxMinZ(MaxColor, MinColor)
         ' The raw maximum is kept here for the legend because MaxColor is overwritten with the
@@ -954,10 +959,17 @@ Public Class FormFEM2D
                 i = i - 17
             Loop While i >= 0
             sf.Alignment = StringAlignment.Far
+            ' Indexes 1 and 2 quadrupled MinColor for the colour formula, so the raw minimum is restored.
+            If ComboBox_DrawType.SelectedIndex <= 2 Then MinColor = MinColor / 4
             g.DrawString(MinColor.ToString, myFont, Brushes.Black, points(0).X, 10, sf)
         End If
         g.Save()
+        g.Dispose()
+        myFont.Dispose()
+        sf.Dispose()
+        Dim OldImage As Image = PictureBox_Result.Image
         PictureBox_Result.Image = myBit
+        If Not OldImage Is Nothing Then OldImage.Dispose()
     End Sub
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Dim M As New ClassFEM
