@@ -652,6 +652,7 @@ Partial Public Class FormFIR
             Panel1.Visible = True
             Return
         End If
+        Dim wasFir = vMethodIsFir_
         vMethodIsFir_ = (ComboBox_Method.SelectedIndex <> 1)
 
         TabControl1.TabPages.Clear()
@@ -659,7 +660,11 @@ Partial Public Class FormFIR
         ' Value and vOder_ are swapped, so switching between FIR and IIR brings back the order
         ' shown before the previous switch.
         Dim Od = vOder_ ' 先把旧的滤波阶数存起来
-        vOder_ = NumericUpDown_FilterNum.Value ' 记录当前的滤波阶数
+        If wasFir = vMethodIsFir_ AndAlso Not vLoad_ Then
+            Od = NumericUpDown_FilterNum.Value
+        Else
+            vOder_ = NumericUpDown_FilterNum.Value ' 记录当前的滤波阶数
+        End If
 
         CheckBox_norm.Enabled = vMethodIsFir_
         TextBox_NormMul.Enabled = vMethodIsFir_
