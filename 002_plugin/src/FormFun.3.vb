@@ -173,7 +173,7 @@ Partial Public Class FormFun
     End Sub
     Private Sub GetMinMax(ByRef x As Double(), ByRef Minx As Double, ByRef Maxx As Double)
         '获取X的最大最小值
-        Dim len As Integer = x.Length - 1 - 1
+        Dim len As Integer = x.Length - 1
         Dim i As Integer
         Minx = x(0)
         Maxx = Minx
@@ -206,10 +206,10 @@ Partial Public Class FormFun
         Dim mx As Matrix
         Dim expressList As ArrayList
         m = Py.m - 1
-        ' For x with 10 rows and 3 columns, Length is 30 and n = 30 \ 10 - 1 = 2. mx is then 10×3:
-        ' column 0 holds ones, and columns 1 and 2 take x columns 0 and 1. The integer division
+        ' For x with 10 rows and 3 columns, Length is 30 and n = 30 \ 10 = 3. mx is then 10×4:
+        ' column 0 holds ones, and columns 1 to 3 take x columns 0 to 2. The integer division
         ' assumes x has Py.m rows.
-        n = x.Length \ Py.m - 1
+        n = x.Length \ Py.m
         mx = New Matrix
         mx.K1 = New Double(m, n) {}
         For i As Integer = 0 To m
