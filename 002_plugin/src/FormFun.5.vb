@@ -571,9 +571,9 @@ Partial Public Class FormFun
             Return 0.0#
         End If
         ' With zero variance on either side the ratio is undefined. 1 is returned only when the
-        ' covariance sum is also zero.
+        ' fit matches every point exactly.
         If tg = 0 Or tf = 0 Then
-            If Tmp = 0 Then Return 1
+            If Error2 = 0 Then Return 1
             Return 0.0#
         End If
         Tmp = Tmp * Tmp / (tf * tg)
@@ -638,7 +638,7 @@ Partial Public Class FormFun
             Return 0.0#
         End If
         If tg = 0 Or tf = 0 Then
-            If Tmp = 0 Then Return 1
+            If Error2 = 0 Then Return 1
             Return 0.0#
         End If
         Tmp = Tmp * Tmp / (tf * tg)
