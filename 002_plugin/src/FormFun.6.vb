@@ -249,7 +249,7 @@ error_:         MessageBox.Show("因变量有误", "出错")
                 MF = CType(Fr, TalteVio.二维绘图)
                 ' The plot made above has exactly two lines that share x values. This is how that
                 ' window is told apart.
-                If MF.DrawCurve1.Lines.Count <> 2 Then
+                If MF.DrawCurve1.Lines.Count <> 2 OrElse MF.DrawCurve1.Lines(0).x.Length <> MF.DrawCurve1.Lines(1).x.Length Then
                     MF = Nothing
                     Continue For
                 End If
@@ -333,6 +333,7 @@ error_:         MessageBox.Show("因变量有误", "出错")
     End Sub
 
     Private Sub ListView_obj_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView_obj.SelectedIndexChanged
+        SelectN = 0
         If Me.ListView_obj.SelectedItems.Count <> 1 Then Exit Sub
         Dim aitem As ListViewItem = Me.ListView_obj.SelectedItems(0)
         RichTextBox_Express.Clear()
