@@ -402,9 +402,17 @@ LabelNext:
 
             Next
 
-            ' Stops when no row is misclassified or the count failed to drop. Ta starts at rows+1,
-            ' so the first pass never stops here.
-            If l = 0 Or l >= Ta Then Exit For
+            ' Stops when no row is misclassified, keeping that step with Ta 0, or when the count
+            ' failed to drop. Ta starts at rows+1, so the first pass stops only with no row
+            ' misclassified.
+            If l = 0 Then
+                Ta = 0
+                For l = 0 To Tc
+                    x0(l) = DataS(l)
+                Next
+                Exit For
+            End If
+            If l >= Ta Then Exit For
 
             ' Ta and x0 are updated together, so after a completed pass the reported rate belongs
             ' to the coefficients in x0, not to the step now in DataS.
