@@ -161,6 +161,7 @@ ByRef Index() As Integer, ByRef R As Random, ByRef ErrorM As Double) As Double
                             If Nh = 0 Then
                                 Nh = 0.1
                             Else
+                                If Nh > 1000000 Then Exit For
                                 Nh *= 8
                             End If
                         End If
@@ -526,6 +527,7 @@ aa:                     If Nh = 0 Then
             For j = 0 To MM
                 If Double.IsNaN(dx(j)) Or Double.IsInfinity(dx(j)) Then Exit For
             Next
+            If j <= MM Then Exit For
             Ep = nlinfit_NewX(x0, x1, dx, JackF, Er21, Ea, m, MM, R)
             Ep2 = nlinfit_NewX(x0, x2, dx, JackF2, Er22, Ea + Ea, m, MM, R)
             ' If the doubled scale is strictly better, Ea doubles and x2 becomes x0 even when it
