@@ -24,7 +24,7 @@ Partial Public Class FormGAnlinfit
       '    W_Error是要求的精度
       '    MK是Jack增加的倍数
       '    w0是牛顿法中的优化时的步长.
-      Dim w, dE, E, MinE As Double
+      Dim w, w1, dE, E, MinE As Double
       Dim i, j, k, m, n, t As Integer
       Dim MaxN As Integer = 8
 
@@ -74,7 +74,7 @@ Partial Public Class FormGAnlinfit
          End If
 
          For i = 0 To m
-            If Double.IsNaN(dx(i)) Or Double.IsInfinity(dx(i)) Then Exit For
+            If Double.IsNaN(dx(i)) Or Double.IsInfinity(dx(i)) Then GoTo CC1
          Next
          ' Both trials start from the same x0: x1 uses step w and refills JackF and Er21, x2 uses
          ' 2w and refills JackF2 and Er22. So if x1 is kept, JackF already belongs to it.
@@ -138,10 +138,11 @@ AA2:
 AA3:
             ' Each probe step is tried in turn, and the first whose cost does not exceed MinE is
             ' accepted through AA2. If all fail, the run ends.
+            w1 = w
             w = 1
             dE = Equation_NewX_Dll(x0, x1, dx, JackF, Er21, w, n, m, R)
             If dE <= MinE Then GoTo AA2
-            If w < 1.0 Then
+            If w1 < 1.0 Then
                w = 2
                dE = Equation_NewX_Dll(x0, x1, dx, JackF, Er21, w, n, m, R)
                If dE <= MinE Then GoTo AA2
@@ -168,6 +169,7 @@ AA3:
          nlinfit_Copy(Er21, Er2, n)
       Next
 
+CC1:
       ' The best point is returned, not the last one.
       For i = 0 To m
          x0(i) = Best_x(i)
