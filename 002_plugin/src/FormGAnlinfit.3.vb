@@ -278,7 +278,7 @@ Partial Public Class FormGAnlinfit
 
             Dim Express As String
             If ComboBox_SolveProblem.SelectedIndex = 2 Then
-                Express = ComboBox_Express.Text.ToLower.Replace(" ", "").Replace("[", "(").Replace("]", ")")
+                Express = ComboBox_Express.Text.Replace(" ", "").Replace("[", "(").Replace("]", ")")
             Else
                 Express = ""
             End If
@@ -287,7 +287,7 @@ Partial Public Class FormGAnlinfit
             ' name such as "a" cannot match inside an index already written as "a(0)".
             For i = 0 To SolveName.Length - 1
                 Tstr = "\b" & SolveName(i) & "\b"
-                MyRegex = New System.Text.RegularExpressions.Regex(Tstr)
+                MyRegex = New System.Text.RegularExpressions.Regex(Tstr, RegexOptions.IgnoreCase)
                 Tstr = "#(" & i.ToString & ")"
                 str_Limit = MyRegex.Replace(str_Limit, Tstr)
                 Express = MyRegex.Replace(Express, Tstr)
@@ -370,7 +370,7 @@ Partial Public Class FormGAnlinfit
                     K1 = A0.Length
                     VarNumber -= 1
                     ReDim Preserve A0(VarNumber), A_Max(VarNumber), A_Min(VarNumber)
-                    For i = 0 To VarNumber
+                    For i = K1 To VarNumber
                         A_Max(i) = 1000.0#
                     Next
                     VarNumber = K1
