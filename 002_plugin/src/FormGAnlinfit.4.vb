@@ -29,7 +29,7 @@ Partial Public Class FormGAnlinfit
         End If
         PMath = FormNumber.Math1(Index) '获取矩阵
         ComboBox_Express.Text = ComboBox_Express.Text.Replace("[", "(").Replace("]", ")")
-        If ComboBox_Express.Text.Replace(" ", "").Length = 1 Then
+        If ComboBox_Express.Text.Replace(" ", "").Length = 0 Then
             If IsCall = False Then MessageBox.Show("目标表达式不能为空", "出错")
             Return 0
         End If
