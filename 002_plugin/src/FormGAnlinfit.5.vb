@@ -55,7 +55,7 @@ Partial Public Class FormGAnlinfit
         ReDim y2(Nbird)
         ReDim X0(Nv)
 
-        If SolveType <> 0 And SolveType <> 7 And SolveType <> 8 And SolveType <> 20 And SolveType <> 28 Or SolveType <> 128 Then
+        If SolveType <> 0 And SolveType <> 7 And SolveType <> 8 And SolveType <> 20 And SolveType <> 28 And SolveType <> 48 And SolveType <> 128 Then
             ReDim GT(Nv, Nv)
             ReDim C(Nv)
             ReDim Cc(Nv)
@@ -75,7 +75,7 @@ Partial Public Class FormGAnlinfit
             Else
                 ReDim G2(Nv, Nv)
             End If
-        ElseIf SolveType = 7 Or SolveType = 8 Or SolveType = 28 Or SolveType = 48 Then
+        ElseIf SolveType = 7 Or SolveType = 8 Or SolveType = 28 Or SolveType = 48 Or SolveType = 128 Then
             If SolveType < 20 Or SolveType = 48 Or SolveType = 128 Then
                 Ny = PMath.m - 1
             Else
@@ -228,7 +228,6 @@ Partial Public Class FormGAnlinfit
                     Catch ex As Exception
                         R0 = 1.0E+200
                     End Try
-                    E = Fun_Dll_Run(X0)
                 Case 128
                     Try
                         R0 = Gradient_Equal_Dll(Ai, Cc, X0, b1p, C, LoopSum2, E, True, ran)
