@@ -631,7 +631,7 @@ Partial Public Class FormGAnlinfit
                 da(i) = 0
             Next
             For s = 0 To MS
-                Asm_DiffParamters(2) = s
+                Asm_Paramter(2) = s
                 '----------------------
                 Asm_CostParamters(0) = Er2(s)
                 Asm_CostParamters(1) = s
@@ -660,11 +660,11 @@ Partial Public Class FormGAnlinfit
                 Asm_Paramter(2) = s
                 er_next = Asm_Fun.Invoke(Nothing, Asm_Paramter)
                 If Double.IsNaN(er_next) Or Double.IsInfinity(er_next) Then
-                    ' A non-finite value gives the trial cost 1.0E+200, so the trial is rejected
-                    ' as long as the best cost is below that. Er2 and Ey for later rows keep their
-                    ' previous values.
+                    ' A non-finite value ends the run here, and a0 keeps the best point found so
+                    ' far.
                     S_Err = 1.0E+200
-                    Exit For
+                    Gradient_nlinFit2 = S1
+                    Exit Function
                 Else
                     Er2(s) = er_next
                     '-----------------------------------------------
