@@ -150,11 +150,11 @@ Partial Public Class FormGAnlinfit
                     Next
 
                     E = DllFun.DynamicInvoke(Asm_Paramter)
-                    ' A NaN or infinite model value scores this step as 1e200, so it is rejected
-                    ' below. Er2 and Ey are updated only up to the failing row.
+                    ' A NaN or infinite model value ends the run here, and a0 keeps the best
+                    ' point found so far.
                     If Double.IsNaN(E) Or Double.IsInfinity(E) Then
                         Ey2 = 1.0E+200
-                        Exit For
+                        Return Ef
                     Else
                         Er2(N1) = E
                         Asm_CostParamters(0) = Er2(N1)
@@ -245,7 +245,7 @@ Partial Public Class FormGAnlinfit
                     E = DllFun.DynamicInvoke(Asm_Paramter)
                     If Double.IsNaN(E) Or Double.IsInfinity(E) Then
                         Ey2 = 1.0E+200
-                        Exit For
+                        Return Ef
                     Else
                         Er2(N1) = E
                         Asm_CostParamters(0) = Er2(N1)
@@ -490,10 +490,11 @@ Partial Public Class FormGAnlinfit
                         Exit Do
                     End If
                     ' This path retries with 0.1, 0.8, 6.4 and so on until the solver reports
-                    ' success, with no upper limit on Lambda.
+                    ' success; past 1e6 the whole fit ends at s1 with no step applied.
                     If Lambda = 0 Then
                         Lambda = 0.1
                     Else
+                        If Lambda > 1000000 Then GoTo s1
                         Lambda *= 8
                     End If
                     Continue Do
@@ -725,6 +726,7 @@ s1:
                     If Lambda = 0 Then
                         Lambda = 0.1
                     Else
+                        If Lambda > 1000000 Then GoTo s1
                         Lambda *= 8
                     End If
                     Continue Do

@@ -150,6 +150,7 @@ Partial Public Class FormGAnlinfit
                         If QqX = 0 Then
                             QqX = 0.1
                         Else
+                            If QqX > 1000000.0 Then Exit For
                             QqX *= 8
                         End If
                     End If
@@ -366,6 +367,7 @@ Partial Public Class FormGAnlinfit
                         If QqX = 0 Then
                             QqX = 0.1
                         Else
+                            If QqX > 1000000.0 Then Exit For
                             QqX *= 8
                         End If
                     End If
@@ -625,6 +627,7 @@ Partial Public Class FormGAnlinfit
                         If QqX = 0 Then
                             QqX = 0.1
                         Else
+                            If QqX > 1000000.0 Then Exit For
                             QqX *= 8
                         End If
                     End If

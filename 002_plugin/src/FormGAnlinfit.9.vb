@@ -148,14 +148,14 @@ Partial Public Class FormGAnlinfit
 
 
                         ' Solver 1 reports failure through its return value. On this path R1
-                        ' starts at 0.1 and grows ×8 with no cap, so the loop ends only when the
-                        ' solver returns True.
+                        ' starts at 0.1 and grows ×8; past 1.0E+6 a further failure ends the run.
                         If FormNumber.Run_Function.MathSove_nlinFit(AJ, BJ, Num, JX, Index) Then
                             Exit While
                         ElseIf R1 = 0 Then
                             R1 = 0.1 '初始化正则化项为0，矩阵无法求解，则自动加入正则化项
                             Continue While
                         Else
+                            If R1 > 1000000.0 Then Exit For
                             R1 *= 8.0
                             Continue While
 
@@ -420,6 +420,7 @@ NEXT_Sub_1:
                             R1 = 0.1 '初始化正则化项为0，矩阵无法求解，则自动加入正则化项
                             Continue While
                         Else
+                            If R1 > 1000000.0 Then Exit For
                             R1 *= 8.0
                             Continue While
 
@@ -684,6 +685,7 @@ NEXT_Sub_1:
                             R1 = 0.1 '初始化正则化项为0，矩阵无法求解，则自动加入正则化项
                             Continue While
                         Else
+                            If R1 > 1000000.0 Then Exit For
                             R1 *= 8.0
                             Continue While
 
@@ -919,6 +921,7 @@ NEXT_Sub_1:
                             R1 = 0.1 '初始化正则化项为0，矩阵无法求解，则自动加入正则化项
                             Continue While
                         Else
+                            If R1 > 1000000.0 Then Exit For
                             R1 *= 8.0
                             Continue While
 
