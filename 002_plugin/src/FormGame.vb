@@ -2,7 +2,7 @@ Imports System.Text.RegularExpressions
 
 Public Class FormGame
 #Region "窗体变量"
-    Dim reg As Regex = New Regex("\d")
+    Dim reg As Regex = New Regex("[1-9]")
     Dim IsOK As Boolean = False
     Dim TextBox(8, 8) As TextBox
     Dim Value(9, 9) As Integer
