@@ -292,7 +292,11 @@ Partial Public Class FormHelp
             Code = RegS.Replace(Code, AddressOf RegLinkCall2)
             ' Every hit becomes "#s#". At the end each one is shown as SearchText, the text as
             ' typed, not the matched text.
-            Code = Reg_Search.Replace(Code, AddressOf SearchCall)
+            Dim segs() As String = System.Text.RegularExpressions.Regex.Split(Code, "(@\d+@|#m\d+#)")
+            For k As Integer = 0 To segs.Length - 1 Step 2
+                segs(k) = Reg_Search.Replace(segs(k), AddressOf SearchCall)
+            Next
+            Code = String.Join("", segs)
             While RegSearchIndex > 0
                 RegSearchIndex -= 1
                 Code = Code.Replace(LinkS2(0, RegSearchIndex), LinkS2(1, RegSearchIndex))
@@ -687,6 +691,11 @@ Partial Public Class FormHelp
                     If My.Computer.FileSystem.FileExists(SetText) Then
                         Code = My.Computer.FileSystem.ReadAllText(SetText, My.Forms.FormNumber.Run_Function.GetFileEncoding(SetText))
                         Colorful()
+                        WebBrowser_Obj.DocumentText = Code
+                        Code = ""
+                        PageCurrentIndex += 1
+                        PageLink(PageCurrentIndex) = SetText
+                        PageSum = PageCurrentIndex
                     End If
                 End If
             End If
@@ -820,8 +829,12 @@ Partial Public Class FormHelp
             Else
                 ' Any other link is a help page path relative to the Help folder; the side list is
                 ' moved to it before it is shown.
+                Dim pageBefore As Integer = PageCurrentIndex
                 FindNew(url)
                 url = ApplicationPath & url
+                If PageCurrentIndex <> pageBefore AndAlso String.Equals(PageLink(PageCurrentIndex), url, StringComparison.OrdinalIgnoreCase) Then
+                    Exit Sub
+                End If
                 If My.Computer.FileSystem.FileExists(url) Then
                     Code = My.Computer.FileSystem.ReadAllText(url, My.Forms.FormNumber.Run_Function.GetFileEncoding(url))
                     Colorful()
@@ -836,7 +849,7 @@ Partial Public Class FormHelp
             End If
             ' History stores the absolute path for help pages and the address itself for web
             ' links.
-            If PageCurrentIndex <> -1 AndAlso PageLink(PageCurrentIndex) = url Then
+            If PageCurrentIndex <> -1 AndAlso String.Equals(PageLink(PageCurrentIndex), url, StringComparison.OrdinalIgnoreCase) Then
                 Exit Sub
             End If
             If PageCurrentIndex + 1 = PageLink.Length Then
