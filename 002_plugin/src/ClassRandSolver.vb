@@ -124,7 +124,7 @@ Public Class ClassRandSolver
     ''' code. Files under 10 bytes or with other leading bytes return False.
     ''' </summary>
     Public Function Load(ByRef f As String) As Boolean
-        Dim fb As New IO.FileStream(f, IO.FileMode.Open)
+        Dim fb As New IO.FileStream(f, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
         Try
 
         If fb.Length < 10 Then

@@ -169,6 +169,7 @@ Public Class FormImageLabel
                 pare.Nodes(index).Text = (index + 1).ToString()
                 index += 1
             End While
+            pare.Text = pare.ToolTipText + ":" + pare.Nodes.Count.ToString()
         End If
         GC.Collect()
     End Sub
@@ -226,7 +227,7 @@ Public Class FormImageLabel
         isRun_ = False
     End Sub
     Private Sub ImportData(ByRef f As String)
-        Dim fs = New FileStream(f, FileMode.Open)
+        Dim fs = New FileStream(f, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
         Dim sr = New StreamReader(fs)
         Dim categorizing_ = New Dictionary(Of Integer, List(Of TreeNode))
         Dim temp_str(0 To 0) As String
@@ -281,6 +282,7 @@ Public Class FormImageLabel
                 data_ArrayList_.Item(i).Value.Item(xi).Text = x.ToString()
             Next
             node_.Nodes.AddRange(data_ArrayList_.Item(i).Value.ToArray())
+            node_.Text = node_.ToolTipText + ":" + node_.Nodes.Count.ToString()
         Next
     End Sub
 

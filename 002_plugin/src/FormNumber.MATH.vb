@@ -301,7 +301,7 @@ Partial Public Class FormNumber
             For Each Filename_ In FD.FileNames
                 Application.DoEvents()
 
-                F_Stream2 = New System.IO.FileStream(Filename_, IO.FileMode.Open)
+                F_Stream2 = New System.IO.FileStream(Filename_, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
                 num = 0
                 fs = 1
                 Do While fs > 0
@@ -373,7 +373,7 @@ Partial Public Class FormNumber
                 ' Pieces are appended in number order until the first missing number. Anything
                 ' after a gap is left out.
                 Do While My.Computer.FileSystem.FileExists(x & fs.ToString)
-                    F_Stream2 = New System.IO.FileStream(x & fs.ToString, IO.FileMode.Open)
+                    F_Stream2 = New System.IO.FileStream(x & fs.ToString, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
                     ReadNum = F_Stream2.Read(Bytes, 0, 1024)
                     Do While ReadNum > 0
                         F_Stream1.Write(Bytes, 0, CInt(ReadNum))

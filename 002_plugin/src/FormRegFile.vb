@@ -224,7 +224,7 @@ Public Class FormRegFile
             Dim fs As FileStream
             Try
                 ' Files that cannot be opened are skipped silently.
-                fs = New FileStream(i.SubItems(2).Text, FileMode.Open)
+                fs = New FileStream(i.SubItems(2).Text, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             Catch ex As Exception
                 Continue For
             End Try

@@ -71,7 +71,7 @@ Partial Public Module ModuleFun
                     Dim bytes(1024 - 1) As Byte
                     Dim count%
                     dststream = New FileStream(dst, FileMode.Append)
-                    srcstream = New FileStream(src, FileMode.Open)
+                    srcstream = New FileStream(src, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     dststream.Seek(0, SeekOrigin.End)
                     count = srcstream.Read(bytes, 0, 1024)
                     ' A full 1024-byte read keeps the loop going. The first shorter read is taken

@@ -17,7 +17,7 @@ Partial Public Module ModuleFun
     Public Function ReadDataToStream(ByVal f As String, ByRef var As ArrayList, ByRef varType As List(Of Byte)) As Boolean
         If My.Computer.FileSystem.FileExists(f) = False Then Return False
 
-        Dim fr As New FileStream(f, FileMode.Open)
+        Dim fr As New FileStream(f, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
         If fr.Length < 6 Then
             fr.Close()
             Return False

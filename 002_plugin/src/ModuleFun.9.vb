@@ -615,7 +615,7 @@ Partial Public Module ModuleFun
             ByRef label As List(Of Double())) As String
         Dim filern As IO.FileStream = Nothing
         Try
-            filern = New IO.FileStream(f, IO.FileMode.Open)
+            filern = New IO.FileStream(f, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
         Catch ex As Exception
             Return "文件" & f & "打开失败"
         End Try
@@ -717,7 +717,7 @@ Partial Public Module ModuleFun
         If My.Computer.FileSystem.FileExists(f) = False Or sizeN < 1 Or mCount < 1 Or stepN < 0 Or startIndex < 0 Then
             Return Nothing
         End If
-        Dim filern As New IO.FileStream(f, IO.FileMode.Open)
+        Dim filern As New IO.FileStream(f, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
         ' Byte offset just past the last block: startIndex plus mCount blocks of sizeN*channel
         ' bytes plus mCount-1 gaps of stepN. Example: startIndex 10000, stepN 1000, sizeN 128,
         ' channel 1, mCount 256 needs 297768 bytes. Only the multiplication by mCount is done in

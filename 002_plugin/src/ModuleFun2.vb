@@ -1136,9 +1136,7 @@ Public Module ModuleFun2
         Dim fs As FileStream = Nothing
 
         Try
-            ' FileMode.Open without an access argument asks for read and write access. A read-only
-            ' file therefore fails to open here and the function returns False.
-            fs = New FileStream(f, FileMode.Open)
+            fs = New FileStream(f, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
         Catch ex As Exception
             Return False
         End Try

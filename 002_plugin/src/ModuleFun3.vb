@@ -307,7 +307,7 @@ Public Module ModuleFun3
         For Each x In srcFile
             Dim fs_ As IO.FileStream
             Try
-                fs_ = New IO.FileStream(x, IO.FileMode.Open)
+                fs_ = New IO.FileStream(x, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
             Catch e As Exception
                 mySW.Close()
                 fs.Close()

@@ -751,7 +751,7 @@ Module ModuleNet
     ''' constructor.
     ''' </summary>
     Function NetReadMnistLabel(f As String, div As Double, Optional labelNum As Integer = 1) As ClassData2d
-        Dim fs As New FileStream(f, FileMode.Open)
+        Dim fs As New FileStream(f, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
         ' The smallest accepted file is the 8 header bytes plus one sample.
         If fs.Length < 8 + labelNum Then
             fs.Close()
@@ -792,7 +792,7 @@ Module ModuleNet
     ''' scaled by 1/div.
     ''' </summary>
     Function NetReadMnistImage(f As String, div As Double) As ClassData2d
-        Dim fs As New FileStream(f, FileMode.Open)
+        Dim fs As New FileStream(f, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
         ' The header plus at least one pixel byte.
         If fs.Length < 17 Then
             fs.Close()
