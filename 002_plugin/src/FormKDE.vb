@@ -48,6 +48,7 @@ Public Class FormKDE
             Return t
         Else
             MessageBox.Show("[" & tip & "]参数有误")
+            Return -1
         End If
 
         Return 0
