@@ -25,10 +25,9 @@ Partial Public Class FormMesh
         ' array, and 128 reuses the elements of an earlier slice.
         Select Case p.SetType
             Case 4
-                ' p.Index(0) is not read in this case; element numbers are taken from positions 1
-                ' to M.
+                ' Element numbers are taken from positions 0 to M.
                 Dim M As Integer = p.Index.Length - 1
-                For I = 1 To M
+                For I = 0 To M
                     Element = Element4(p.Index(I))
                     ' C1 is the plane value at a node, and its sign tells the side. For the plane
                     ' z = 2 (A = 0, B = 0, C = 1, D = -2), a node at z = 1 gives -1 and a node at
@@ -85,7 +84,7 @@ Partial Public Class FormMesh
                 N = 0
                 ' This pass must apply exactly the same test as the counting pass. If they differ,
                 ' Index either overflows or keeps unfilled zero entries.
-                For I = 1 To M
+                For I = 0 To M
                     Element = Element4(p.Index(I))
                     C1 = Element.Node(0).Value(0) * A + Element.Node(0).Value(1) * B +
                             Element.Node(0).Value(2) * C + D
@@ -124,7 +123,7 @@ Partial Public Class FormMesh
                 Next
             Case 6
                 Dim M As Integer = p.Index.Length - 1
-                For I = 1 To M
+                For I = 0 To M
                     Element = Element6(p.Index(I))
                     C1 = Element.Node(0).Value(0) * A + Element.Node(0).Value(1) * B +
                             Element.Node(0).Value(2) * C + D
@@ -162,7 +161,7 @@ Partial Public Class FormMesh
                 ReDim FindSilceElement.Index(N)
                 FindSilceElement.ElementType = 6
                 N = 0
-                For I = 1 To M
+                For I = 0 To M
                     Element = Element6(p.Index(I))
                     C1 = Element.Node(0).Value(0) * A + Element.Node(0).Value(1) * B +
                             Element.Node(0).Value(2) * C + D
@@ -358,7 +357,7 @@ Partial Public Class FormMesh
                 ' has the same type as its source slice.
                 If Slice.ElementType = 6 Then
                     Dim M As Integer = Slice.Index.Length - 1
-                    For I = 1 To M
+                    For I = 0 To M
                         Element = Element6(Slice.Index(I))
                         C1 = Element.Node(0).Value(0) * A + Element.Node(0).Value(1) * B +
                                 Element.Node(0).Value(2) * C + D
@@ -397,7 +396,7 @@ Partial Public Class FormMesh
                         ReDim FindSilceElement.Index(N)
                         FindSilceElement.ElementType = 6
                         N = 0
-                        For I = 1 To M
+                        For I = 0 To M
                             Element = Element6(Slice.Index(I))
                             C1 = Element.Node(0).Value(0) * A + Element.Node(0).Value(1) * B +
                                     Element.Node(0).Value(2) * C + D
@@ -437,7 +436,7 @@ Partial Public Class FormMesh
                     End If
                 ElseIf Slice.ElementType = 4 Then
                     Dim M As Integer = Slice.Index.Length - 1
-                    For I = 1 To M
+                    For I = 0 To M
                         Element = Element4(Slice.Index(I))
                         C1 = Element.Node(0).Value(0) * A + Element.Node(0).Value(1) * B +
                                 Element.Node(0).Value(2) * C + D
@@ -476,7 +475,7 @@ Partial Public Class FormMesh
                         ReDim FindSilceElement.Index(N)
                         FindSilceElement.ElementType = 4
                         N = 0
-                        For I = 1 To M
+                        For I = 0 To M
                             Element = Element4(Slice.Index(I))
                             C1 = Element.Node(0).Value(0) * A + Element.Node(0).Value(1) * B +
                                     Element.Node(0).Value(2) * C + D
