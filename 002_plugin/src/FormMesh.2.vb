@@ -94,12 +94,13 @@ Partial Public Class FormMesh
         ' Reads the file twice. The first pass counts rows to check them against the mesh, and the
         ' second pass parses them. A Type_ other than 0 or 4 is treated as 6.
         Dim a As New System.IO.StreamReader(f)
+        Try
 
         Dim i, j, k As Integer 'i计数，j列数，k导入的节点或单元的个数
         Dim s_t(0) As String, s_t1 As String
         ' Spaces are removed before the blank test, so lines holding only spaces also count as
         ' blank.
-        s_t1 = a.ReadLine.Replace(" ", "") '首先跳过可能存在的不含逗号的总结性字符
+        s_t1 = (a.ReadLine & "").Replace(" ", "") '首先跳过可能存在的不含逗号的总结性字符
 
         j = 0
         ' j is the number of blank lines before the header, which the second pass skips.
@@ -243,7 +244,7 @@ Partial Public Class FormMesh
                     ' Rows may come in any order, because the first column picks the target. A
                     ' repeated index overwrites the earlier row, and some slot is then left
                     ' unwritten.
-                    If (it < 0) Or (it > k) Then
+                    If (it < 1) Or (it > k) Then
                         NodeVarN = 0
                         a.Close()
                         MessageBox.Show("第" + i.ToString + "个数据" + "的第1个索引参数有误")
@@ -282,7 +283,7 @@ Partial Public Class FormMesh
                         MessageBox.Show("第" + i.ToString + "个数据" + "的第1个索引参数有误")
                         Exit Sub
                     End If
-                    If (it < 0) Or (it > k) Then
+                    If (it < 1) Or (it > k) Then
                         Element4VarN = 0
                         a.Close()
                         MessageBox.Show("第" + i.ToString + "个数据" + "的第1个索引参数有误")
@@ -319,7 +320,7 @@ Partial Public Class FormMesh
                         MessageBox.Show("第" + i.ToString + "个数据" + "的第1个索引参数有误")
                         Exit Sub
                     End If
-                    If it < 0 Or it > k Then
+                    If it < 1 Or it > k Then
                         Element6VarN = 0
                         a.Close()
                         MessageBox.Show("第" + i.ToString + "个数据" + "的第1个索引参数有误")
@@ -368,5 +369,8 @@ Partial Public Class FormMesh
         End Select
         ' Calls the display radio-button handler directly, with no sender or event arguments.
         RadioButton_DispElement_CheckedChanged(Nothing, Nothing)
+        Finally
+            a.Close()
+        End Try
     End Sub
 End Class
