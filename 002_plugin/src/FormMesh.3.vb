@@ -22,7 +22,7 @@ Partial Public Class FormMesh
         Dim stemp As String
 
         Ni = 0 '读取的行计数
-        stemp = sr.ReadLine.Replace(" ", "")
+        stemp = If(sr.ReadLine, "").Replace(" ", "")
         Dim StartIndex As Int32 = 0
         Do While stemp = "" And sr.EndOfStream = False
             stemp = sr.ReadLine.Replace(" ", "")
@@ -281,7 +281,7 @@ Partial Public Class FormMesh
 
         ' Leading blank lines are skipped and counted in StartIndex so the second read can skip
         ' them too.
-        stemp = sr.ReadLine.Replace(" ", "")
+        stemp = If(sr.ReadLine, "").Replace(" ", "")
         StartIndex = 0
         Do While stemp = "" And sr.EndOfStream = False
             stemp = sr.ReadLine.Replace(" ", "")
@@ -364,7 +364,7 @@ Partial Public Class FormMesh
                 If Int32.TryParse(s(0), Ki) = False Then
                     GoTo LimitF0
                 Else
-                    If Ki < 0 Or Ki > Ei Then GoTo LimitF0
+                    If Ki < 1 Or Ki > Ei Then GoTo LimitF0
                 End If
                 ' Here obj is filled by the index column, so a repeated index replaces the earlier
                 ' row and leaves another slot empty.
@@ -376,7 +376,7 @@ Partial Public Class FormMesh
                     If Int32.TryParse(s(ii + 1), Ki) = False Then
                         GoTo LimitF1
                     Else
-                        If Ki < 0 Or Ki > Ti Then GoTo LimitF1
+                        If Ki < 1 Or Ki > Ti Then GoTo LimitF1
                     End If
                     Nodeadd = Node(Ki)
                     Elementadd.Node(ii) = Nodeadd
@@ -416,7 +416,7 @@ Partial Public Class FormMesh
                     If Int32.TryParse(s(ii), Ki) = False Then
                         GoTo LimitF2
                     Else
-                        If Ki < 0 Or Ki > Ti Then GoTo LimitF2
+                        If Ki < 1 Or Ki > Ti Then GoTo LimitF2
                     End If
 
                     Nodeadd = Node(Ki)
@@ -758,9 +758,9 @@ LimitF2:
             Next
         Next
 
-        ' This fill starts at slot 1 and leaves Index(0) at 0. ImportElement then replaces the
-        ' array for the kind just read with a 0-based list.
-        ReDim SetAll4.Index(Ki0)
+        ' This fill starts at slot 0. ImportElement then replaces the array for the kind just
+        ' read with its own 0-based list.
+        ReDim SetAll4.Index(Math.Max(Ki0 - 1, 0))
         If Ki0 <> 0 Then
             Ki0 = 0
             For ii = 1 To ni
@@ -768,7 +768,7 @@ LimitF2:
                 For Each Elementadd2 In Elementadd.Connection_Element
                     If Elementadd2.Index = 0 Then
                         Ki0 += 1
-                        SetAll4.Index(Ki0) = Elementadd.Index
+                        SetAll4.Index(Ki0 - 1) = Elementadd.Index
                         Exit For
                     End If
                 Next
@@ -789,7 +789,7 @@ LimitF2:
             Next
         Next
 
-        ReDim SetAll6.Index(Ki0)
+        ReDim SetAll6.Index(Math.Max(Ki0 - 1, 0))
         If Ki0 <> 0 Then
 
             Ki0 = 0
@@ -798,7 +798,7 @@ LimitF2:
                 For Each Elementadd2 In Elementadd.Connection_Element
                     If Elementadd2.Index = 0 Then
                         Ki0 += 1
-                        SetAll6.Index(Ki0) = Elementadd.Index
+                        SetAll6.Index(Ki0 - 1) = Elementadd.Index
 
                         Exit For
                     End If
@@ -836,13 +836,13 @@ LimitF2:
 
     ''' <summary>
     ''' Writes one line per set entry with its four corner node indices. f.Index holds indices into
-    ''' Element4. The file at FIndex is overwritten.
+    ''' Element4. The lines are appended to the file at FIndex.
     ''' </summary>
     Private Sub DispElement4(ByRef f As ClassSet, ByRef FIndex As String)
         Dim Elementadd As ClassElement
         Dim sw As StreamWriter
         Dim ii As Integer
-        sw = New StreamWriter(FIndex)
+        sw = New StreamWriter(FIndex, True)
         For ii = 0 To f.Index.Length - 1
             Elementadd = Element4(f.Index(ii))
             sw.WriteLine(Elementadd.Node(0).Index.ToString + "," + Elementadd.Node(1).Index.ToString + "," + Elementadd.Node(2).Index.ToString + "," + Elementadd.Node(3).Index.ToString)
@@ -857,7 +857,7 @@ LimitF2:
         Dim Elementadd As ClassElement
         Dim sw As StreamWriter
         Dim ii As Integer
-        sw = New StreamWriter(FIndex)
+        sw = New StreamWriter(FIndex, True)
         For ii = 0 To f.Index.Length - 1
             Elementadd = Element6(f.Index(ii))
             sw.WriteLine(Elementadd.Node(4).Index.ToString + "," + Elementadd.Node(7).Index.ToString + "," + Elementadd.Node(3).Index.ToString + "," + Elementadd.Node(6).Index.ToString)
