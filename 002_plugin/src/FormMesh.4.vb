@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Math
+Imports System.Globalization
 
 Partial Public Class FormMesh
     Inherits System.Windows.Forms.Form
@@ -10,7 +11,7 @@ Partial Public Class FormMesh
         ' MATLAB's 1-based indices.
         For i = 1 To Node.Length - 1
             With Node(i)
-                Fw_Node.WriteLine(.Value(0).ToString + "," + .Value(1).ToString + "," + .Value(2).ToString)
+                Fw_Node.WriteLine(.Value(0).ToString(CultureInfo.InvariantCulture) + "," + .Value(1).ToString(CultureInfo.InvariantCulture) + "," + .Value(2).ToString(CultureInfo.InvariantCulture))
             End With
         Next
         Fw_Node.Close()
@@ -205,7 +206,7 @@ Partial Public Class FormMesh
             Else
                 For Each odd1 In ListView_Set.SelectedItems
                     p = FindSetPartIndex(odd1.SubItems(1).Text)
-                    If RadioButton_DispNode.Checked Then
+                    If RadioButton_DispNode.Checked AndAlso p.SetType <> 128 Then
                         ' Combo entry 0 is the plain-solid entry, so variable i-1 sits at combo
                         ' index i and is read from node Value(i + 2). Picking the first variable
                         ' (index 1) reads Value(3); Value(0..2) are the coordinates written by
@@ -214,7 +215,7 @@ Partial Public Class FormMesh
                     Else
                         If Abs(p.SetType) = 4 Then
                             DispElementColor(QuoteColorFile, p, Element4DispVar)
-                        Else
+                        ElseIf Abs(p.SetType) = 6 Then
                             DispElementColor(QuoteColorFile, p, Element6DispVar)
                         End If
                     End If
@@ -318,7 +319,7 @@ Partial Public Class FormMesh
         ' The twelve edges of a hexahedron in local node numbers: 0-1-2-3 and 4-5-6-7 as two
         ' loops, joined by 0-4, 1-5, 2-6 and 3-7.
         Dim lines(,) As Int32 = {{0, 1}, {0, 3}, {0, 4}, {1, 5}, {1, 2}, {2, 6}, {2, 3}, {3, 7}, {4, 5}, {4, 7}, {5, 6}, {6, 7}}
-        Dim x(3) As Double, y(3) As Double, z(3) As Double
+        Dim x(5) As Double, y(5) As Double, z(5) As Double
 
         ' Each corner gets a state: 1 is on the positive side of the plane, 2 the negative side, 0
         ' exactly on it. Corners lying on the plane are taken as cut points directly, up to four.
@@ -349,10 +350,10 @@ Partial Public Class FormMesh
                 ' corner are skipped because that corner is already recorded.
                 If Node_State(lines(k, 0)) <> 0 AndAlso Node_State(lines(k, 1)) <> 0 And Node_State(lines(k, 0)) <> Node_State(lines(k, 1)) Then
                     If GetXYZ(ps, p.Node(lines(k, 0)), p.Node(lines(k, 1)), x(kp), y(kp), z(kp)) Then
-                        ' At most four points are kept. Fewer than three writes nothing for this
+                        ' At most six points are kept. Fewer than three writes nothing for this
                         ' element.
-                        If kp >= 3 Then
-                            kp = 4
+                        If kp >= 5 Then
+                            kp = 6
                             Exit Do
                         End If
                         kp += 1
@@ -364,7 +365,7 @@ Partial Public Class FormMesh
 
         If kp = 3 Then
             For k = 0 To 2
-                Fw_Node.WriteLine(x(k).ToString + "," + y(k).ToString + "," + z(k).ToString)
+                Fw_Node.WriteLine(x(k).ToString(CultureInfo.InvariantCulture) + "," + y(k).ToString(CultureInfo.InvariantCulture) + "," + z(k).ToString(CultureInfo.InvariantCulture))
             Next
             ' A single triangle is written as a flat tetrahedron by repeating its first node,
             ' because tetramesh needs four indices. With NodeIndex = 1 the row is "1,1,2,3" and
@@ -374,14 +375,14 @@ Partial Public Class FormMesh
             If ColorIndex = -1 Then
                 Fw_Color.WriteLine("1")
             Else
-                Fw_Color.WriteLine(p.Value(ColorIndex).ToString)
+                Fw_Color.WriteLine(p.Value(ColorIndex).ToString(CultureInfo.InvariantCulture))
             End If
         ElseIf kp = 4 Then
-            ' If segment 0-1 is crossed by the line through points 2 and 3, then 0-1 is a diagonal
-            ' rather than a side. Neighbouring points (1,2, then 2,3) are swapped until that
-            ' stops, so the split along 0-2 stays inside the quad.
+            ' If segment 1-3 is crossed by the line through points 0 and 2, then 0-2 is a diagonal
+            ' rather than a side. Otherwise neighbouring points (1,2, then 2,3) are swapped until
+            ' it is, so the split along 0-2 stays inside the quad.
             For k = 1 To 2
-                If Not LineIsIntersect(x(0), y(0), z(0), x(1), y(1), z(1), x(2), y(2), z(2), x(3), y(3), z(3)) Then
+                If LineIsIntersect(x(1), y(1), z(1), x(3), y(3), z(3), x(0), y(0), z(0), x(2), y(2), z(2)) Then
                     Exit For
                 End If
                 tmp = x(k) : x(k) = x(k + 1) : x(k + 1) = tmp
@@ -389,7 +390,7 @@ Partial Public Class FormMesh
                 tmp = z(k) : z(k) = z(k + 1) : z(k + 1) = tmp
             Next
             For k = 0 To 3
-                Fw_Node.WriteLine(x(k).ToString + "," + y(k).ToString + "," + z(k).ToString)
+                Fw_Node.WriteLine(x(k).ToString(CultureInfo.InvariantCulture) + "," + y(k).ToString(CultureInfo.InvariantCulture) + "," + z(k).ToString(CultureInfo.InvariantCulture))
             Next
             ' Four points are split into triangles (0,1,2) and (0,2,3), each written as a flat
             ' tetrahedron. Both carry the element's own colour value.
@@ -400,9 +401,45 @@ Partial Public Class FormMesh
                 Fw_Color.WriteLine("1")
                 Fw_Color.WriteLine("1")
             Else
-                Fw_Color.WriteLine(p.Value(ColorIndex).ToString)
-                Fw_Color.WriteLine(p.Value(ColorIndex).ToString)
+                Fw_Color.WriteLine(p.Value(ColorIndex).ToString(CultureInfo.InvariantCulture))
+                Fw_Color.WriteLine(p.Value(ColorIndex).ToString(CultureInfo.InvariantCulture))
             End If
+        ElseIf kp > 4 Then
+            ' Five or six points are ordered by angle around their centre in the plane, then
+            ' split into a fan of triangles, each written as a flat tetrahedron.
+            Dim cx As Double = 0, cy As Double = 0, cz As Double = 0
+            Dim ang(5) As Double, m As Int32
+            For k = 0 To kp - 1
+                cx += x(k) : cy += y(k) : cz += z(k)
+            Next
+            cx /= kp : cy /= kp : cz /= kp
+            Dim ux As Double = x(0) - cx, uy As Double = y(0) - cy, uz As Double = z(0) - cz
+            Dim vx As Double = ps.B * uz - ps.C * uy, vy As Double = ps.C * ux - ps.A * uz, vz As Double = ps.A * uy - ps.B * ux
+            For k = 0 To kp - 1
+                ang(k) = Atan2((x(k) - cx) * vx + (y(k) - cy) * vy + (z(k) - cz) * vz, (x(k) - cx) * ux + (y(k) - cy) * uy + (z(k) - cz) * uz)
+            Next
+            For k = 0 To kp - 2
+                For m = 0 To kp - 2 - k
+                    If ang(m) > ang(m + 1) Then
+                        tmp = ang(m) : ang(m) = ang(m + 1) : ang(m + 1) = tmp
+                        tmp = x(m) : x(m) = x(m + 1) : x(m + 1) = tmp
+                        tmp = y(m) : y(m) = y(m + 1) : y(m + 1) = tmp
+                        tmp = z(m) : z(m) = z(m + 1) : z(m + 1) = tmp
+                    End If
+                Next
+            Next
+            For k = 0 To kp - 1
+                Fw_Node.WriteLine(x(k).ToString(CultureInfo.InvariantCulture) + "," + y(k).ToString(CultureInfo.InvariantCulture) + "," + z(k).ToString(CultureInfo.InvariantCulture))
+            Next
+            For k = 1 To kp - 2
+                Fw_Mesh.WriteLine(NodeIndex.ToString + "," + NodeIndex.ToString + "," + (NodeIndex + k).ToString + "," + (NodeIndex + k + 1).ToString)
+                If ColorIndex = -1 Then
+                    Fw_Color.WriteLine("1")
+                Else
+                    Fw_Color.WriteLine(p.Value(ColorIndex).ToString(CultureInfo.InvariantCulture))
+                End If
+            Next
+            NodeIndex += kp
         End If
     End Sub
 
@@ -420,7 +457,7 @@ Partial Public Class FormMesh
                 ' found.
                 Return False
             End If
-            y = ((y1 - y3) * q2 - (z1 - z3) * q3) / x
+            y = ((y1 - y3) * q4 - (z1 - z3) * q3) / x
         End If
         ' For any non-degenerate first segment this is (x2-x1)/(x1-x2) = -1. The accepted range
         ' for y is then [-1, 0], meaning the meeting point lies between points 1 and 2.
@@ -474,17 +511,17 @@ Partial Public Class FormMesh
     End Sub
 
     Private Sub DispElementColor(ByRef f As String, ByRef p As ClassSet, ByRef j As Int32)
-        Dim Fw_ColorFile As New StreamWriter(f)
+        Dim Fw_ColorFile As New StreamWriter(f, True)
         Dim i As Integer, n As Integer = p.Index.Length - 1
         Dim s As String
         If Abs(p.SetType) = 4 Then
             For i = 0 To n
-                Fw_ColorFile.WriteLine(Element4(p.Index(i)).Value(j).ToString)
+                Fw_ColorFile.WriteLine(Element4(p.Index(i)).Value(j).ToString(CultureInfo.InvariantCulture))
             Next
         Else
             For i = 0 To n
                 ' A hexahedron yields six tetrahedra, and all of them get the element's value.
-                s = Element6(p.Index(i)).Value(j).ToString
+                s = Element6(p.Index(i)).Value(j).ToString(CultureInfo.InvariantCulture)
                 Fw_ColorFile.WriteLine(s)
                 Fw_ColorFile.WriteLine(s)
                 Fw_ColorFile.WriteLine(s)
@@ -497,7 +534,7 @@ Partial Public Class FormMesh
     End Sub
 
     Private Sub DispNodeColor(ByRef f As String, ByRef p As ClassSet, ByRef k As Int32)
-        Dim Fw_ColorFile As New StreamWriter(f)
+        Dim Fw_ColorFile As New StreamWriter(f, True)
         Dim i As Integer, n As Integer = p.Index.Length - 1
         Dim s As Double, t As Int32
         If Abs(p.SetType) = 4 Then
@@ -508,7 +545,7 @@ Partial Public Class FormMesh
                         s += .Node(t).Value(k)
                     Next
                     s /= 4
-                    Fw_ColorFile.WriteLine(s.ToString)
+                    Fw_ColorFile.WriteLine(s.ToString(CultureInfo.InvariantCulture))
                 End With
             Next
         Else
@@ -517,17 +554,17 @@ Partial Public Class FormMesh
                     ' Each of the six rows is one tetrahedron of the hexahedron, coloured by the
                     ' mean node value of its four corners.
                     s = (.Node(4).Value(k) + .Node(7).Value(k) + .Node(3).Value(k) + .Node(6).Value(k)) / 4
-                    Fw_ColorFile.WriteLine(s.ToString)
+                    Fw_ColorFile.WriteLine(s.ToString(CultureInfo.InvariantCulture))
                     s = (.Node(4).Value(k) + .Node(3).Value(k) + .Node(0).Value(k) + .Node(6).Value(k)) / 4
-                    Fw_ColorFile.WriteLine(s.ToString)
+                    Fw_ColorFile.WriteLine(s.ToString(CultureInfo.InvariantCulture))
                     s = (.Node(4).Value(k) + .Node(0).Value(k) + .Node(5).Value(k) + .Node(6).Value(k)) / 4
-                    Fw_ColorFile.WriteLine(s.ToString)
+                    Fw_ColorFile.WriteLine(s.ToString(CultureInfo.InvariantCulture))
                     s = (.Node(1).Value(k) + .Node(3).Value(k) + .Node(2).Value(k) + .Node(6).Value(k)) / 4
-                    Fw_ColorFile.WriteLine(s.ToString)
+                    Fw_ColorFile.WriteLine(s.ToString(CultureInfo.InvariantCulture))
                     s = (.Node(1).Value(k) + .Node(3).Value(k) + .Node(6).Value(k) + .Node(0).Value(k)) / 4
-                    Fw_ColorFile.WriteLine(s.ToString)
+                    Fw_ColorFile.WriteLine(s.ToString(CultureInfo.InvariantCulture))
                     s = (.Node(1).Value(k) + .Node(6).Value(k) + .Node(5).Value(k) + .Node(0).Value(k)) / 4
-                    Fw_ColorFile.WriteLine(s.ToString)
+                    Fw_ColorFile.WriteLine(s.ToString(CultureInfo.InvariantCulture))
                 End With
             Next
         End If

@@ -414,7 +414,7 @@ Partial Public Class FormMesh
         Dim tempString, TempC As String
         Dim k As Integer
 
-        tempString = d.ToString
+        tempString = d.ToString(Globalization.CultureInfo.InvariantCulture)
         k = tempString.Length
         ' Short values are left-padded, e.g. 3.5 with L = 18 gives 15 spaces and "3.5".
         If k <= L Then
@@ -433,7 +433,7 @@ Partial Public Class FormMesh
             ' An exponent part wider than L cannot fit at all, so the full unaligned text is
             ' returned instead.
             If TempC.Length > L Then
-                OutString = d.ToString
+                OutString = d.ToString(Globalization.CultureInfo.InvariantCulture)
                 Exit Function
             End If
             tempString = Mid(tempString, 1, L - TempC.Length) + TempC
