@@ -320,8 +320,8 @@ Partial Public Class FormMesh
                 ' An empty piece, as from "1,,2" or a trailing comma, fails TryParse and stops the
                 ' import with nothing added.
                 If Not Integer.TryParse(tmp1(i), k) Then sr.Close() : MessageBox.Show("文件里有不能识别的索引") : Exit Sub
-                ' The valid range is 0 to Length-1 of the array chosen by the selected tree entry.
-                If k < 0 Or k > jend Then sr.Close() : MessageBox.Show("文件的索引" & k.ToString & "不在正确范围内") : Exit Sub
+                ' The valid range is 1 to Length-1 of the array chosen by the selected tree entry.
+                If k < 1 Or k > jend Then sr.Close() : MessageBox.Show("文件的索引" & k.ToString & "不在正确范围内") : Exit Sub
                 newset.Index(j) = k
                 j += 1
             Next
@@ -332,7 +332,7 @@ Partial Public Class FormMesh
                 tmp1 = str.Split(",")
                 For i = 0 To tmp1.Length - 1
                     If Not Integer.TryParse(tmp1(i), k) Then sr.Close() : MessageBox.Show("文件里有不能识别的索引") : Exit Sub
-                    If k < 0 Or k > jend Then sr.Close() : MessageBox.Show("文件的索引" & k.ToString & "不在正确范围内") : Exit Sub
+                    If k < 1 Or k > jend Then sr.Close() : MessageBox.Show("文件的索引" & k.ToString & "不在正确范围内") : Exit Sub
                     newset.Index(j) = k
                     j += 1
                 Next
