@@ -21,11 +21,12 @@ Partial Public Class FormMesh
                         If RadioButton_Max.Checked Then
                             ind = MaxMinIndex(Node, True, 0, set_.Index)
                             RichTextBox_Max.Text = "最大[" + ComboBox_Max_Var.SelectedItem + "] = " + ind.ToString + vbCrLf + _
-                                                   "Element6 : 1" + vbCrLf + _
+                                                   "Node : 1" + vbCrLf + _
                                                    "索引 : " + ind.ToString
                         Else
                             ind = MaxMinIndex(Node, False, 0, set_.Index)
-                            RichTextBox_Max.Text = "最小[" + ComboBox_Max_Var.SelectedItem + "] = " + ind.ToString + "Element6 : 1" + vbCrLf + _
+                            RichTextBox_Max.Text = "最小[" + ComboBox_Max_Var.SelectedItem + "] = " + ind.ToString + vbCrLf + _
+                                                   "Node : 1" + vbCrLf + _
                                                    "索引 : " + ind.ToString
                         End If
                     Else
@@ -45,7 +46,8 @@ Partial Public Class FormMesh
                                                    "Node : 1" + vbCrLf + _
                                                    "索引 : " + Node.Length.ToString
                         Else
-                            RichTextBox_Max.Text = "最小[" + ComboBox_Max_Var.SelectedItem + "] = 1" + "Node : 1" + vbCrLf + _
+                            RichTextBox_Max.Text = "最小[" + ComboBox_Max_Var.SelectedItem + "] = 1" + vbCrLf + _
+                                                   "Node : 1" + vbCrLf + _
                                                    "索引 : 1"
                         End If
                     Else
@@ -62,11 +64,12 @@ Partial Public Class FormMesh
                         If RadioButton_Max.Checked Then
                             ind = MaxMinIndex(Element4, True, 0, set_.Index)
                             RichTextBox_Max.Text = "最大[" + ComboBox_Max_Var.SelectedItem + "] = " + ind.ToString + vbCrLf + _
-                                                   "Element6 : 1" + vbCrLf + _
+                                                   "Element4 : 1" + vbCrLf + _
                                                    "索引 : " + ind.ToString
                         Else
                             ind = MaxMinIndex(Element4, False, 0, set_.Index)
-                            RichTextBox_Max.Text = "最小[" + ComboBox_Max_Var.SelectedItem + "] = " + ind.ToString + "Element6 : 1" + vbCrLf + _
+                            RichTextBox_Max.Text = "最小[" + ComboBox_Max_Var.SelectedItem + "] = " + ind.ToString + vbCrLf + _
+                                                   "Element4 : 1" + vbCrLf + _
                                                    "索引 : " + ind.ToString
                         End If
                     Else
@@ -80,7 +83,8 @@ Partial Public Class FormMesh
                                                    "Element4 : 1" + vbCrLf + _
                                                    "索引 : " + Element4.Length.ToString
                         Else
-                            RichTextBox_Max.Text = "最小[" + ComboBox_Max_Var.SelectedItem + "] = 1" + "Element4 : 1" + vbCrLf + _
+                            RichTextBox_Max.Text = "最小[" + ComboBox_Max_Var.SelectedItem + "] = 1" + vbCrLf + _
+                                                   "Element4 : 1" + vbCrLf + _
                                                    "索引 : 1"
                         End If
                     Else
@@ -96,7 +100,8 @@ Partial Public Class FormMesh
                                                    "索引 : " + ind.ToString
                         Else
                             ind = MaxMinIndex(Element6, False, 0, set_.Index)
-                            RichTextBox_Max.Text = "最小[" + ComboBox_Max_Var.SelectedItem + "] = " + ind.ToString + "Element6 : 1" + vbCrLf + _
+                            RichTextBox_Max.Text = "最小[" + ComboBox_Max_Var.SelectedItem + "] = " + ind.ToString + vbCrLf + _
+                                                   "Element6 : 1" + vbCrLf + _
                                                    "索引 : " + ind.ToString
                         End If
                     Else
@@ -110,7 +115,8 @@ Partial Public Class FormMesh
                                                    "Element6 : 1" + vbCrLf + _
                                                    "索引 : " + Element6.Length.ToString
                         Else
-                            RichTextBox_Max.Text = "最小[" + ComboBox_Max_Var.SelectedItem + "] = 1" + "Element6 : 1" + vbCrLf + _
+                            RichTextBox_Max.Text = "最小[" + ComboBox_Max_Var.SelectedItem + "] = 1" + vbCrLf + _
+                                                   "Element6 : 1" + vbCrLf + _
                                                    "索引 : 1"
                         End If
                     Else
@@ -134,7 +140,8 @@ Partial Public Class FormMesh
                                                            "索引 : " + ind.ToString
                                 Else
                                     ind = MaxMinIndex(Element4, False, 0, Slice(set_.Index(0)).Index)
-                                    RichTextBox_Max.Text = "最小[" + ComboBox_Max_Var.SelectedItem + "] = " + ind.ToString + "Element4 : 1" + vbCrLf + _
+                                    RichTextBox_Max.Text = "最小[" + ComboBox_Max_Var.SelectedItem + "] = " + ind.ToString + vbCrLf + _
+                                                           "Element4 : 1" + vbCrLf + _
                                                            "索引 : " + ind.ToString
                                 End If
                             Else
@@ -150,7 +157,8 @@ Partial Public Class FormMesh
                                                            "索引 : " + ind.ToString
                                 Else
                                     ind = MaxMinIndex(Element6, False, 0, Slice(set_.Index(0)).Index)
-                                    RichTextBox_Max.Text = "最小[" + ComboBox_Max_Var.SelectedItem + "] = " + ind.ToString + "Element6 : 1" + vbCrLf + _
+                                    RichTextBox_Max.Text = "最小[" + ComboBox_Max_Var.SelectedItem + "] = " + ind.ToString + vbCrLf + _
+                                                           "Element6 : 1" + vbCrLf + _
                                                            "索引 : " + ind.ToString
                                 End If
                             Else
