@@ -28,7 +28,7 @@ Partial Public Class FormMesh
                     End If
                 Next
             Else
-                NowI = 0
+                NowI = IsIndex
                 ' Only Index(IsIndex) through the end of Index are considered.
                 MaxMin = obj(Index(IsIndex)).Value(k)
                 MaxN = Index.Length - 1
@@ -68,7 +68,7 @@ Partial Public Class FormMesh
                     End If
                 Next
             Else
-                NowI = 0
+                NowI = IsIndex
                 MaxMin = obj(Index(IsIndex)).Value(k)
                 MaxN = Index.Length - 1
                 For i = IsIndex + 1 To MaxN
