@@ -33,6 +33,10 @@ Partial Public Class FormMesh
 
             Exit Sub
         End If
+        If TreeView_Main.SelectedNode Is Nothing Then
+            MessageBox.Show("请先选择树节点")
+            Exit Sub
+        End If
         ' Spaces are stripped before the name check, and the same stripped name is stored below,
         ' so "a b" and "ab" count as one name.
         If FindSetPartIndex(TextBox_SliceName.Text.Replace(" ", "")) IsNot Nothing Then
