@@ -53,25 +53,29 @@ Public Class FormMesh2D
         Dim fileObj As New OpenFileDialog
         fileObj.Filter = "*.txt,*.data|*.txt;*.dat|*.*|*.*"
         If fileObj.ShowDialog = DialogResult.OK Then
-            Dim fs As New IO.FileStream(fileObj.FileName, IO.FileMode.Open)
+            Dim fs As New IO.FileStream(fileObj.FileName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
             Dim sr As New IO.StreamReader(fs)
             ' The first line is skipped. The second must be an integer node count of at least 1.
             If sr.EndOfStream Then
+                sr.Close()
                 MessageBox.Show("文件格式有误", "出错", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
             sr.ReadLine()
             If sr.EndOfStream Then
+                sr.Close()
                 MessageBox.Show("文件格式有误", "出错", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
             Dim text As String = sr.ReadLine()
             Dim nodeSize As Integer = -1
             If Not Integer.TryParse(text, nodeSize) Then
+                sr.Close()
                 MessageBox.Show("文件第2行必须为节点个数", "出错", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
             If nodeSize < 1 Then
+                sr.Close()
                 MessageBox.Show("文件第2行必须为节点个数", "出错", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
@@ -115,24 +119,28 @@ Public Class FormMesh2D
         Dim fileObj As New OpenFileDialog
         fileObj.Filter = "*.txt,*.data|*.txt;*.dat|*.*|*.*"
         If fileObj.ShowDialog = DialogResult.OK Then
-            Dim fs As New IO.FileStream(fileObj.FileName, IO.FileMode.Open)
+            Dim fs As New IO.FileStream(fileObj.FileName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
             Dim sr As New IO.StreamReader(fs)
             If sr.EndOfStream Then
+                sr.Close()
                 MessageBox.Show("文件格式有误", "出错", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
             sr.ReadLine()
             If sr.EndOfStream Then
+                sr.Close()
                 MessageBox.Show("文件格式有误", "出错", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
             Dim text As String = sr.ReadLine()
             Dim elementSize As Integer = -1
             If Not Integer.TryParse(text, elementSize) Then
+                sr.Close()
                 MessageBox.Show("文件第2行必须为单元个数", "出错", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
             If elementSize < 1 Then
+                sr.Close()
                 MessageBox.Show("文件第2行必须为单元个数", "出错", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
@@ -265,6 +273,7 @@ Public Class FormMesh2D
                 Next
 
                 g.Save()
+                g.Dispose()
                 If PictureBox_image.Image IsNot Nothing Then
                     PictureBox_image.Image.Dispose()
                 End If
@@ -460,6 +469,10 @@ Public Class FormMesh2D
                     Exit Sub
                 End If
             Next
+            If xy1_(1) = xy1_(0) AndAlso xy1_(3) = xy1_(2) Then
+                MessageBox.Show("参数有误", "出错", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
             ' Sets the native current range, which DrawImage reads back, so the image keeps its
             ' size and shows only that window.
             ModuleFun2.mesh2D_setCurrentRange(xy1_(0))
