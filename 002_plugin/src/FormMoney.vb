@@ -640,7 +640,7 @@ Public Class FormMoney
                 ListView_calcRate.Items(i).SubItems(3).Text = sum_rateList(i).ToString
             Next
         Else
-            If CInt(rate) = 3 Then
+            If CInt(rate) = -3 Then
                 MessageBox.Show("还款与手续费总额不能低于贷款金额", "出错", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
