@@ -78,7 +78,10 @@ Public Class FormMouse
             mouseY_ = e.Y - 10
             drawFun.DrawLine(pen_, 0, mouseY_, bitDraw.Width, mouseY_)
             drawFun.DrawLine(pen_, mouseX_, 0, mouseX_, bitDraw.Height)
+            drawFun.Dispose()
+            Dim oldImage As Image = PictureBox1.Image
             PictureBox1.Image = bitDraw
+            If oldImage IsNot Nothing AndAlso oldImage IsNot bit_ Then oldImage.Dispose()
         ElseIf funType = 1 AndAlso mouseIndex_ = 1 Then
             '支路
             bitDraw = bit_.Clone()
@@ -91,7 +94,10 @@ Public Class FormMouse
             drawFun.DrawRectangle(pen_,
                                   Math.Min(mouseX_, mousePoint_(0).X), Math.Min(mouseY_, mousePoint_(0).Y),
                                   Math.Abs(mouseX_ - mousePoint_(0).X), Math.Abs(mouseY_ - mousePoint_(0).Y))
+            drawFun.Dispose()
+            Dim oldImage As Image = PictureBox1.Image
             PictureBox1.Image = bitDraw
+            If oldImage IsNot Nothing AndAlso oldImage IsNot bit_ Then oldImage.Dispose()
         End If
         currentTime_ = Environment.TickCount
     End Sub
