@@ -16,9 +16,8 @@ Public Class FormNetFun
         If obj.nodeNum < 1 Then obj.nodeNum = 1
         If obj.nodeNum > NumericUpDown_.Maximum Then
             obj.nodeNum = NumericUpDown_.Maximum
-        Else
-            NumericUpDown_.Value = obj.nodeNum
         End If
+        NumericUpDown_.Value = obj.nodeNum
 
         Dim s As String
         s = "<div style=""MARGIN:0cm 0cm 0pt;" & "FONT-FAMILY:" & Font.FontFamily.Name & ";FONT-SIZE:14.2pt;"">" _
