@@ -369,9 +369,9 @@ Partial Public Class FormNumber
                                         DispContant("PlotBar只接收1-8个参数", False)
                                     End If
                                 Case "plotarea"
-                                    ' Lengths 0 through 7 reach PlotArea; 8 or more get the
+                                    ' Lengths 0 through 8 reach PlotArea; 9 or more get the
                                     ' message.
-                                    If arry.Length < 8 Then
+                                    If arry.Length < 9 Then
                                         PlotArea(arry, e)
                                     Else
                                         DispContant("PlotArea只接收1-8个参数", False)
@@ -638,9 +638,9 @@ Partial Public Class FormNumber
                                         TwoParamFun(arry(0), arry(1), ModuleFun2.APIFunType_E.ParabolicCylinderV_E)
                                     End If
                                 Case "piecepolyinitbyopt"
-                                    ' Only 3 and 4 satisfy n > 2 And n < 5; a count of 5 gets the
+                                    ' Only 3, 4 and 5 satisfy n > 2 And n < 6; other counts get the
                                     ' message.
-                                    If n > 2 And n < 5 Then
+                                    If n > 2 And n < 6 Then
                                         PiecewisePolyCreateByOpt(arry)
                                     Else
                                         DispContant("PiecePolyInitByOpt只接收3-5个参数", False)
