@@ -210,7 +210,7 @@ Partial Public Class FormNumber
                         DispContant("CountCodeLine只接受1-2个参数", False)
                     End If
                 Case "coorllatoecef"
-                    If n < 3 Then
+                    If n < 4 Then
                         ' The coordinate cases pass the whole array, not single elements, so
                         ' CoorFun handles a variable argument list itself. Only the count bounds
                         ' differ between conversions.
