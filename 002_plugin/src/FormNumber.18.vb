@@ -275,6 +275,8 @@ Partial Public Class FormNumber
                         twoParamFun2(arry(0), arry(1), APIFunType_E.EllipticPI_E)
                     ElseIf n = 3 Then
                         mulVarFun(arry, 3, APIFunType_E.EllipticPI_E)
+                    Else
+                        DispContant("EllipticPI只接受2-3个参数.", False)
                     End If
                 Case "ellipticrf"
                     ' n is not checked for any of the mulVarFun commands. The whole argument array
