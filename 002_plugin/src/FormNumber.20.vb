@@ -345,6 +345,8 @@ Partial Public Class FormNumber
                             ' Passes the matrix with the enum selector to the shared one-argument
                             ' routine.
                             OneVarFun1(arry(0), APIFunType_E.MaxIndexInRow_E)
+                        Else
+                            DispContant("GetMaxIndexInRow只接受1个参数", False)
                         End If
 
 
