@@ -176,7 +176,7 @@ Partial Public Class FormNumber
                         ' Here the second argument replaces the leading "2" in the first slot.
                         RandNumber("2", "0", "2147483647", "1", "0", "100", arry(0), Names(0), 2)
                     ElseIf n = 2 Then
-                        RandNumber(arry(1), "0", "2147483647", "1", "10", "100", arry(0), Names(0), 2)
+                        RandNumber(arry(1), "0", "2147483647", "1", "0", "100", arry(0), Names(0), 2)
                     Else
                         DispContant("RandHalton函数只接受1-2个参数", False)
                     End If
@@ -224,9 +224,14 @@ Partial Public Class FormNumber
                                             ' The entry point is taken as the static
                                             ' RunC.Test.sk_Main, called with no arguments. Any
                                             ' exception from the lookup or the call is caught and
-                                            ' discarded.
+                                            ' its message is displayed.
                                             assembly.GetType("RunC.Test").GetMethod("sk_Main").Invoke(Nothing, Nothing)
                                         Catch ex As Exception
+                                            If ex.InnerException IsNot Nothing Then
+                                                DispContant(ex.InnerException.Message, False)
+                                            Else
+                                                DispContant(ex.Message, False)
+                                            End If
                                         End Try
                                         Exit Sub
                                     Case Else
