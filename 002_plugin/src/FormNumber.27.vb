@@ -110,7 +110,7 @@ Partial Public Class FormNumber
             ' right after the match. For a match at Index 0 of length 3, temp is 4, the fourth
             ' character. Any separator other than a comma there rejects the whole line.
             Dim temp As Integer = item.Length + item.Index + 1
-            If temp < context.Length Then
+            If temp <= context.Length Then
                 If Mid(context, temp, 1) <> "," Then
                     DispContant("参数有误")
                     Exit Sub
