@@ -52,9 +52,9 @@ Partial Public Class FormNumber
         ' n0_Int is the value the piecewise and code-export calls receive.
         Try
             n0_Int = n0
-            If n0 < 1 Then n0 = 2
+            If n0_Int < 1 Then n0_Int = 2
         Catch ex As Exception
-            n0 = 2
+            n0_Int = 2
         End Try
         ' x and y must match in both row count and total element count.
         If xIndex <> yIndex Or xMatrix.Length <> yMatrix.Length Then
@@ -563,10 +563,10 @@ Partial Public Class FormNumber
             ss &= ")" : GoTo L2
         End If
 L1:
-        ' This loop runs i from the last index down to 2 and divides each coefficient by A(0,0).
+        ' This loop runs i from the last index down to 1 and divides each coefficient by A(0,0).
         ' The leading coefficient is kept in ddxx and put in front of the result unless it is 1.
         i -= 1 : A(0, i) /= A(0, 0)
-        If i > 2 Then GoTo L1
+        If i > 1 Then GoTo L1
         ddxx = A(0, 0) : A(0, 0) = 1
         ReDim addret(0, 0), addret1(0, 0)
         K = Run_Function.Math_Matrix_PolyRoots(A, addret, addret1)
@@ -584,7 +584,7 @@ L1:
             i = addret1.Length \ 3
             Do While i > 0
                 i -= 1
-                ss = "(x^2+" & addret1(0, i).ToString & "*x+" & addret1(2, i).ToString & ")^" & addret1(2, i).ToString & "*" & ss
+                ss = "(x^2+" & addret1(0, i).ToString & "*x+" & addret1(1, i).ToString & ")^" & addret1(2, i).ToString & "*" & ss
             Loop
         End If
         If ss = "" Then DispContant("运算出错,请采用polyroots2函数进行求解.", False) : Exit Sub
