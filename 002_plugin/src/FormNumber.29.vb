@@ -115,7 +115,7 @@ Err1:
                         miner = index0
                     End If
                 Next
-                kk = a(0, 0) * a(miner, 0) + a(0, 1) * a(miner, 1)
+                kk = a(0, 0) * a(miner, 0) - a(0, 1) * a(miner, 1)
                 ' The middle coefficient of the quadratic is the sum of the two real parts.
                 value = a(0, 0) + a(miner, 0)
                 showstr = "(x^2+" & value.ToString & "*x+" & kk.ToString & ")*" & showstr
@@ -787,6 +787,9 @@ Err1:
         End If
         n = sub2.Length / m
         If m * n <> sub2.Length Then
+            Return False
+        End If
+        If sub1.Length < sub2.Length Then
             Return False
         End If
         m -= 1
