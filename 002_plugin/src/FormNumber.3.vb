@@ -173,10 +173,16 @@ Partial Public Class FormNumber
                     If (t = 0) Then
                         MyPow = Double.NaN
                     Else
-                        ' The reciprocal must classify the same way. For y = 1/3, both
+                        ' y is halved until its reciprocal has an odd denominator, and that value and
+                        ' its reciprocal must classify the same way. For y = 1/3, both
                         ' PowCall(1/3) and PowCall(3) return -1, so MyPow(-8, 1/3) = -(8^(1/3)) =
                         ' -2.
-                        If PowCall(1 / y) <> t Then
+                        tem = y
+                        While PowCall(1 / tem) = 0
+                            tem /= 2
+                        End While
+                        If tem <> y Then t = 1
+                        If PowCall(1 / tem) <> PowCall(tem) Then
                             MyPow = Double.NaN
                         Else
                             fac = Math.Pow(-x, y)
@@ -569,6 +575,7 @@ Partial Public Class FormNumber
         For s = 0 To b1
             If asd >= bit.Height Then asd -= 1
             c = bit.GetPixel(1, asd)
+            asd += 1
             For k = 0 To a1
                 bitmap1.SetPixel(k, s, c)
             Next
