@@ -76,6 +76,7 @@ Partial Public Class FormNumber
         If n < 1 Or m * m <> k1.Length Then Return False
         m -= 1
         ReDim ret(m, m)
+        If n = 1 Then ret = CType(k1.Clone(), Double(,))
         Pow1_Call(k1, n, m, ret)
         Return True
     End Function
@@ -213,6 +214,7 @@ Partial Public Class FormNumber
 
     Public Function AddMatrix(ByRef k(,) As Double, ByVal name As String) As Integer
         Dim i As Integer = MathIndex(name.ToLower)
+        Math1(i).m = k.GetLength(0)
         Math1(i).K1 = k
         Return i
     End Function
@@ -228,6 +230,7 @@ Partial Public Class FormNumber
     Public Function AddMatrix(ByRef k As Double, ByVal name As String) As Integer
         Dim i As Integer = MathIndex(name.ToLower)
         ' This writes into the existing K1, which must already hold at least a 1 × 1 array.
+        Math1(i).m = 1
         Math1(i).K1(0, 0) = k
         Return i
     End Function
