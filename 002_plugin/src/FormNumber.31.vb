@@ -152,16 +152,16 @@ Partial Public Class FormNumber
             Dim names As String() = str.Split(","c)
             Dim LengthOld As Integer = PluralRunData.Length
             For Each str In names
-                Dim i As Integer = LengthOld
+                Dim i As Integer = LengthOld - 1
                 ' The search runs from the end. When it stops at 0, slot 0 is only zeroed and
                 ' never removed. A hit at a higher index is removed by shifting the tail down one
                 ' place.
-                While i > 0
-                    i -= 1
+                While i >= 0
                     If PluralRunData(i).Name = str Then
                         keyTipPlural_.DeleteKey(str)
                         Exit While
                     End If
+                    i -= 1
                 End While
                 If i = 0 Then
                     PluralRunData(0).Real = 0
@@ -472,7 +472,7 @@ Partial Public Class FormNumber
                 ' survive an edit.
                 obj.SelectionStart = i5 '起始位置
                 obj.SelectionLength = str.Length '文本长度
-                obj.ForeColor = RichTextBox_math1.ForeColor '设置字体颜色
+                obj.SelectionColor = RichTextBox_math1.ForeColor '设置字体颜色
                 For Each m In regx.Matches(str)
                     RichTextBox_HighlightFunction.SelectionStart = m.Index + i5
                     RichTextBox_HighlightFunction.SelectionLength = m.Length
@@ -775,7 +775,7 @@ Partial Public Class FormNumber
             num2 += 1 '''泊松函数与伽玛函数之间的套接
             For r = 0 To rowOrg
                 For c = 0 To colOrg
-                    ret(r, c) = math_igamma(num2, ma.K1(r, c))
+                    ret(r, c) = 1 - math_igamma(num2, ma.K1(r, c))
                 Next
             Next
         End If
