@@ -77,7 +77,7 @@ L0:
                 l(i, 2) = d0(0, i) - d1(0, i)
             Next
             i = ModuleFun2.matrixRank(l(0, 0), l.GetLength(0), l.Length / l.GetLength(0))
-            If i = 3 Then
+            If i = 3 Or (i = 2 And x0(0, 1) * x1(0, 2) - x0(0, 2) * x1(0, 1) = 0 And x0(0, 2) * x1(0, 0) - x0(0, 0) * x1(0, 2) = 0 And x0(0, 0) * x1(0, 1) - x0(0, 1) * x1(0, 0) = 0) Then
                 par1 = "2直线没有交点"
                 GoTo L2
             End If
@@ -137,18 +137,18 @@ L0:
             For i = 0 To 2
                 l(0, 0) -= x0(0, i) * x0(0, i)
                 l(0, 1) += x0(0, i) * x1(0, i)
-                l(0, 2) = x0(0, i) * (d1(0, i) - d0(0, i))
+                l(0, 2) += x0(0, i) * (d1(0, i) - d0(0, i))
                 l(1, 0) -= x1(0, i) * x0(0, i)
                 l(1, 1) += x1(0, i) * x1(0, i)
-                l(1, 2) = x1(0, i) * (d1(0, i) - d0(0, i))
+                l(1, 2) += x1(0, i) * (d1(0, i) - d0(0, i))
             Next
             Dim t As Double = l(0, 0)
             l(0, 0) *= l(1, 0)
             l(0, 1) *= l(1, 0)
             l(0, 2) *= l(1, 0)
-            l(0, 0) *= t
-            l(0, 1) *= t
-            l(0, 2) *= t
+            l(1, 0) *= t
+            l(1, 1) *= t
+            l(1, 2) *= t
 
             Dim k(0 To 1) As Double
             k(0) = l(0, 1) - l(1, 1)
@@ -171,7 +171,8 @@ L0:
                 If l(0, 0) <> 0 Then
                     k(0) = (-l(0, 2) - l(0, 1) * k(1)) / l(0, 0)
                 Else
-                    If l(1, 0) <> 0 Then k(0) = (-l(1, 2) - l(1, 1) * k(1)) / l(0, 0)
+                    ' With x0 ⊥ x1, row 0 was scaled to zeros; unscaled it reads -|x0|²·s + x0·(d1-d0) = 0.
+                    k(0) = -(x0(0, 0) * (d1(0, 0) - d0(0, 0)) + x0(0, 1) * (d1(0, 1) - d0(0, 1)) + x0(0, 2) * (d1(0, 2) - d0(0, 2))) / t
                 End If
                 l(0, 0) = 0
                 For i = 0 To 2
@@ -498,10 +499,10 @@ L2:
     Private Sub BigNumberPow2(f As String, n As String, name_ As String)
         Dim i As Integer
         i = GetSymIndex(f)
-        If i > 0 Then f = SymValue_(i).ArryValue.Item(0)
+        If i > -1 Then f = SymValue_(i).ArryValue.Item(0)
 
         i = GetSymIndex(n)
-        If i > 0 Then n = SymValue_(i).ArryValue.Item(0)
+        If i > -1 Then n = SymValue_(i).ArryValue.Item(0)
         f = Run_Function.BigNumberPow6(f, n)
         ' An empty result from BigNumberPow6 is treated as failure, and nothing is stored.
         If f = "" Then DispContant("数据有误!", False) : Exit Sub
