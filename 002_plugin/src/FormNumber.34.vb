@@ -310,11 +310,19 @@ Partial Public Class FormNumber
         ShowMatrix(b, name_)
     End Sub
 
+    Private Sub FormNumber_DragEnter(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragEnter
+        If e.Data.GetDataPresent(DataFormats.FileDrop) Then
+            e.Effect = DragDropEffects.Copy
+        Else
+            e.Effect = DragDropEffects.None
+        End If
+    End Sub
+
     ''' <summary>
-    ''' The import runs as soon as a file is dragged over the window, before any drop. Data that is
+    ''' The import runs when a file is dropped on the window. Data that is
     ''' not a file list is ignored.
     ''' </summary>
-    Private Sub FormNumber_DragEnter(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragEnter
+    Private Sub FormNumber_DragDrop(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragDrop
         Dim s As String
         Dim sar() As String
 

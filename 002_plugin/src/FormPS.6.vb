@@ -523,13 +523,21 @@ Partial Public Class FormPS
         End If
     End Sub
 
+    Private Sub FormPS_DragEnter(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles Me.DragEnter
+        If e.Data.GetDataPresent(DataFormats.FileDrop) Then
+            e.Effect = DragDropEffects.Copy
+        Else
+            e.Effect = DragDropEffects.None
+        End If
+    End Sub
+
     ''' <summary>
     ''' While no layer exists, dropped files are tried one at a time with NewFile, and a file that
     ''' throws is skipped. Once a layer exists, all remaining files go to AppendFile in a single
     ''' call. With three files where the first fails and the second opens, only the third is
     ''' appended.
     ''' </summary>
-    Private Sub FormPS_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles Me.DragEnter
+    Private Sub FormPS_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles Me.DragDrop
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             Dim fileName() As String
             fileName = e.Data.GetData(DataFormats.FileDrop)

@@ -845,7 +845,15 @@ label_fail:
     End Sub
 
     Private Sub FormPlotData_DragEnter(sender As Object, e As DragEventArgs) Handles Me.DragEnter
-        ' Only the first dropped path is opened, and it happens at DragEnter.
+        If e.Data.GetDataPresent(DataFormats.FileDrop) Then
+            e.Effect = DragDropEffects.Copy
+        Else
+            e.Effect = DragDropEffects.None
+        End If
+    End Sub
+
+    Private Sub FormPlotData_DragDrop(sender As Object, e As DragEventArgs) Handles Me.DragDrop
+        ' Only the first dropped path is opened.
         OpenFile(CStr(e.Data.GetData(DataFormats.FileDrop)(0)))
     End Sub
 

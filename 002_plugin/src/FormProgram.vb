@@ -1034,10 +1034,17 @@ isEnd2:
     End Sub
 
     Private Sub FormProgram_DragEnter(sender As Object, e As DragEventArgs) Handles Me.DragEnter
+        If e.Data.GetDataPresent(DataFormats.FileDrop) Then
+            e.Effect = DragDropEffects.Copy
+        Else
+            e.Effect = DragDropEffects.None
+        End If
+    End Sub
+
+    Private Sub FormProgram_DragDrop(sender As Object, e As DragEventArgs) Handles Me.DragDrop
         Dim path As String
         Try
-            ' The file opens on DragEnter rather than on drop. Data that is not a file list ends
-            ' in the Catch and is ignored.
+            ' Data that is not a file list ends in the Catch and is ignored.
             path = e.Data.GetData(DataFormats.FileDrop)(0)
             If My.Computer.FileSystem.FileExists(path) = False Then
                 Exit Sub

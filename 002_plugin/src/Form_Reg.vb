@@ -277,6 +277,13 @@ Public Class Form_Reg
     End Sub
     Private Sub Form_Reg_DragEnter(sender As Object, e As DragEventArgs) Handles Me.DragEnter
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
+            e.Effect = DragDropEffects.Copy
+        Else
+            e.Effect = DragDropEffects.None
+        End If
+    End Sub
+    Private Sub Form_Reg_DragDrop(sender As Object, e As DragEventArgs) Handles Me.DragDrop
+        If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             Dim s As String = e.Data.GetData(DataFormats.FileDrop, False)(0)
             OpenFile(s)
         End If

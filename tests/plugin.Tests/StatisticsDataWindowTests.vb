@@ -238,7 +238,7 @@ Public Class StatisticsDataWindowTests
         End Using
         Dim f = Cmd.Open(Of Global.plugin.FormPlotData)(Cmd.Main().ToolStripButton_提取数据)
         Try
-            Dim drop = GetType(Control).GetMethod("OnDragEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim drop = GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             drop.Invoke(f, {New DragEventArgs(New DataObject(DataFormats.FileDrop, {path}), 0, 0, 0, DragDropEffects.All, DragDropEffects.None)})
             Assert.Equal(120, f.PictureBox_obj.Image.Width)
             ' The curve's colour, as the eyedropper sets it; 获取 traces it column by column.
