@@ -253,7 +253,7 @@ tag40:
             For ids = 0 To MyTaylor.Length() - 1
                 For J = 0 To mType
                     For ii = 0 To nType
-                        alltext = alltext & MyTaylor(ids).K1(J, ii).ToString + ",": CsecNum += 1
+                        alltext = alltext & If(MyTaylor(ids).K1.Length = 1, MyTaylor(ids).K1(0, 0), MyTaylor(ids).K1(J, ii)).ToString + ",": CsecNum += 1
                         If CsecNum >= 256 Then
                             CsecNum = 0 : System.IO.File.AppendAllText(bigData, alltext, System.Text.Encoding.UTF8) : alltext = ""
                         End If
@@ -312,6 +312,7 @@ tag40:
         ' RunCode returns the path of a result file, or an empty string on failure. The result
         ' holds ";"-separated groups, one per output name in Names, up to three.
         F_Str1 = RunCode(EquationFile, False)
+        System.IO.File.Delete(bigData)
         If F_Str1 = "" Then
             DispContant("运算出错,请检查输入参数是否有误", False) : Exit Sub
         End If
@@ -412,7 +413,7 @@ tag40:
         If History = "" Then
             MessageBox.Show("因为之前没有设置记录命令,因此无法查看。请先右键勾选【选项设置/其它设置/记录命令】") : Exit Sub
         End If
-        If My.Computer.FileSystem.FileExists(History) Then
+        If My.Computer.FileSystem.FileExists(If(ToolStripComboBox_Type.SelectedIndex = 1, HistoryPlural, History)) Then
             Dim object1 As RichTextBox  '目标盛放文本
             Dim text As String  '文本内容存储
             If ToolStripComboBox_Type.SelectedIndex = 1 Then
