@@ -96,7 +96,7 @@ getRet:
     ''' <param name="IsAll">是否搜索子文件夹</param>
     Private Sub RegularExpressions_SearchFile(ByRef Reg As Text.RegularExpressions.Regex, ByRef Path As String, ByRef ret As String, ByRef n As Integer, ByRef IsAll As Boolean)
         For Each mfile As String In My.Computer.FileSystem.GetFiles(Path)
-            Dim file As String = My.Computer.FileSystem.ReadAllText(mfile, System.Text.Encoding.Default)
+            Dim file As String = My.Computer.FileSystem.ReadAllText(mfile, Run_Function.GetFileEncoding(mfile))
             For Each mat As Text.RegularExpressions.Match In Reg.Matches(file)
                 n += 1
                 ret += n.ToString + ":" + mat.Value + vbCrLf
@@ -348,7 +348,7 @@ getRet:
     Private Sub SymFromFile(ByVal FilePath As String, ByRef Name_ As String)
 
         Dim index As Integer = GetSymIndex(FilePath)
-        If index > 0 Then
+        If index > -1 Then
             FilePath = SymValue_.Item(index).ArryValue.Item(0)
         End If
         ' Without IsDispConstant a missing file ends silently; with it the user picks one.
