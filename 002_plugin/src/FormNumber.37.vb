@@ -227,8 +227,7 @@ nn0:
     Public Function GetDoubleFromVar(ByRef name As String, ByRef v As Double) As Boolean
         Dim f As String
         f = getSymMatrix(name)
-        ' Only the resolved text is checked for "inf"/"-inf". Ordinary numbers are parsed from
-        ' name itself.
+        ' The resolved text is checked for "inf"/"-inf" and parsed as an ordinary number.
         If f = "inf" Then
             v = Double.PositiveInfinity
             Return True
@@ -244,7 +243,7 @@ nn0:
             v = Math1(i).K1(0, 0)
             Return True
         End If
-        Return Double.TryParse(name, v)
+        Return Double.TryParse(f, v)
     End Function
     Public Function GetIntFormVar(ByVal x As String, ByRef v As Integer) As Boolean
         Return Integer.TryParse(getSymMatrix(x), v)
@@ -683,6 +682,7 @@ nn0:
                 SZ = SZ & "{" + Math1(Ha).K1(0, i).ToString + "," + Math1(Hx).K1(0, i).ToString + "},"
             Next i
             SZ = SZ & "{" + Math1(Ha).K1(0, i).ToString + "," + Math1(Hx).K1(0, i).ToString + "}}"
+            Nn = i
 
         End If
 
