@@ -284,6 +284,7 @@ Partial Public Class FormNumber
         SetHQForGraph(g1)
 
         g1.DrawImage(dimg, New Rectangle(rct1(0), rct1(1), rct1(2) - rct1(0), rct1(3) - rct1(1)), New Rectangle(rct2(0), rct2(1), rct2(2) - rct2(0), rct2(3) - rct2(1)), GraphicsUnit.Pixel)
+        g1.Dispose()
         ShowObject(img, 0)
 
     End Sub
@@ -325,6 +326,7 @@ Partial Public Class FormNumber
         SetHQForGraph(g1)
         g1.DrawImage(simg, New Rectangle(0, 0, w2, h2), New Rectangle(x1, y1, w2, h2), GraphicsUnit.Pixel)
         g1.Save()
+        g1.Dispose()
         ShowObject(dimg, 0)
 
     End Sub
@@ -415,6 +417,7 @@ Partial Public Class FormNumber
     ''' </summary>
     Private Sub ImageToGif(ByRef var() As String)
         Dim imgs As New ArrayList
+        Dim fileimgs As New ArrayList
         Dim delay, Trans_clr As New ArrayList
         Dim k0, k3, k1 As Integer
         Dim objname, objname2 As String
@@ -457,6 +460,7 @@ Partial Public Class FormNumber
                 Else
                     DispContant("变量[" & var(j) & "]不是有效图形对象", False)
                     ShowMatrix(0, 0)
+                    DisposeImages(fileimgs)
                     Exit Sub
                 End If
             Else
@@ -484,10 +488,12 @@ Partial Public Class FormNumber
                             For Each objname2 In SymValue_(k1).ArryValue
                                 img = Image.FromFile(objname2)
                                 imgs.Add(img)
+                                fileimgs.Add(img)
                             Next
                         Else
                             img = Image.FromFile(objname2)
                             imgs.Add(img)
+                            fileimgs.Add(img)
                         End If
                     Catch ex As Exception
                         ' A file that cannot be loaded as an image stops the whole command and
@@ -579,12 +585,19 @@ Partial Public Class FormNumber
         Loop
 label2:
         CreateGif(imgs, objname, delay, Trans_clr)
+        DisposeImages(fileimgs)
         ' 1 signals success to the script; every failure path shows 0.
         ShowMatrix(1, 0)
         Exit Sub
 labe1:
         DispContant("变量[" & var(j) & "]不是有效图形对象", False)
         ShowMatrix(0, 0)
+        DisposeImages(fileimgs)
+    End Sub
+    Private Sub DisposeImages(ByVal list As ArrayList)
+        For Each o As Image In list
+            o.Dispose()
+        Next
     End Sub
     Private Sub SetDataByRange(ByVal obj As String, setValue As String, Low_Value As String, Up_Value As String, name_ As String)
         Dim i3, j3, i1 As Integer
