@@ -62,10 +62,10 @@ Partial Public Class FormNumber
                 re -= 1
                 If Files(re) <> "" Then
                     ReDim Preserve Files(re)
-                    Exit While
+                    Return re + 1
                 End If
             End While
-            Return Files.Length
+            Return 0
         End If
     End Function
 
@@ -409,6 +409,8 @@ Partial Public Class FormNumber
                     t = Mid(f, 1, i - 1)  '前
                     f = Mid(f, i + 4, f.Length - i - 3)   '后
                     f = t + f
+                    sta = i
+                    Continue While
                 End If
 
 
