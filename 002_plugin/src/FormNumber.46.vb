@@ -154,7 +154,7 @@ Partial Public Class FormNumber
                 End While
                 f = "(" & Mid(f, 1, f.Length - 1) & ")"
                 If np_ <> 1 Then
-                    f = "(" & f & ")^"
+                    f = "(" & f & "^"
                     If np_ > 0 Then
                         f = f & np_.ToString & ")"
                     Else
@@ -577,7 +577,7 @@ Label:
         For index = 0 To N
             x = x & "x0(" & index.ToString & ")=" & x1(index).ToString & vbCrLf
             f = f & "temp=" & ModuleFun.GetShortFunctionExpress(Expressions(index)) & vbCrLf
-            f = f & "TempErro=(temp-sk_x(" & index.ToString & "))^2" & vbCrLf
+            f = f & "TempErro=TempErro+(temp-sk_x(" & index.ToString & "))^2" & vbCrLf
             f = f & "sk_x(" & index.ToString & ")=temp" & vbCrLf
 
 
