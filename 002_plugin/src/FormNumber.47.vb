@@ -121,7 +121,7 @@ Partial Public Class FormNumber
         ' The last unknown is k = r² − a² − b², so adding the squared centre coordinates gives r².
         ' Example: centre (1,2), radius 3 solves to k = 4, and the stored value is 4+1+4 = 9.
         A.K1(0, r - 1) = x(r - 1, 0) + S
-        A.M = r
+        A.M = 1
         显示矩阵(A.K1, 1, n)
 
         ' The fit error is only produced when a second output name is given. It is the sum of
@@ -207,16 +207,22 @@ Partial Public Class FormNumber
         If Not GetMatrixFromVar(b, 2, X(1)) Then Exit Sub
         If Not GetMatrixFromVar(c, 3, X(2)) Then Exit Sub
 
-        ' Moves matrix arguments ahead of single values. X(0) is then a matrix whenever any
-        ' argument is one, and if X(1) is a single value then X(2) is too. The later branches rely
-        ' on this.
+        ' Expands single values to the shape of a matrix argument, keeping each argument in its
+        ' own position. X(0) is then a matrix whenever any argument is one, and if X(1) is a single
+        ' value then X(2) is too. The later branches rely on this.
         For k As Integer = 0 To 2
             If X(k).K1.Length = 1 Then
-                For k2 As Integer = k + 1 To 2
+                For k2 As Integer = 0 To 2
                     If X(k2).K1.Length <> 1 Then
-                        Dim temp As Matrix = X(k)
-                        X(k) = X(k2)
-                        X(k2) = temp
+                        Dim temp As New Matrix
+                        ReDim temp.K1(X(k2).K1.GetLength(0) - 1, X(k2).K1.GetLength(1) - 1)
+                        For e1 As Integer = 0 To X(k2).K1.GetLength(0) - 1
+                            For e2 As Integer = 0 To X(k2).K1.GetLength(1) - 1
+                                temp.K1(e1, e2) = X(k).K1(0, 0)
+                            Next e2
+                        Next e1
+                        temp.M = X(k2).K1.GetLength(0)
+                        X(k) = temp
                         Exit For
                     End If
                 Next k2
@@ -364,6 +370,7 @@ Partial Public Class FormNumber
             End Try
             A = New Matrix
             ReDim A.K1(0, t)
+            A.M = 1
             For num = 0 To t
                 A.K1(0, num) = con
             Next num
