@@ -292,7 +292,8 @@ Partial Public Class FormNumber
             yb = c
         End If
 
-        ' Every requested x must lie within [xa, xb].
+        ' Only requested x values that all lie on one side beyond [xa, xb] are refused; the
+        ' templates shoot to an x outside it as well.
         If a > xb Or b < xa Then
             DispContant("第5个参数值超出边界值范围", False)
             Exit Sub
@@ -512,6 +513,7 @@ Partial Public Class FormNumber
                         Math1(i1).K1(a, b) = Value
                     Next b
                 Next a
+                bmp.Dispose()
                 显示矩阵(Math1(i1).K1, m + 1, i1)
             Else
                 Type1 = 0
