@@ -32,7 +32,7 @@ Partial Public Class FormNumber
         x = RegReplace(x, ",+", ",")
         c = c.Replace(">=", ">").Replace("=>", ">").Replace("≥", ">")
         c = c.Replace("<=", "<").Replace("=<", "<").Replace("≤", "<")
-        If c.Length = 1 Then DispContant("第2个参数有误", False)
+        If c.Length = 1 Then DispContant("第2个参数有误", False) : Exit Sub
         If c.StartsWith(",") Then c = Mid(c, 2, c.Length - 1)
         If c.EndsWith(",") Then c = Mid(c, 1, c.Length - 1)
         ' A lone comma leaves no variable name, so the default single variable "x" is used.
