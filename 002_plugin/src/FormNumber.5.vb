@@ -288,13 +288,16 @@ Label1:
     Private Function Diff_Call(ByVal f As String, ByVal x As String, ByVal x0 As String, ByVal h As String, ByVal Type_ As String) As String
         '替换
         If x <> "x" Then f = RegReplace(f, "\b" + x + "\b", "x")
-        ' The body is cut every 80 characters, each cut ending in a " _" line continuation.
+        ' The body is cut into pieces of at most 80 characters between tokens, each cut ending in
+        ' a " _" line continuation.
         Dim length As Integer = f.Length
         Dim subs As String = f : f = ""
         While length > 80
-            length -= 80
-            f = f + Mid(subs, 1, 80) + " _" + vbCrLf
-            subs = Mid(subs, 81, length)
+            Dim cut As Integer = SafeCut(subs)
+            If cut = 0 Then Exit While
+            length -= cut
+            f = f + Mid(subs, 1, cut) + " _" + vbCrLf
+            subs = Mid(subs, cut + 1, length)
         End While
         h = getSymMatrix(h)
         f = f + subs
@@ -446,9 +449,9 @@ Label1:
             DispContant("步长不能为0", False)
             Exit Sub
         End If
-        ' CInt rounds, so 0:0.3:1 gives 3.33, which becomes 3, and the last value is 0.9. Values
+        ' The count is floored, so 0:0.3:1 gives 3.33, which becomes 3, and the last value is 0.9. Values
         ' come from repeated addition, so rounding error accumulates.
-        Dim n As Integer = CInt((ends - start) / spaces)
+        Dim n As Integer = CInt(Decimal.Floor(CDec(ends - start) / CDec(spaces)))
         Dim k(n, n) As Double
 
         For pos As Integer = 0 To n
