@@ -184,7 +184,7 @@ Partial Public Class FormNumber
         Try
             m1_ = CInt(m_Max)
         Catch ex As Exception
-            m1_ = CInt(m0)
+            m1_ = m0_
         End Try
         If n_Max = "" Then
             n1_ = m1_
