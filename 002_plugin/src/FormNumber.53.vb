@@ -301,7 +301,7 @@ Partial Public Class FormNumber
                     If Math1(I_).m = Math1(I_).K1.Length Then
                         For sub_i = 0 To NP_
                             k2(sub_i, 0) = Math1(I_).K1(sub_i, 0)
-                            k2(sub_i, 1) = -100
+                            k2(sub_i, 1) = 100
                         Next
                     ElseIf Math1(I_).m * 2 = Math1(I_).K1.Length Then
                         For sub_i = 0 To NP_
