@@ -37,7 +37,7 @@ eeer:
                     nx = Math1(n).m
                     ny = Math1(n).K1.Length
                 Else
-                    If (Math1(n).m <> 1 Or Math1(n).K1.Length <> 1) And (Math1(n).m <> nx And Math1(n).K1.Length <> ny) Then
+                    If (Math1(n).m <> 1 Or Math1(n).K1.Length <> 1) And (Math1(n).m <> nx Or Math1(n).K1.Length <> ny) Then
                         DispContant("第" & (IndexMath + 1).ToString & "矩阵变量维数不对应", False)
                         Exit Sub
                     End If
@@ -50,7 +50,7 @@ eeer:
                     nx = Math1(n).m
                     ny = Math1(n).K1.Length
                 Else
-                    If (Math1(n).m <> 1 Or Math1(n).K1.Length <> 1) And (Math1(n).m <> nx And Math1(n).K1.Length <> ny) Then
+                    If (Math1(n).m <> 1 Or Math1(n).K1.Length <> 1) And (Math1(n).m <> nx Or Math1(n).K1.Length <> ny) Then
                         DispContant("第" & (IndexMath + 1).ToString & "矩阵变量维数不对应", False)
                         Exit Sub
                     End If
@@ -60,7 +60,7 @@ eeer:
         End While
         ' ny still holds the element count, so dividing it by the rows gives the columns. A 2x3
         ' bound gives n5 = 5, then ny = 2 and nx = 1 as upper indices.
-        Length = ny * nx - 1
+        Length = ny - 1
         Dim n5 As Integer = Length
         ny \= nx
         ny -= 1
@@ -160,7 +160,7 @@ ers1:
         For IndexMath = 0 To n0
             ' Each variable name becomes x(i) by whole-word match, with i as its triple index. The
             ' # marker is stripped afterwards.
-            f0 = RegReplace(f0, "\b" & SymName(IndexMath) & "\b", "#x(" & IndexMath.ToString & ")") '替换符号
+            f0 = RegReplace(f0, "(?<!#)\b" & SymName(IndexMath) & "\b", "#x(" & IndexMath.ToString & ")") '替换符号
         Next
         f0 = f0.Replace("#", "")
         f0 = GetShortFunctionExpress(f0)
@@ -220,7 +220,7 @@ ers1:
         ' When c is 42 or more, the midpoint is shifted by up to 5 either way half of the time.
         If m > 20 Then
             If 0.5 > r.NextDouble() Then
-                m += (r.NextDouble - 0.5) * 10
+                m += Round((r.NextDouble - 0.5) * 10)
             End If
         End If
         If r.NextDouble > 0.5 Then
