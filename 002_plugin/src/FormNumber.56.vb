@@ -50,6 +50,7 @@ Partial Public Class FormNumber
 
                 ElseIf Math1(CF1).K1.Length <> 1 AndAlso ((Math1(CF1).m <> R1) Or (Math1(CF1).K1.Length <> C1)) Then
                     DispContant("第" & kkk.ToString & "、2个矩阵变量维数不对应", False)
+                    Exit Sub
                 End If
             End If
         End If
@@ -64,6 +65,7 @@ Partial Public Class FormNumber
 
                 ElseIf Math1(CF1).K1.Length <> 1 AndAlso ((Math1(CF1).m <> R1) Or (Math1(CF1).K1.Length <> C1)) Then
                     DispContant("第" & kkk.ToString & "、3个矩阵变量维数不对应", False)
+                    Exit Sub
                 End If
             End If
         End If
@@ -78,6 +80,7 @@ Partial Public Class FormNumber
 
                 ElseIf Math1(CF1).K1.Length <> 1 AndAlso ((Math1(CF1).m <> R1) Or (Math1(CF1).K1.Length <> C1)) Then
                     DispContant("第" & kkk.ToString & "、4个矩阵变量维数不对应", False)
+                    Exit Sub
 
                 End If
             End If
@@ -93,6 +96,7 @@ Partial Public Class FormNumber
 
                 ElseIf Math1(CF1).K1.Length <> 1 AndAlso ((Math1(CF1).m <> R1) Or (Math1(CF1).K1.Length <> C1)) Then
                     DispContant("第" & kkk.ToString & "、5个矩阵变量维数不对应", False)
+                    Exit Sub
 
                 End If
             End If
@@ -108,6 +112,7 @@ Partial Public Class FormNumber
 
                 ElseIf Math1(CF1).K1.Length <> 1 AndAlso ((Math1(CF1).m <> R1) Or (Math1(CF1).K1.Length <> C1)) Then
                     DispContant("第" & kkk.ToString & "、6个矩阵变量维数不对应", False)
+                    Exit Sub
 
                 End If
             End If
