@@ -75,14 +75,20 @@ Partial Public Class FormNumber
             GoTo 10
         End If
         ' This recursion expands nested matches inside the body first. Each inner call overwrites
-        ' Ans with its own loop code, and s becomes the inner accumulator's name.
-        s = RegSymSum.Replace(sttr(0), AddressOf SymSumCall)
+        ' Ans with its own loop code, which is collected in Inner, and s becomes the inner
+        ' accumulator's name.
+        Dim Inner As String = ""
+        s = RegSymSum.Replace(sttr(0), Function(m As Match)
+                                           Dim r As String = SymSumCall(m)
+                                           Inner &= Ans & vbCrLf
+                                           Return r
+                                       End Function)
         ' A nested part with the wrong argument count fails the whole expansion, not just the
         ' inner loop.
         If SymSumIndex = -1 Then Return ""
-        ' The inner loop code (Ans) is emitted inside this While, so it reruns on every outer
+        ' The inner loop code (Inner) is emitted inside this While, so it reruns on every outer
         ' iteration before the accumulation.
-        s1 &= vbCrLf & Ans & vbCrLf & Name & "+=" & s & vbCrLf
+        s1 &= vbCrLf & Inner & vbCrLf & Name & If(Sum, "*=(" & s & ")", "+=" & s) & vbCrLf
 10:     If a < 4 Then s1 = s1 & sttr(1) & "+=1" & vbCrLf Else s1 = s1 & sttr(1) & "+=(" & sttr(4) & ")" & vbCrLf
         s1 &= "End While" & vbCrLf
         Ans = s1
@@ -419,8 +425,8 @@ Partial Public Class FormNumber
             .BackColor = System.Drawing.Color.FromArgb(r, g, b)
             .FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
             .Left = x
-            ' The window's top edge is placed h below y.
-            .Top = y + h
+            ' The window's top edge is placed at y.
+            .Top = y
             .TopMost = True
             '添加事件处理
             AddHandler .KeyDown, AddressOf fKeyDown
@@ -454,15 +460,15 @@ Partial Public Class FormNumber
         y0 = getSymMatrix(y0)
         w0 = getSymMatrix(w0)
 
-        If h0 = "" Then h0 = w0
+        If h0 = "" Then h0 = w0 Else h0 = getSymMatrix(h0)
 
         m0 = getSymMatrix(m0)
 
-        If n0 = "" Then n0 = m0
+        If n0 = "" Then n0 = m0 Else n0 = getSymMatrix(n0)
 
         m_Split0 = getSymMatrix(m_Split0)
 
-        If n_Split0 = "" Then n_Split0 = m_Split0
+        If n_Split0 = "" Then n_Split0 = m_Split0 Else n_Split0 = getSymMatrix(n_Split0)
 
         zoomk0 = getSymMatrix(zoomk0)
         k0 = getSymMatrix(k0)
