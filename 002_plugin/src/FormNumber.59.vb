@@ -256,9 +256,9 @@ Partial Public Class FormNumber
         If (Url.StartsWith("http://") = False) And (Url.StartsWith("https://") = False) Then
             Url = "http://" & Url
         End If
+        Dim WebResp As System.Net.HttpWebResponse = Nothing
         Try
             Dim WebReq As System.Net.HttpWebRequest
-            Dim WebResp As System.Net.HttpWebResponse
             WebReq = DirectCast(System.Net.HttpWebRequest.Create(Url), System.Net.HttpWebRequest)
 
             WebReq.UserAgent = " User-Agent:Mozilla/4.0 (compatible; MSIE 6.0; Windows NT 5.2; .NET CLR 1.0.3705"
@@ -273,10 +273,11 @@ Partial Public Class FormNumber
 
                 Dim respStreamReader As System.IO.StreamReader
                 Dim encod As System.Text.Encoding
-                ' With no encoding given, the response's ContentEncoding is used. Names shorter
-                ' than 2 characters fall back to Encoding.Default, the system ANSI code page.
+                ' With no encoding given, the charset that the response's Content-Type names is
+                ' used. Without one, or with a name shorter than 2 characters, Encoding.Default,
+                ' the system ANSI code page, is used.
                 If Encoding = "" Then
-                    Encoding = WebResp.ContentEncoding
+                    If InStr(WebResp.ContentType, "charset=", CompareMethod.Text) > 0 Then Encoding = WebResp.CharacterSet
                     If Encoding.Length < 2 Then
                         encod = System.Text.Encoding.Default
                     Else
@@ -303,6 +304,8 @@ Partial Public Class FormNumber
             ' Any failure, including an unknown encoding name, clears Url. The optional status
             ' output reads this.
             Url = ""
+        Finally
+            If WebResp IsNot Nothing Then WebResp.Close()
         End Try
         ' The optional second output is set to [1] only on success.
         If Names.Length > 1 Then
@@ -322,6 +325,7 @@ Partial Public Class FormNumber
     ''' </summary>
     Private Sub GetTime()
         Dim Index As Integer
+        Dim Now As DateTime = DateTime.Now
         Index = MathIndex(Names(0))
         Math1(Index).m = 1
         ReDim Math1(Index).K1(0, 8)
@@ -342,7 +346,7 @@ Partial Public Class FormNumber
     ''' </summary>
     Private Sub RMBInWord(ByVal a As String)
         Dim numChar As String() = New String() {"零", "壹", "贰", "叁", "肆", "伍", "陆", "柒", "捌", "玖", "元", "角", "分"}
-        Dim units As String() = New String() {"", "万", "亿", "万"}
+        Dim units As String() = New String() {"", "万", "亿", "万", "亿"}
         Dim Y As Double
         Dim result, Number, Index, counter As Integer
         Dim num As Long
@@ -364,6 +368,7 @@ Partial Public Class FormNumber
         ' Cents are rounded to two places: 0.345 gives 34 or 35, depending on CInt's banker's
         ' rounding and floating error.
         Number = CInt(Y * 100)
+        If Number = 100 Then Number = 0 : num += 1
         Numstr = num.ToString
         If Number <> 0 Then
             ' A single-digit cent value needs a leading zero in the digit string, so 5 cents is
