@@ -571,12 +571,14 @@ L2:
         Dim length As Integer = f.Length
 
         f = ""
-        ' The expression is cut into 80-character pieces that end in the " _" continuation, so it
-        ' stays one statement inside the generated source.
+        ' The expression is cut between tokens into pieces of at most 80 characters that end in the
+        ' " _" continuation, so it stays one statement inside the generated source.
         While length > 80
-            length = length - 80
-            f += Mid(t, 1, 80) + " _" + vbCrLf
-            t = Mid(t, 81, length)
+            Dim cut As Integer = SafeCut(t)
+            If cut = 0 Then Exit While
+            length = length - cut
+            f += Mid(t, 1, cut) + " _" + vbCrLf
+            t = Mid(t, cut + 1, length)
         End While
         f += t
 

@@ -449,11 +449,14 @@ Stage_5:
         varray(0) = f
         m = f.Length
         f = "" '函数名变量常有很长
-        ' Splits the expression into 80-character pieces joined with line continuations.
+        ' Splits the expression into pieces of at most 80 characters, cut between tokens and
+        ' joined with line continuations.
         Do While m > 80
-            m = m - 80
-            f = f & Mid(varray(0), 1, 80) & " _" & vbCrLf
-            varray(0) = Mid(varray(0), 81, m)
+            Dim cut As Integer = SafeCut(varray(0))
+            If cut = 0 Then Exit Do
+            m = m - cut
+            f = f & Mid(varray(0), 1, cut) & " _" & vbCrLf
+            varray(0) = Mid(varray(0), cut + 1, m)
         Loop
         f = f & varray(0)
         str = str & "dim sk1 as integer"
@@ -509,9 +512,11 @@ Stage_5:
             varray(0) = f
             f = ""
             Do While i > 80
-                f = f & Mid(varray(0), 1, 80) & " _" & vbCrLf
-                i = i - 80
-                varray(0) = Mid(varray(0), 81, i)
+                Dim cut As Integer = SafeCut(varray(0))
+                If cut = 0 Then Exit Do
+                f = f & Mid(varray(0), 1, cut) & " _" & vbCrLf
+                i = i - cut
+                varray(0) = Mid(varray(0), cut + 1, i)
             Loop
             f = f & varray(0)
             varray(0) = "Function Main() As string"
@@ -530,6 +535,24 @@ Stage_5:
             DispContant("参数个数不符合要求", False)
         End If
     End Sub
+
+    ''' <summary>
+    ''' Returns the largest length up to 80 after which s can be broken without splitting a token,
+    ''' or 0 if there is none.
+    ''' </summary>
+    Private Function SafeCut(ByVal s As String) As Integer
+        Dim p As Integer
+        For p = Math.Min(80, s.Length - 1) To 1 Step -1
+            Dim a As Char = s(p - 1)
+            Dim b As Char = s(p)
+            If (Char.IsLetterOrDigit(a) OrElse a = "_"c OrElse a = "."c) AndAlso (Char.IsLetterOrDigit(b) OrElse b = "_"c OrElse b = "."c) Then Continue For
+            If "<>=".IndexOf(a) <> -1 AndAlso "<>=".IndexOf(b) <> -1 Then Continue For
+            If (a = "e"c OrElse a = "E"c) AndAlso (b = "+"c OrElse b = "-"c) Then Continue For
+            If p > 1 AndAlso (a = "+"c OrElse a = "-"c) AndAlso (s(p - 2) = "e"c OrElse s(p - 2) = "E"c) Then Continue For
+            Return p
+        Next p
+        Return 0
+    End Function
 
     ''' <summary>
     ''' Runs only when f names a stored symbol. A non-empty script result is displayed. Every other
