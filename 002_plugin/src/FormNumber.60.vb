@@ -415,9 +415,9 @@ ERR0:
         Dim Ts, Ti As Integer
         If Tmpn > 3 Then
             Ts = t.Length
-            ' Makes room for the eleven entries 0 through 10.
-            ReDim Preserve t(Ts + 10)
-            For i = 0 To 10
+            ' Makes room for the ten entries 0 through 9.
+            ReDim Preserve t(Ts + 9)
+            For i = 0 To 9
                 t(Ts) = i.ToString
                 Ts += 1
             Next
