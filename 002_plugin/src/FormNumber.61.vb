@@ -205,7 +205,7 @@ Partial Public Class FormNumber
 
     Private Sub PlotMulPic_ResizeEnd(ByVal mainForm As Form, ByVal e As EventArgs)
         Dim objs As ArrayList
-        If Me.Width <= 100 Or Me.Height <= 100 Then Exit Sub
+        If mainForm.Width <= 100 Or mainForm.Height <= 100 Then Exit Sub
         objs = New ArrayList
         PlotMulPic_GetObjFromVar(mainForm, objs)
         If objs.Count = 0 Then Exit Sub
@@ -260,9 +260,12 @@ Partial Public Class FormNumber
             b.Dispose()
             y += imgheight + 10
         Next
-        g.Save()
-        image.Save(sfd.FileName, ImageFormat.Png)
-        image.Dispose()
+        g.Dispose()
+        Try
+            image.Save(sfd.FileName, ImageFormat.Png)
+        Finally
+            image.Dispose()
+        End Try
         GotoFileAndSelectFile(sfd.FileName)
     End Sub
 
@@ -271,8 +274,8 @@ Partial Public Class FormNumber
     ''' same re-layout, but only in the maximized state.
     ''' </summary>
     Private Sub PlotMulPic_Deactivate(ByVal sender As Object, ByVal e As EventArgs) Handles Me.SizeChanged
-        If WindowState <> FormWindowState.Maximized Then Exit Sub
-        If Me.Width <= 100 Or Me.Height <= 100 Then Exit Sub
+        If CType(sender, Form).WindowState <> FormWindowState.Maximized Then Exit Sub
+        If CType(sender, Form).Width <= 100 Or CType(sender, Form).Height <= 100 Then Exit Sub
         Dim objs As New ArrayList
         PlotMulPic_GetObjFromVar(sender, objs)
         If objs.Count = 0 Then Exit Sub
@@ -345,7 +348,7 @@ Partial Public Class FormNumber
         If FormPlot.Height < 600 Then
             FormPlot.Height = 600
             height = (FormPlot.Height - n * 10 - 34 - 26) / (n + 1)
-        ElseIf My.Computer.Screen.Bounds.Height > FormPlot.Height + 40 Then
+        ElseIf My.Computer.Screen.Bounds.Height < FormPlot.Height + 40 Then
             FormPlot.Height = My.Computer.Screen.Bounds.Height - 40
             height = (FormPlot.Height - n * 10 - 34 - 26) / (n + 1)
             If height < 36 Then
