@@ -714,10 +714,11 @@ Partial Public Class FormNumber
                         End If
                     Else
                         v = getSymMatrix(v)
-                        Integer.TryParse(v, v1)
-                        ' Any positive value becomes 1, so SLAM_InterpolationT only receives 0 or
+                        Dim vi As Integer = 0
+                        Integer.TryParse(v, vi)
+                        ' Any nonzero value becomes 1, so SLAM_InterpolationT only receives 0 or
                         ' 1.
-                        If v1 > 0 Then v1 = 1
+                        If vi <> 0 Then v1 = 1
                         If (k1.m = 4 And k1.K1.Length = 16) AndAlso (k2.m = 4 And k2.K1.Length = 16) Then
                             r = New Double(3, 3) {}
                             Run_Function.SLAM_InterpolationT(k1.K1, k2.K1, ti, r, v1)
