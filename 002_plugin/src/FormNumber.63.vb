@@ -355,13 +355,13 @@ Partial Public Class FormNumber
                                 Norm = Sqrt(Norm)
                                 Angle_cos = math_cos(Norm)
                                 Angle_sin = math_sin(Norm)
-                                Factor = 1.0F - Angle_sin
+                                Factor = 1.0F - Angle_cos
                                 B(0) = M1_Var.K1(i, 0) / Norm
                                 B(1) = M1_Var.K1(i, 1) / Norm
                                 B(2) = M1_Var.K1(i, 2) / Norm
-                                SLAM.R(i, 0, 0) = Angle_sin + Factor * B(0) * B(0)
-                                SLAM.R(i, 1, 1) = Angle_sin + Factor * B(1) * B(1)
-                                SLAM.R(i, 2, 2) = Angle_sin + Factor * B(2) * B(2)
+                                SLAM.R(i, 0, 0) = Angle_cos + Factor * B(0) * B(0)
+                                SLAM.R(i, 1, 1) = Angle_cos + Factor * B(1) * B(1)
+                                SLAM.R(i, 2, 2) = Angle_cos + Factor * B(2) * B(2)
                                 SLAM.R(i, 0, 1) = Factor * B(0) * B(1)
                                 SLAM.R(i, 1, 0) = SLAM.R(i, 0, 1)
                                 SLAM.R(i, 0, 2) = Factor * B(0) * B(2)
@@ -369,11 +369,11 @@ Partial Public Class FormNumber
                                 SLAM.R(i, 1, 2) = Factor * B(2) * B(1)
                                 SLAM.R(i, 2, 1) = SLAM.R(i, 1, 2)
 
-                                Factor = Angle_cos * B(2)
+                                Factor = Angle_sin * B(2)
                                 SLAM.R(i, 1, 0) += Factor : SLAM.R(i, 0, 1) -= Factor
-                                Factor = Angle_cos * B(1)
+                                Factor = Angle_sin * B(1)
                                 SLAM.R(i, 0, 2) += Factor : SLAM.R(i, 2, 0) -= Factor
-                                Factor = Angle_cos * B(0)
+                                Factor = Angle_sin * B(0)
                                 SLAM.R(i, 1, 2) -= Factor : SLAM.R(i, 2, 1) += Factor
                             End If
 
@@ -566,8 +566,8 @@ Partial Public Class FormNumber
 
                                         ' The output file is removed only when this run created it
                                         ' and wrote nothing, so an existing file is never deleted.
-                                        If N_write = 0 And Existed = False And My.Computer.FileSystem.FileExists(c(i).Value) Then
-                                            My.Computer.FileSystem.DeleteFile(c(i).Value)
+                                        If N_write = 0 And Existed = False And My.Computer.FileSystem.FileExists(c(i).Value.TrimEnd(ControlChars.Cr)) Then
+                                            My.Computer.FileSystem.DeleteFile(c(i).Value.TrimEnd(ControlChars.Cr))
                                         End If
                                     End If
                                 End If
