@@ -362,18 +362,20 @@ Partial Public Class FormNumber
 
                 ctl = ObjVar_(o1).Value
                 ' The click and key handlers find their entry by Name, so an unnamed control is
-                ' given a tick-count name to make it matchable.
+                ' given a unique name to make it matchable.
                 If ctl.Name = "" Then
-                    ctl.Name = Environment.TickCount.ToString
+                    ctl.Name = Guid.NewGuid().ToString("N")
                 End If
                 ' Only 0 (click) and 1 (keydown) attach a handler. Any other type_ still reports
                 ' success.
                 Select Case type_
                     Case 0 '点击
                         ObjVar_(o1).ClickCode = s
+                        RemoveHandler ctl.Click, AddressOf ObjClick
                         AddHandler ctl.Click, AddressOf ObjClick
                     Case 1 '键盘
                         ObjVar_(o1).KeyDownCode = s
+                        RemoveHandler ctl.KeyDown, AddressOf ObjKeyDown
                         AddHandler ctl.KeyDown, AddressOf ObjKeyDown
                 End Select
                 flag = 1
