@@ -190,6 +190,7 @@ err1:
                         , funType_ As Byte)
         Dim gg As Graphics
         Dim p1 As Pen = Nothing, BS1 As Brush = Nothing
+        Dim ownG As Boolean = False, ownP As Boolean = False, ownB As Boolean = False
         Dim mat1 As Matrix = Nothing
         ' The arrays start with one element so that they are never Nothing when handed to the
         ' converters.
@@ -204,6 +205,7 @@ err1:
                 If type1 = "System.Drawing.Bitmap" Or type1 = "System.Drawing.Image" Then
                     ' Images get a new Graphics. A stored Graphics is drawn on directly.
                     gg = Graphics.FromImage(ObjVar_(index).Value)
+                    ownG = True
                 ElseIf type1 = "System.Drawing.Graphics" Then
                     gg = ObjVar_(index).Value
                 Else
@@ -223,9 +225,11 @@ err1:
                             p1 = ObjVar_(index).Value
                         ElseIf type1 = "System.Drawing.Color" Then
                             p1 = New Pen(CType(ObjVar_(index).Value, Color))
+                            ownP = True
                         ElseIf type1 = "System.Drawing.SolidBrush" Or type1 = "System.Drawing.Brush" Then
                             Dim s1 As SolidBrush = ObjVar_(index).Value
                             p1 = New Pen(s1.Color)
+                            ownP = True
                         Else
                             GoTo err1
                         End If
@@ -243,8 +247,10 @@ err1:
                             ' brush.
                             p1 = ObjVar_(index).Value
                             BS1 = New SolidBrush(p1.Color)
+                            ownB = True
                         ElseIf type1 = "System.Drawing.Color" Then
                             BS1 = New SolidBrush(CType(ObjVar_(index).Value, Color))
+                            ownB = True
                         ElseIf type1 = "System.Drawing.SolidBrush" Or type1 = "System.Drawing.Brush" Then
                             BS1 = ObjVar_(index).Value
                         Else
@@ -332,7 +338,7 @@ err1:
                     Case 9
                         ' 绘制弧线
                         If DrawKToInt(mat1.K1, points2) Then
-                            If points2(2) <= 0 Then GoTo err1
+                            If points2.Length < 5 OrElse points2(2) <= 0 Then GoTo err1
                             gg.DrawArc(p1, points2(0) - points2(2) _
                                        , points2(1) - points2(2) _
                                        , points2(2) + points2(2) _
@@ -629,6 +635,9 @@ err1:
 exit_:
         ' All outcomes, including parameter errors, are reported here once.
         ObjSetFlag(flag, 0)
+        If ownP AndAlso p1 IsNot Nothing Then p1.Dispose()
+        If ownB AndAlso BS1 IsNot Nothing Then BS1.Dispose()
+        If ownG AndAlso gg IsNot Nothing Then gg.Dispose()
     End Sub
 
     '创建一个Graphics对象
