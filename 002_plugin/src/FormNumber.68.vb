@@ -236,9 +236,9 @@ Partial Public Class FormNumber
             hostKey_.Add(keyvalue, New KeyValuePair(Of Keys, KeyValuePair(Of Integer, String))(key, New KeyValuePair(Of Integer, String)(keymod, code)))
             ShowMatrix(1)
         Else
-            ' The id comes from the tick count and is stored in the entry so the same value can
-            ' later be used to unregister.
-            keymod = Environment.TickCount
+            ' The id is the key code, unique per key, and is stored in the entry so the same value
+            ' can later be used to unregister.
+            keymod = CInt(key)
             ' Modifier 0 means the key fires alone, with no Ctrl, Alt or Shift. The entry is added
             ' only if Windows accepted the registration.
             If RegisterHotKey(Handle, keymod, 0, key) Then
