@@ -168,7 +168,7 @@ Partial Public Class FormNumber
         Dim y1 As Matrix = Nothing
         Dim num As Integer
         If GetMatrixFromVar(x, 1, x1) = False Then Return
-        If GetMatrixFromVar(y, 1, y1) = False Then Return
+        If GetMatrixFromVar(y, 2, y1) = False Then Return
         If x1.m <> y1.m Then
             DispContant("1,2参数行数不一致", False)
             Return
@@ -422,7 +422,7 @@ Partial Public Class FormNumber
             Case 0
                 ShowMatrix(obj.n, 0)
             Case 1 '权重变量
-                If obj.funType <> LayerFunType_E.W_dot_x_E And obj.funType <> LayerFunType_E.W_sub_x_squared_E Then
+                If obj.funType <> LayerFunType_E.W_dot_x_E And obj.funType <> LayerFunType_E.W_sub_x_squared_E And obj.funType <> LayerFunType_E.x_div_a_E Then
                     DispContant("当前层不包含优化变量", False)
                     Return
                 End If
@@ -467,7 +467,7 @@ Partial Public Class FormNumber
 
 
             Case 6 '起始索引 向量拆分
-                If obj.funType = 7 Or obj.funType = 8 Then
+                If obj.funType = 7 Or obj.funType = 8 Or obj.funType = 9 Or obj.funType = 10 Then
                     Dim n1 As Integer = obj.startIndex
                     ShowMatrix(n1, 0)
                 Else
@@ -736,7 +736,7 @@ Partial Public Class FormNumber
         Try
             ' The file is opened only to compare its length. Using closes it on every path,
             ' including the early Return, before the native side opens the path.
-            Using f2 As New FileStream(f, FileMode.Open)
+            Using f2 As New FileStream(f, FileMode.Open, FileAccess.Read)
                 If f2.Length < len1 Then
                     DispContant("第2个文件长度小于第3,4,5个参数所表示的内容长度", False)
                     Return
