@@ -176,8 +176,10 @@ VBNETForm:
             F.Show()
             F.TopMost = TopMost
 
-            e.SuppressKeyPress = True
-            RichTextBox_math1.AppendText(vbCrLf)
+            If e IsNot Nothing Then
+                e.SuppressKeyPress = True
+                RichTextBox_math1.AppendText(vbCrLf)
+            End If
 
             F.Show()
             F.Focus()
@@ -549,8 +551,8 @@ VBNETEXEFileLoad:
                 If K_(0, I_) <> 0 Then Exit For
             Next
             If (I_ > 0) Then
-                If I_ = K_.Length - 1 Then
-                    ' Only the last coefficient is nonzero, so the polynomial is a constant and is
+                If I_ >= K_.Length - 1 Then
+                    ' At most the last coefficient is nonzero, so the polynomial is a constant and is
                     ' rejected below.
                     ReDim K_(0, 0)
                 Else
