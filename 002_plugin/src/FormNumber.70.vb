@@ -22,7 +22,7 @@ Partial Public Class FormNumber
             Return False
         End If
         Dim y As Double
-        Dim r(0, 0) As Double
+        Dim r(0, net.GetOutputSize - 1) As Double
         If Double.TryParse(x, y) Then
             If net.GetInputSize <> 1 Then
                 DispContant("第2个参数与第1个参数维度不匹配", False)
@@ -65,9 +65,8 @@ Partial Public Class FormNumber
                     DispContant("第2个参数无法识别", False)
                     Return True
                 End If
-                ' An empty list is rejected. Only the first row's length is compared with the
-                ' input size.
-                If data.Count = 0 OrElse data(0).Count <> net.GetInputSize Then
+                ' An empty list, or one with a row shorter than the input size, is rejected.
+                If data.Count = 0 OrElse data(0).Count <> net.GetInputSize OrElse data.Exists(Function(d) d.Length < net.GetInputSize) Then
                     DispContant("第2个参数与第1个参数维度不匹配", False)
                     Return True
                 End If
@@ -195,7 +194,7 @@ Partial Public Class FormNumber
             Exit Sub
         End If
         Dim y As Double
-        Dim r(0, 0) As Double
+        Dim r(0, net.outputLayer.n - 1) As Double
         Dim flag As Boolean = False
         If Double.TryParse(x, y) Then
             If net.inputLayer.n <> 1 Then
@@ -238,7 +237,7 @@ Partial Public Class FormNumber
                     DispContant("第2个参数无法识别", False)
                     Exit Sub
                 End If
-                If data.Count = 0 OrElse data(0).Count <> net.inputLayer.n Then
+                If data.Count = 0 OrElse data(0).Count <> net.inputLayer.n OrElse data.Exists(Function(d) d.Length < net.inputLayer.n) Then
                     DispContant("第2个参数与第1个参数维度不匹配", False)
                     Exit Sub
                 End If
@@ -277,6 +276,7 @@ Partial Public Class FormNumber
         maxiter = getSymMatrix(maxiter)
         beta1 = getSymMatrix(beta1)
         beta2 = getSymMatrix(beta2)
+        beta3 = getSymMatrix(beta3)
         solver.initAlpha = StrToDouble(initAlpha, solver.initAlpha)
         ' The default is the initAlpha just assigned, so omitting finalAlpha gives a constant
         ' rate. This line must stay after the initAlpha line.
