@@ -397,6 +397,7 @@ Partial Public Class FormNumber
         End If
         Dim zoom As New NetLayer_c
         zoom.input1 = l
+        zoom.n = row * col
         zoom.funName = "zoom"
         ' The output has row * col nodes and the weight is (l.n \ row) x col. For example, 12
         ' input nodes with row 3 and col 2 give 6 outputs and a 4 x 2 weight.
