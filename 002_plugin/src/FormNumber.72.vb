@@ -25,9 +25,10 @@ Partial Public Class FormNumber
         If GetMatrixFromVar(t, 1, txa) = False Then Return
         Dim mb As Matrix = Nothing
         If GetMatrixFromVar(y, 2, mb) = False Then Return
-        ' With a row-vector t, each row of y is one series over t, so y needs as many columns as t
-        ' has elements. For example, t 1x4 and y 3x4 give a 3x4 result.
-        If txa.m = 1 Then
+        ' With a row-vector t, or a column t whose length is not y's row count, each row of y is
+        ' one series over t, so y needs as many columns as t has elements. For example, t 1x4 and
+        ' y 3x4 give a 3x4 result.
+        If txa.m = 1 OrElse (txa.K1.Length = txa.m AndAlso mb.m <> txa.m) Then
             If mb.m * txa.K1.Length <> mb.K1.Length Then
                 DispContant("两个变量维度不匹配", False)
                 Return
@@ -44,7 +45,7 @@ Partial Public Class FormNumber
                 DispContant("第1个参数的行数与列数至少有一个为1", False)
                 Return
             End If
-            If mb.m <> txa.m AndAlso mb.m * txa.K1.Length <> mb.K1.Length Then
+            If mb.m <> txa.m Then
                 DispContant("两个变量维度不匹配", False)
                 Return
             End If
@@ -396,10 +397,11 @@ Partial Public Class FormNumber
                 a.m = m
                 ReDim a.K1(m - 1, k - 1)
                 varList.Add(a)
-                pl.Add(0)
+                varflag.Add(0)
             Else
                 varList.Add(Nothing)
-                pl.Add(m * k)
+                ' A skipped entry is passed its size in bytes, 8 per element.
+                varflag.Add(m * k * 8)
             End If
         Next
         If ReadDataFromBin(sf, varList, varflag, withHead) Then
