@@ -24,7 +24,7 @@ Partial Public Class FormNumber
             ' parse.
             If var(i) = "" AndAlso tp = CalFunType_E.Hypergeometric_mFn_E AndAlso i <> 2 Then Continue For
             If GetMatrixFromVar(var(i), i + 1, m(i)) = False Then Return
-            If m(i).K1.Length = 1 Then
+            If m(i).K1.Length = 1 OrElse (tp = CalFunType_E.Hypergeometric_mFn_E AndAlso i <> 2) Then
                 p(i) = m(i).K1(0, 0)
             Else
                 If L = 0 Then
@@ -158,7 +158,7 @@ Partial Public Class FormNumber
                 End If
                 For i = 0 To L
                     For j = 0 To n
-                        ddd(i, j) = math_Hypergeometric_mFn(cof0(0, 0), a0, cof1(0, 0), a1, m(2).K1(0, 0))
+                        ddd(i, j) = math_Hypergeometric_mFn(cof0(0, 0), a0, cof1(0, 0), a1, m(2).K1(i, j))
                     Next
                 Next
         End Select
@@ -303,8 +303,12 @@ Partial Public Class FormNumber
                 Next
             Next
         Else
-            ss = sm.Integral1D(str, m0.K1(0, 0), m1.K1(0, 0))
-            cof(0, 0) = ss(0, 0)
+            For i = 0 To L0
+                For j = 0 To L1
+                    ss = sm.Integral1D(str, m0.K1(i, j), m1.K1(i, j))
+                    cof(i, j) = ss(0, 0)
+                Next
+            Next
         End If
         isOK = True
         If cof.Length = 1 Then
