@@ -589,6 +589,40 @@ Public Class UtilityWindowTests
     End Sub
 
     <Fact>
+    Public Sub CaptureListsEachChildWindowOnce()
+        ' A panel holding a panel holding a button: the point looked at is the outer panel's free corner.
+        Dim w As New Form With {.Width = 300, .Height = 200, .TopMost = True}
+        Dim outer As New Panel With {.Dock = DockStyle.Fill}
+        Dim inner As New Panel With {.Left = 100, .Top = 60, .Width = 120, .Height = 80}
+        Dim btn As New Button With {.Text = "b"}
+        inner.Controls.Add(btn) : outer.Controls.Add(inner) : w.Controls.Add(outer)
+        w.Show()
+        Application.DoEvents()
+        Dim f = Cmd.Open(Of Global.plugin.FormCapture)(Cmd.Main().ToolStripMenuItem20)
+        Try
+            f.Button_cap.PerformClick()
+            Application.DoEvents()
+            Dim p = outer.PointToScreen(New Point(20, 20))
+            MoveTo(f.PictureBox_, p.X + 20, p.Y + 20)
+            f.PictureBox_.Capture = True
+            Raise(f.PictureBox_, "OnClick", EventArgs.Empty)
+            Dim texts As New List(Of String)
+            Dim walk As Action(Of TreeNodeCollection) = Sub(ns)
+                                                            For Each n As TreeNode In ns
+                                                                texts.Add(n.Text.Substring(0, n.Text.IndexOf(","c)))
+                                                                walk(n.Nodes)
+                                                            Next
+                                                        End Sub
+            walk(f.TreeView_.Nodes)
+            Assert.Contains("句柄:" & btn.Handle.ToString(), texts)
+            Assert.Equal(texts.Count, texts.Distinct().Count())
+        Finally
+            f.Close()
+            w.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CodeEditorEqualsKeyLeavesOneEquals()
         Dim f = Cmd.Open(Of Global.plugin.FormProgram)(Cmd.Main().ToolStripButton_代码编辑)
         Try
