@@ -522,6 +522,9 @@ Public Class UtilityWindowTests
             For i = 0 To 8
                 Assert.Equal(solution(i), String.Concat(Enumerable.Range(0, 9).Select(Function(j) cells(i, j).Text)))
             Next
+            ' A 0 typed into a cell is no digit of the game: the cell stays empty.
+            cells(0, 2).Text = "0"
+            Assert.Equal("", cells(0, 2).Text)
             ' Two 5s in the first row cannot be solved.
             cells(0, 2).Text = "5"
             For j = 3 To 8 : cells(0, j).Text = "" : Next
