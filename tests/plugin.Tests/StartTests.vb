@@ -52,4 +52,32 @@ Public Class StartTests
         Assert.True(red > 20, "red pixels: " & red)
         f.Close()
     End Sub
+
+    <Fact>
+    Public Sub DrawCurveSelectionMeanReadsItsOwnCurve()
+        ' Curve 1 shares the x of curve 0; its mean over x 1..3 is (20 + 30 + 40) / 3.
+        Dim f As New Form With {.Width = 400, .Height = 300}
+        Dim d As New DrawCurve With {.Dock = DockStyle.Fill}
+        f.Controls.Add(d)
+        f.Show()
+        Application.DoEvents()
+        d.Lines = {New ClassLine With {.x = {0, 1, 2, 3, 4}, .y = {0, 0, 0, 0, 0}}, New ClassLine With {.Name = "c", .y = {10, 20, 30, 40, 50}}}
+        d.AddCurveToMenuStrip(1)
+        Dim menu = CType(GetType(DrawCurve).GetProperty("曲线ToolStripMenuItem", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(d), ToolStripMenuItem)
+        Dim curve = menu.DropDownItems.OfType(Of ToolStripMenuItem).Last
+        Dim area = curve.DropDownItems.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = "选区")
+        Dim mean = CType(area.DropDownItems.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = "测量").DropDownItems(1), ToolStripMenuItem)
+        Try
+            For Each c In {New Double() {3, 1, 30}, New Double() {10, 8, 50}}
+                ' The second selection lies right of every point: the nearest point, the last, is shown.
+                d.SelectArea = {Nothing, New ClassSelect With {.A = c(0), .B = c(1)}}
+                Using dl As New Dialogs()
+                    mean.PerformClick()
+                    Assert.Contains("平均值 = " & c(2).ToString, String.Join("|", dl.Texts))
+                End Using
+            Next
+        Finally
+            f.Close()
+        End Try
+    End Sub
 End Class
