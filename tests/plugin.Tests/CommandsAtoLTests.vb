@@ -437,6 +437,16 @@ Public Class CommandsAtoLTests
     End Sub
 
     <Fact>
+    Public Sub LineProg01Backpack()
+        ' (price, volume) (9,6) (5,3) (4,2) (1,4), room 5: the second and third fit, worth 9
+        Cmd.Run("[kv,kx]=lineprog01backpack([9,5,4,1],[6,3,2,4],5)")
+        Near(9, Cmd.Matrix("kv")(0, 0)) : NearAll({0, 1, 1, 0}, Cmd.Matrix("kx"))
+        ' (20,20) (13,14) (18,20) (26,30), room 45: the second and fourth fit, worth 39
+        Cmd.Run("[kw,ky]=lineprog01backpack([20,13,18,26],[20,14,20,30],45)")
+        Near(39, Cmd.Matrix("kw")(0, 0)) : NearAll({0, 1, 0, 1}, Cmd.Matrix("ky"))
+    End Sub
+
+    <Fact>
     Public Sub LendingLoan()
         ' equal instalments: P r (1+r)^n / ((1+r)^n - 1)
         Dim pay = 10000 * 0.01 * 1.01 ^ 12 / (1.01 ^ 12 - 1)
