@@ -184,6 +184,16 @@ Public Class OptimisationWindowTests
             ' LM works on the squared residuals (the default target), so it closes in slowly.
             Assert.Equal(2.0, ab(0, 0), 3)
             Assert.Equal(1.0, ab(0, 1), 3)
+            ' Dog-Leg with one variable: y = a x + 1.
+            f.RichTextBox_Cout.Text = ""
+            f.RichTextBox_Code.Text = "Parameter = {" & vbLf & "sumLoop = 20" & vbLf & "iterLoop = 100" & vbLf &
+                "solveType = DogLeg" & vbLf & "varCount = 1" & vbLf & "errorCount = 1" & vbLf & "data = sfxy" & vbLf &
+                "varName = sfa" & vbLf & "threadNum = 2" & vbLf & "seedCount = 4" & vbLf & "}" & vbLf & "Code = {" & vbLf &
+                "Public Sub ErrorFun(ByRef var() As Double, ByRef data() As Double, ByRef other As Object, ByRef f() As Double)" & vbLf &
+                "  f(0) = var(0) * data(0) + 1 - data(1)" & vbLf & "End Sub" & vbLf & "}"
+            f.Button_Run.PerformClick()
+            WaitFor(Function() f.RichTextBox_Cout.Text.Contains("最终结果"))
+            Assert.Equal(2.0, Cmd.Matrix("sfa")(0, 0), 3)
         Finally
             f.Close()
         End Try
