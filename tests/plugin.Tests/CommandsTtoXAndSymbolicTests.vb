@@ -60,6 +60,13 @@ Public Class CommandsTtoXAndSymbolicTests
         Assert.Contains("4.0500000000", r) : Assert.Contains("3.9500000000", r) : Assert.Contains("8.1000000000", r)
         Assert.DoesNotContain("4.1000000000", r)
         Assert.Contains("第2个参数有误", Cmd.Run("wavelet1d_create(wd,""nofilter"")"))
+        ' 5 values against a low filter 1, 10, 100, 1000: the kept tail outputs are
+        ' 3·1000 + 4·100 + 5·10 and 5·1000.
+        Cmd.Run("wf=[1,1,0,0;10,1,0,0;100,1,0,0;1000,1,0,0]")
+        Cmd.Run("wv=wavelet1d_create([1,2,3,4,5],wf)")
+        Cmd.Run("wavelet1d_decomposition(wv,1)")
+        Dim low1 = Cmd.Run("wavelet1d_getlowdata(wv,1)")
+        Assert.Contains("3450.00000000000", low1) : Assert.Contains("5000.00000000000", low1)
     End Sub
 
     <Fact>
@@ -273,6 +280,7 @@ Public Class CommandsTtoXAndSymbolicTests
         Assert.Contains("= 5*x*y-y", Cmd.Run("symmatrixtostring(""2*x*y+3*y*x-y"")"))
         Assert.Contains("= x*y", Cmd.Run("symmatrixtostring(""x^2*y/x"")"))
         Assert.Contains("表达式有误x^2+", Cmd.Run("symmatrixtostring(""x^2+"")"))
+        Assert.Contains("= sin(x)+2*y", Cmd.Run("symmatrixtostring(""Sin(X)+2*Y"")"))
     End Sub
 
     <Fact>
