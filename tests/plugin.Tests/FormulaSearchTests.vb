@@ -74,6 +74,23 @@ Public Class FormulaSearchTests
     End Sub
 
     <Fact>
+    Public Sub CloseEndsSearch()
+        ' Closing the window while it searches stops the search and closes it.
+        Cmd.Run("escx=rand(400,1)")
+        Cmd.Run("escy=sin(escx*3)+escx")
+        Using d As New Dialogs
+            Dim f = Open("escx", "escy")
+            f.全选ToolStripMenuItem1.PerformClick()
+            f.CheckBox_Implicit.Checked = True
+            f.NumericUpDown_end.Value = 60
+            f.Button_Search.PerformClick()
+            f.Close()
+            Assert.True(f.IsDisposed)
+            WaitFor(d, "计算终止!")
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PlotShowsFormulaAgainstData()
         Cmd.Run("esx=[1;2;3;4;5;6;7;8]")
         Cmd.Run("esy=2*esx+3*log(esx)")
