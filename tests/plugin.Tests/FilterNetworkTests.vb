@@ -232,6 +232,17 @@ Public Class FilterNetworkTests
                 Assert.StartsWith(": 最近ID为3, 距离:", d.Texts(0))
                 Assert.Equal(0.1, Double.Parse(d.Texts(0).Split(":"c).Last()), 1)
             End Using
+            ' A display range that is one point on both axes is refused.
+            Using d As New Dialogs(Function(dlg As Form)
+                                       Dim box = dlg.Controls.OfType(Of TextBox).FirstOrDefault
+                                       If box Is Nothing Then Return False
+                                       box.Text = "5, 5, 5, 5"
+                                       dlg.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "OK").PerformClick()
+                                       Return True
+                                   End Function)
+                f.显示范围ToolStripMenuItem.PerformClick()
+                Assert.Contains("出错: 参数有误", d.Texts)
+            End Using
         Finally
             f.Close()
         End Try
