@@ -119,6 +119,14 @@ Public Class UtilityWindowTests
             For Each el In CType(Field(f, "Element"), Global.plugin.Class_FEM_Element())
                 Assert.Equal({0.001, 1, 1, 0.5}, {el.Strain_X, el.Stress_X, el.StressMisses, el.StressMaxShear}.Select(Function(v) Math.Round(v, 9)))
             Next
+            ' A thickness still being typed ("1e", which the filter keeps) is refused, not converted.
+            Using dl As New Dialogs()
+                f.TabControl1.SelectedIndex = 0
+                f.TextBox_Thickss.Text = "1e"
+                f.Button_Run.PerformClick()
+                Assert.True(WaitFor(Function() dl.Texts.Count > 0))
+                Assert.Contains("请填写模型厚度", dl.Texts(0))
+            End Using
         Finally
             f.Close()
             Directory.Delete(d, True)
@@ -274,6 +282,20 @@ Public Class UtilityWindowTests
                 menu.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "导入").PerformClick()
                 Assert.True(WaitFor(Function() dl.Texts.Any(Function(t) t.Contains("数据文件有误"))))
             End Using
+            ' A map file whose header is right but whose data breaks off is refused too.
+            File.WriteAllBytes(bad, {20, 20, 12, 19, 0, 1})
+            Using dl As New Dialogs(PickFile(bad))
+                menu.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "导入").PerformClick()
+                Assert.True(WaitFor(Function() dl.Texts.Any(Function(t) t.Contains("数据文件有误"))))
+            End Using
+            ' Dragging the empty panel moves the picture, also after a pause longer than 64 ms.
+            Dim left0 = pic.Left
+            Cursor.Position = panel.PointToScreen(New Point(2, 2))
+            Raise(panel, "OnMouseDown", Mouse(2, 2))
+            Threading.Thread.Sleep(100)
+            MoveTo(panel, 32, 2)
+            Raise(panel, "OnMouseUp", Mouse(32, 2))
+            Assert.Equal(left0 + 30, pic.Left)
         Finally
             f.Close()
             Directory.Delete(d, True)
