@@ -48,6 +48,8 @@ Public Class CommandLineTests
         Dim r As String = Enter("3+4*2-6/3")
         Assert.Contains("ans =", r)
         Assert.Equal(9.0, Nums(r).Last)
+        ' a negative base with an even numerator over an odd denominator has a real root
+        Assert.Equal(4.0, Nums(Enter("pow(-8,2/3)")).Last, 12)
     End Sub
 
     <Fact>

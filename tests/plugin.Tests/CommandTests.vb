@@ -75,6 +75,8 @@ Public Class CommandTests
     <Fact>
     Public Sub SymbolicValueCompiledAtRunTime()
         Assert.Contains("5.0000", Cmd.Run("symvalue(""x^2+1"",2)"))
+        ' past 80 characters the compiled line is continued between names, not inside one
+        Assert.Contains("40.000", Cmd.Run("symvalue(""" & String.Join("+", Enumerable.Repeat("x", 20)) & """,2)"))
     End Sub
 
     <Fact>

@@ -111,6 +111,10 @@ Public Class CommandsNtoSTests
         Assert.Matches("1\.0+\s+-6\.0+\s+11\.0+\s+-6\.0+", Cmd.Run("polycreate([1,2,3])"))
         Assert.Matches("-6\.0+\s+6\.0+", Cmd.Run("polyvalue([1,-6,11,-6],[0,4])"))
         Assert.Contains("(x-1)*(x-2)*(x-3)", Cmd.Run("polyroot([1,-6,11,-6])"))
+        ' complex roots 0 ± 2i give x^2 + 4; a leading coefficient 2 is taken out of every term
+        Assert.Contains("(x^2+0*x+4)", Cmd.Run("polyroot([1,0,4])"))
+        Assert.Contains("2*(x-2)*(x-1)", Cmd.Run("polyroots2([2,-6,4])"))
+        Assert.Contains("2*(x^2+4)", Cmd.Run("polyroots2([2,0,8])"))
         ' x + 2 plus x^2, and (x^2 - 1) / (x + 1) = x - 1
         Assert.Matches("1\.0+\s+1\.0+\s+2\.0+", Cmd.Run("polyadd([1,2],[1,0,0])"))
         Assert.Matches("1\.0+\s+-1\.0+", Cmd.Run("polydiv([1,0,-1],[1,1])"))
@@ -187,6 +191,7 @@ Public Class CommandsNtoSTests
         Dim r = Cmd.Run("randlcg(3,0,1,3,7,0)")
         Assert.Contains("0.42857142", r) : Assert.Contains("0.28571428", r) : Assert.Contains("0.85714285", r)
         Assert.Matches("0\.50+\s+0\.250+\s+0\.750+\s+0\.1250+", Cmd.Run("randhalton(4)"))
+        Assert.Matches("0\.50+\s+0\.250+\s+0\.750+\s+0\.1250+", Cmd.Run("randhalton(4,2)"))
         Cmd.Run("rn=randnorm(10,0.001,5)")
         Dim vals = Cmd.Matrix("rn").Cast(Of Double).ToList
         Assert.Equal(5, vals.Count)
