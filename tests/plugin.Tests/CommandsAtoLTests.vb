@@ -387,6 +387,12 @@ Public Class CommandsAtoLTests
         Cmd.Run("[px,py]=getregularpolygonxy(4,2,1,1)")
         NearAll({3, 1, -1, 1}, Cmd.Matrix("px"), 0.000000000001) : NearAll({1, 3, 1, -1}, Cmd.Matrix("py"), 0.000000000001)
         Assert.Contains("第2个参数必须为2x2或2x3的矩阵", Cmd.Run("geolinedistance(l1,[1,2,3])"))
+        ' the x axis and the line through (3,0,2) along (1,1,0): skew, two apart in z; y = 1 in
+        ' the plane z = 0 is parallel to the x axis and never meets it
+        Cmd.Run("ga=[2,0,0]") : Cmd.Run("gb=[0,0,0]") : Cmd.Run("gc=[4,1,2]") : Cmd.Run("ge=[3,0,2]")
+        Cmd.Run("gs=geolinespace(ga,gb,gc,ge)") : Near(2, Cmd.Matrix("gs")(0, 0))
+        Cmd.Run("gf=[1,1,0]") : Cmd.Run("gh=[0,1,0]")
+        Assert.Contains("2直线没有交点", Cmd.Run("geolineinter(ga,gb,gf,gh)"))
     End Sub
 
     <Fact>
