@@ -122,6 +122,13 @@ Public Class CommandsNtoSTests
     End Sub
 
     <Fact>
+    Public Sub PoissonDistributionIsTheCdf()
+        ' P(X <= 1) for mean 2: e^-2 (1 + 2)
+        Cmd.Run("pd=poissondistribution(2,1)")
+        Assert.Equal(3 * Math.Exp(-2), Cmd.Matrix("pd")(0, 0), 6)
+    End Sub
+
+    <Fact>
     Public Sub ComplexNumberEquations()
         ' x^2 + 4 = 0 from the start 1+1i: x = 2i
         Cmd.Run("pz=pluralsolveequation(""x^2+4"",""x"")")
