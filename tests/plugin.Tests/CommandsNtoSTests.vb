@@ -209,6 +209,9 @@ Public Class CommandsNtoSTests
         Assert.DoesNotMatch("1\.0+\s+2\.0+\s+3\.0+\s+4\.0+\s+5\.0+\s+6\.0+", Cmd.Run("randshuff(rq,3)"))
         Assert.Matches("1\.0+\s+2\.0+\s+3\.0+\s+4\.0+\s+5\.0+\s+6\.0+", Cmd.Run("randshuffinv(rq,3)"))
         Assert.Contains("第1个参数不能小于1", Cmd.Run("rand(0)"))
+        ' 30 integers from 0..100: whole numbers, also where the range is split about a moved middle
+        Cmd.Run("ri=randint(30,0,100,10,5)")
+        Assert.All(Cmd.Matrix("ri").Cast(Of Double), Sub(x) Assert.Equal(Math.Round(x), x))
     End Sub
 
     <Fact>
