@@ -320,6 +320,13 @@ Public Class CommandsNtoSTests
     End Sub
 
     <Fact>
+    Public Sub FixedPointIterationOfASystem()
+        ' x = (x + 2) / 2 and y = 3 from 0: y is settled after one pass, x only at 2
+        Cmd.Run("si=solverootiteration(""(x+2)/2,3"",""x,y"",0)")
+        Assert.Equal(2, Cmd.Matrix("si")(0, 0), 6) : Assert.Equal(3, Cmd.Matrix("si")(0, 1), 6)
+    End Sub
+
+    <Fact>
     Public Sub SortingAndStandardising()
         Dim r = Cmd.Run("[ss,si]=sort([3,1,2])")
         Assert.Matches("ss =\s+\[\s*1\.0+\s+2\.0+\s+3\.0+", r)
