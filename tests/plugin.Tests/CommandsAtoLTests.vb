@@ -391,6 +391,8 @@ Public Class CommandsAtoLTests
         ' the plane z = 0 is parallel to the x axis and never meets it
         Cmd.Run("ga=[2,0,0]") : Cmd.Run("gb=[0,0,0]") : Cmd.Run("gc=[4,1,2]") : Cmd.Run("ge=[3,0,2]")
         Cmd.Run("gs=geolinespace(ga,gb,gc,ge)") : Near(2, Cmd.Matrix("gs")(0, 0))
+        ' the x axis and the line through (0,1,1) along y, at right angles
+        Cmd.Run("gp=geolinespace(ga,gb,[0,2,1],[0,1,1])") : Near(1, Cmd.Matrix("gp")(0, 0))
         Cmd.Run("gf=[1,1,0]") : Cmd.Run("gh=[0,1,0]")
         Assert.Contains("2直线没有交点", Cmd.Run("geolineinter(ga,gb,gf,gh)"))
     End Sub
