@@ -162,6 +162,13 @@ Public Class CommandsNtoSTests
     End Sub
 
     <Fact>
+    Public Sub AmountInCapitalNumerals()
+        ' 2.999 rounds up to 3 yuan; 10^16 is a fifth 4-digit group, one 亿亿
+        Assert.Contains("叁元整 = 3", Cmd.Run("rmbinword(2.999)"))
+        Assert.Contains("壹亿亿元整 = 10000000000000000", Cmd.Run("rmbinword(10000000000000000)"))
+    End Sub
+
+    <Fact>
     Public Sub SoundWaveFile()
         Dim f = Temp("sound.wav")
         Assert.Matches("正在播放|声音文件已生成", Cmd.Run("playvolice([0,0.5,-1],8000,16,1,""" & f & """)"))
