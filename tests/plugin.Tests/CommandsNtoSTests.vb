@@ -219,6 +219,8 @@ Public Class CommandsNtoSTests
         ' 30 integers from 0..100: whole numbers, also where the range is split about a moved middle
         Cmd.Run("ri=randint(30,0,100,10,5)")
         Assert.All(Cmd.Matrix("ri").Cast(Of Double), Sub(x) Assert.Equal(Math.Round(x), x))
+        ' type 4 draws from the ten digits and the capitals, one character each
+        Assert.Matches("(?m)^rsy = [0-9A-Z]{3000}\r?$", Cmd.Run("rsy=randsym(3000,"""",4)"))
     End Sub
 
     <Fact>
