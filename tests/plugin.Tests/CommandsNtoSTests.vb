@@ -365,6 +365,16 @@ Public Class CommandsNtoSTests
     End Sub
 
     <Fact>
+    Public Sub ReadingBinaryDataSkipsTheFirstOfTwoSameNames()
+        Dim bin = Temp("data.bin")
+        Cmd.Run("savetobin(""" & bin & """,[1,2],[3,4],[5])")
+        Cmd.Run("[sb,sb,rb]=readfrombin(""" & bin & """,[1,2,1,2,1,1])")
+        IO.File.Delete(bin)
+        Assert.Equal(New Double() {3, 4}, Cmd.Matrix("sb").Cast(Of Double).ToArray)
+        Assert.Equal(5.0, Cmd.Matrix("rb")(0, 0))
+    End Sub
+
+    <Fact>
     Public Sub RunningFilesAndComObjects()
         ' CreateObject makes the class of that name; its methods run from the command line
         Cmd.Run("ht=objcreatecom(""System.Collections.Hashtable"")")
