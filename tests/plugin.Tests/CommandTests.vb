@@ -14,6 +14,7 @@ Public Class CommandTests
     <InlineData("asinh(1)", "0.88137358")>
     <InlineData("expsign(1)", "1.71828182")>
     <InlineData("hypergeometric1f1(1,2,0.5)", "1.29744254")>
+    <InlineData("hypergeometric_mfn([-1,2,3],[4,5],[1,2])", "0.40000000")>
     <InlineData("lngamma(10)", "12.8018274")>
     <InlineData("normaldf(0)", "0.5000")>
     <InlineData("polylegendre(3,0.5)", "-0.4375")>
