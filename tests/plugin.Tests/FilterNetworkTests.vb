@@ -142,6 +142,16 @@ Public Class FilterNetworkTests
     End Sub
 
     <Fact>
+    Public Sub NetworkOfOneInputGivesEveryOutput()
+        Cmd.Run("n1in=netcreatelayer("""",1)")
+        Cmd.Run("n1out=netcreateconnectlayer(n1in,""copy"",3)")
+        Cmd.Run("n1w=netcreatework()")
+        Assert.Contains("1.0000", Cmd.Run("networkinit(n1w,n1in,n1out)"))
+        Cmd.Run("n1p=networkpredict(n1w,2)")
+        Assert.Equal(3, Cmd.Matrix("n1p").Length)
+    End Sub
+
+    <Fact>
     Public Sub SvmSeparatesTwoClasses()
         Cmd.Run("svx=[0,0;1,0;0,1;3,3;4,3;3,4]")
         Cmd.Run("svy=[-1;-1;-1;1;1;1]")
