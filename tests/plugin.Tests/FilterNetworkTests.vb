@@ -73,6 +73,27 @@ Public Class FilterNetworkTests
     End Sub
 
     <Fact>
+    Public Sub FirOrderComesBackAfterANormalizedFilter()
+        Cmd.Run("firo=ones(40,1)*[2,0]")
+        Dim f = Cmd.Open(Of Global.plugin.FormFIR)(Cmd.Main().ToolStripButton_FIR)
+        Try
+            f.ComboBox_Var.SelectedItem = "firo"
+            f.NumericUpDown_FilterNum.Value = 20
+            f.ComboBox_Method.SelectedIndex = 1                         ' IIR, order 1
+            f.NumericUpDown_FilterNum.Value = 1
+            f.ComboBox_Method.SelectedIndex = 0                         ' FIR again: 20
+            WaitDrawn(f)
+            f.ComboBox_Method.SelectedIndex = 7                         ' 均值滤波, then back to FIR
+            f.ComboBox_Filter2.SelectedIndex = 0
+            WaitDrawn(f)
+            Assert.Equal(20D, f.NumericUpDown_FilterNum.Value)
+        Finally
+            WaitDrawn(f)
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SmoothingFiltersOfATypedSignal()
         Cmd.Run("smx=[0;0;0;6;0;0;0;3;3;3]")
         Dim f = Cmd.Open(Of Global.plugin.FormFIR)(Cmd.Main().ToolStripButton_FIR)
