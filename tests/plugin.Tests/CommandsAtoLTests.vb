@@ -195,6 +195,7 @@ Public Class CommandsAtoLTests
                             Dim buf(4095) As Byte
                             s.ReadTimeout = 3000
                             s.Read(buf, 0, buf.Length)
+                            If Text.Encoding.ASCII.GetString(buf).Contains("/slow") Then Threading.Thread.Sleep(500)
                             Dim head = Text.Encoding.ASCII.GetBytes($"HTTP/1.0 200 OK{vbCrLf}Content-Length: {body.Length}{vbCrLf}Connection: close{vbCrLf}{vbCrLf}")
                             s.Write(head, 0, head.Length) : s.Write(body, 0, body.Length)
                         End Using
@@ -220,6 +221,18 @@ Public Class CommandsAtoLTests
             ' the text of a page, from the same server
             Assert.Contains("wt = downloaded", Cmd.Run($"wt=gettextfromurl(""http://127.0.0.1:{port}/p.txt"")"))
             Assert.Contains("第1个参数必须为下载对象", Cmd.Run("downloadinfo(di)"))
+            ' Paused in its first file and continued, a batch still fetches all its files.
+            Cmd.Run($"su=symvectorcreate(""http://127.0.0.1:{port}/slow1.txt"",""http://127.0.0.1:{port}/slow2.txt"",""http://127.0.0.1:{port}/slow3.txt"")")
+            Cmd.Run($"ds=downloadfile(su,""{d}"",1,""0"")")
+            Cmd.Run("downloadpause(ds)")
+            Cmd.Run("downloadcontinue(ds)")
+            sw.Restart()
+            Do
+                Application.DoEvents() : Threading.Thread.Sleep(50)
+                Cmd.Run("di=downloadinfo(ds)")
+                info = Cmd.Matrix("di")
+            Loop Until info(0, 1) + info(0, 2) >= 3 OrElse sw.ElapsedMilliseconds > 15000
+            NearAll({3, 3, 0}, info, 0)
         Finally
             srv.Stop()
             Directory.Delete(d, True)
