@@ -83,6 +83,19 @@ Public Class CommandsTtoXAndSymbolicTests
                     While server.IsListening
                         Dim c = server.GetContext()
                         Dim body = New StreamReader(c.Request.InputStream).ReadToEnd()
+                        If c.Request.Url.AbsolutePath = "/gz" Then
+                            ' gbk text, gzipped, as a server may send it
+                            c.Response.ContentType = "text/plain; charset=gbk"
+                            c.Response.AddHeader("Content-Encoding", "gzip")
+                            Dim ms As New MemoryStream
+                            Using z As New Compression.GZipStream(ms, Compression.CompressionMode.Compress, True)
+                                Dim t = Text.Encoding.GetEncoding("gbk").GetBytes("中文")
+                                z.Write(t, 0, t.Length)
+                            End Using
+                            c.Response.OutputStream.Write(ms.ToArray, 0, CInt(ms.Length))
+                            c.Response.Close()
+                            Continue While
+                        End If
                         c.Response.AppendCookie(New Cookie("sid", "42"))
                         Dim b = Text.Encoding.UTF8.GetBytes(c.Request.HttpMethod & " " & c.Request.Url.Query & body & " " & c.Request.Headers("X-Tag") & " " & c.Request.Headers("Cookie"))
                         c.Response.OutputStream.Write(b, 0, b.Length)
@@ -106,6 +119,9 @@ Public Class CommandsTtoXAndSymbolicTests
             Assert.Contains("[ 1.00000000000000 ]", Cmd.Run("webrunpost(wq,""b=2"")"))
             Assert.Contains("POST b=2 abc sid=42", Cmd.Run("webgetresponsetext(wq)"))
             Assert.Contains("第1个参数必须为Web对象", Cmd.Run("webgeturi(wnone)"))
+            Cmd.Run("webseturi(wq,""http://127.0.0.1:" & port & "/gz"")")
+            Assert.Contains("[ 1.00000000000000 ]", Cmd.Run("webrunget(wq,"""")"))
+            Assert.Contains("中文", Cmd.Run("webgetresponsetext(wq)"))
         Finally
             server.Stop() : server.Close()
             serve.Join(2000)
