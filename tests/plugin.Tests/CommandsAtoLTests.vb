@@ -195,6 +195,7 @@ Public Class CommandsAtoLTests
                             Dim buf(4095) As Byte
                             s.ReadTimeout = 3000
                             s.Read(buf, 0, buf.Length)
+                            If Text.Encoding.ASCII.GetString(buf).Contains("/slow") Then Threading.Thread.Sleep(500)
                             Dim head = Text.Encoding.ASCII.GetBytes($"HTTP/1.0 200 OK{vbCrLf}Content-Length: {body.Length}{vbCrLf}Connection: close{vbCrLf}{vbCrLf}")
                             s.Write(head, 0, head.Length) : s.Write(body, 0, body.Length)
                         End Using
@@ -220,6 +221,18 @@ Public Class CommandsAtoLTests
             ' the text of a page, from the same server
             Assert.Contains("wt = downloaded", Cmd.Run($"wt=gettextfromurl(""http://127.0.0.1:{port}/p.txt"")"))
             Assert.Contains("第1个参数必须为下载对象", Cmd.Run("downloadinfo(di)"))
+            ' Paused in its first file and continued, a batch still fetches all its files.
+            Cmd.Run($"su=symvectorcreate(""http://127.0.0.1:{port}/slow1.txt"",""http://127.0.0.1:{port}/slow2.txt"",""http://127.0.0.1:{port}/slow3.txt"")")
+            Cmd.Run($"ds=downloadfile(su,""{d}"",1,""0"")")
+            Cmd.Run("downloadpause(ds)")
+            Cmd.Run("downloadcontinue(ds)")
+            sw.Restart()
+            Do
+                Application.DoEvents() : Threading.Thread.Sleep(50)
+                Cmd.Run("di=downloadinfo(ds)")
+                info = Cmd.Matrix("di")
+            Loop Until info(0, 1) + info(0, 2) >= 3 OrElse sw.ElapsedMilliseconds > 15000
+            NearAll({3, 3, 0}, info, 0)
         Finally
             srv.Stop()
             Directory.Delete(d, True)
@@ -387,6 +400,14 @@ Public Class CommandsAtoLTests
         Cmd.Run("[px,py]=getregularpolygonxy(4,2,1,1)")
         NearAll({3, 1, -1, 1}, Cmd.Matrix("px"), 0.000000000001) : NearAll({1, 3, 1, -1}, Cmd.Matrix("py"), 0.000000000001)
         Assert.Contains("第2个参数必须为2x2或2x3的矩阵", Cmd.Run("geolinedistance(l1,[1,2,3])"))
+        ' the x axis and the line through (3,0,2) along (1,1,0): skew, two apart in z; y = 1 in
+        ' the plane z = 0 is parallel to the x axis and never meets it
+        Cmd.Run("ga=[2,0,0]") : Cmd.Run("gb=[0,0,0]") : Cmd.Run("gc=[4,1,2]") : Cmd.Run("ge=[3,0,2]")
+        Cmd.Run("gs=geolinespace(ga,gb,gc,ge)") : Near(2, Cmd.Matrix("gs")(0, 0))
+        ' the x axis and the line through (0,1,1) along y, at right angles
+        Cmd.Run("gp=geolinespace(ga,gb,[0,2,1],[0,1,1])") : Near(1, Cmd.Matrix("gp")(0, 0))
+        Cmd.Run("gf=[1,1,0]") : Cmd.Run("gh=[0,1,0]")
+        Assert.Contains("2直线没有交点", Cmd.Run("geolineinter(ga,gb,gf,gh)"))
     End Sub
 
     <Fact>
@@ -434,6 +455,16 @@ Public Class CommandsAtoLTests
         Cmd.Run("[rc,rr]=linereg(rx,ry)")
         NearAll({0.5, 2.3}, Cmd.Matrix("rc")) : Near(132.25 / (5 * 26.75), Cmd.Matrix("rr")(0, 0))
         Assert.Contains("第1,2个参数维度不一致", Cmd.Run("linereg(rx,[1,2])"))
+    End Sub
+
+    <Fact>
+    Public Sub LineProg01Backpack()
+        ' (price, volume) (9,6) (5,3) (4,2) (1,4), room 5: the second and third fit, worth 9
+        Cmd.Run("[kv,kx]=lineprog01backpack([9,5,4,1],[6,3,2,4],5)")
+        Near(9, Cmd.Matrix("kv")(0, 0)) : NearAll({0, 1, 1, 0}, Cmd.Matrix("kx"))
+        ' (20,20) (13,14) (18,20) (26,30), room 45: the second and fourth fit, worth 39
+        Cmd.Run("[kw,ky]=lineprog01backpack([20,13,18,26],[20,14,20,30],45)")
+        Near(39, Cmd.Matrix("kw")(0, 0)) : NearAll({0, 1, 0, 1}, Cmd.Matrix("ky"))
     End Sub
 
     <Fact>

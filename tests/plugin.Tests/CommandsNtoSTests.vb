@@ -111,10 +111,21 @@ Public Class CommandsNtoSTests
         Assert.Matches("1\.0+\s+-6\.0+\s+11\.0+\s+-6\.0+", Cmd.Run("polycreate([1,2,3])"))
         Assert.Matches("-6\.0+\s+6\.0+", Cmd.Run("polyvalue([1,-6,11,-6],[0,4])"))
         Assert.Contains("(x-1)*(x-2)*(x-3)", Cmd.Run("polyroot([1,-6,11,-6])"))
+        ' complex roots 0 ± 2i give x^2 + 4; a leading coefficient 2 is taken out of every term
+        Assert.Contains("(x^2+0*x+4)", Cmd.Run("polyroot([1,0,4])"))
+        Assert.Contains("2*(x-2)*(x-1)", Cmd.Run("polyroots2([2,-6,4])"))
+        Assert.Contains("2*(x^2+4)", Cmd.Run("polyroots2([2,0,8])"))
         ' x + 2 plus x^2, and (x^2 - 1) / (x + 1) = x - 1
         Assert.Matches("1\.0+\s+1\.0+\s+2\.0+", Cmd.Run("polyadd([1,2],[1,0,0])"))
         Assert.Matches("1\.0+\s+-1\.0+", Cmd.Run("polydiv([1,0,-1],[1,1])"))
         Assert.Contains("第2个参数不能为零多项式", Cmd.Run("polydiv([1,0,-1],[0])"))
+    End Sub
+
+    <Fact>
+    Public Sub PoissonDistributionIsTheCdf()
+        ' P(X <= 1) for mean 2: e^-2 (1 + 2)
+        Cmd.Run("pd=poissondistribution(2,1)")
+        Assert.Equal(3 * Math.Exp(-2), Cmd.Matrix("pd")(0, 0), 6)
     End Sub
 
     <Fact>
@@ -148,6 +159,13 @@ Public Class CommandsNtoSTests
         ' cumulative: 15000*3% = 450, 30000 -> 900, 45000 -> 1080+900 = 1980
         Assert.Matches("450\.0+\s+450\.0+\s+1080\.0+", Cmd.Run("paytaxsum([20000,20000,20000])"))
         Assert.Contains("第1个参数不能小于0", Cmd.Run("paytax(-5)"))
+    End Sub
+
+    <Fact>
+    Public Sub AmountInCapitalNumerals()
+        ' 2.999 rounds up to 3 yuan; 10^16 is a fifth 4-digit group, one 亿亿
+        Assert.Contains("叁元整 = 3", Cmd.Run("rmbinword(2.999)"))
+        Assert.Contains("壹亿亿元整 = 10000000000000000", Cmd.Run("rmbinword(10000000000000000)"))
     End Sub
 
     <Fact>
@@ -187,6 +205,7 @@ Public Class CommandsNtoSTests
         Dim r = Cmd.Run("randlcg(3,0,1,3,7,0)")
         Assert.Contains("0.42857142", r) : Assert.Contains("0.28571428", r) : Assert.Contains("0.85714285", r)
         Assert.Matches("0\.50+\s+0\.250+\s+0\.750+\s+0\.1250+", Cmd.Run("randhalton(4)"))
+        Assert.Matches("0\.50+\s+0\.250+\s+0\.750+\s+0\.1250+", Cmd.Run("randhalton(4,2)"))
         Cmd.Run("rn=randnorm(10,0.001,5)")
         Dim vals = Cmd.Matrix("rn").Cast(Of Double).ToList
         Assert.Equal(5, vals.Count)
@@ -197,6 +216,11 @@ Public Class CommandsNtoSTests
         Assert.DoesNotMatch("1\.0+\s+2\.0+\s+3\.0+\s+4\.0+\s+5\.0+\s+6\.0+", Cmd.Run("randshuff(rq,3)"))
         Assert.Matches("1\.0+\s+2\.0+\s+3\.0+\s+4\.0+\s+5\.0+\s+6\.0+", Cmd.Run("randshuffinv(rq,3)"))
         Assert.Contains("第1个参数不能小于1", Cmd.Run("rand(0)"))
+        ' 30 integers from 0..100: whole numbers, also where the range is split about a moved middle
+        Cmd.Run("ri=randint(30,0,100,10,5)")
+        Assert.All(Cmd.Matrix("ri").Cast(Of Double), Sub(x) Assert.Equal(Math.Round(x), x))
+        ' type 4 draws from the ten digits and the capitals, one character each
+        Assert.Matches("(?m)^rsy = [0-9A-Z]{3000}\r?$", Cmd.Run("rsy=randsym(3000,"""",4)"))
     End Sub
 
     <Fact>
@@ -305,6 +329,13 @@ Public Class CommandsNtoSTests
     End Sub
 
     <Fact>
+    Public Sub FixedPointIterationOfASystem()
+        ' x = (x + 2) / 2 and y = 3 from 0: y is settled after one pass, x only at 2
+        Cmd.Run("si=solverootiteration(""(x+2)/2,3"",""x,y"",0)")
+        Assert.Equal(2, Cmd.Matrix("si")(0, 0), 6) : Assert.Equal(3, Cmd.Matrix("si")(0, 1), 6)
+    End Sub
+
+    <Fact>
     Public Sub SortingAndStandardising()
         Dim r = Cmd.Run("[ss,si]=sort([3,1,2])")
         Assert.Matches("ss =\s+\[\s*1\.0+\s+2\.0+\s+3\.0+", r)
@@ -331,6 +362,16 @@ Public Class CommandsNtoSTests
         Assert.Contains("sp3, = [", saved) : Assert.Contains("2.5", saved)
         Assert.Contains("第2个参数必须是n*3的矩阵", Cmd.Run("savepointtoply(""" & ply & """,[1,2])"))
         Assert.False(IO.File.Exists(ply))
+    End Sub
+
+    <Fact>
+    Public Sub ReadingBinaryDataSkipsTheFirstOfTwoSameNames()
+        Dim bin = Temp("data.bin")
+        Cmd.Run("savetobin(""" & bin & """,[1,2],[3,4],[5])")
+        Cmd.Run("[sb,sb,rb]=readfrombin(""" & bin & """,[1,2,1,2,1,1])")
+        IO.File.Delete(bin)
+        Assert.Equal(New Double() {3, 4}, Cmd.Matrix("sb").Cast(Of Double).ToArray)
+        Assert.Equal(5.0, Cmd.Matrix("rb")(0, 0))
     End Sub
 
     <Fact>

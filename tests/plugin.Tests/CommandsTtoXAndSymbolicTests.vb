@@ -60,6 +60,13 @@ Public Class CommandsTtoXAndSymbolicTests
         Assert.Contains("4.0500000000", r) : Assert.Contains("3.9500000000", r) : Assert.Contains("8.1000000000", r)
         Assert.DoesNotContain("4.1000000000", r)
         Assert.Contains("第2个参数有误", Cmd.Run("wavelet1d_create(wd,""nofilter"")"))
+        ' 5 values against a low filter 1, 10, 100, 1000: the kept tail outputs are
+        ' 3·1000 + 4·100 + 5·10 and 5·1000.
+        Cmd.Run("wf=[1,1,0,0;10,1,0,0;100,1,0,0;1000,1,0,0]")
+        Cmd.Run("wv=wavelet1d_create([1,2,3,4,5],wf)")
+        Cmd.Run("wavelet1d_decomposition(wv,1)")
+        Dim low1 = Cmd.Run("wavelet1d_getlowdata(wv,1)")
+        Assert.Contains("3450.00000000000", low1) : Assert.Contains("5000.00000000000", low1)
     End Sub
 
     <Fact>
@@ -76,6 +83,19 @@ Public Class CommandsTtoXAndSymbolicTests
                     While server.IsListening
                         Dim c = server.GetContext()
                         Dim body = New StreamReader(c.Request.InputStream).ReadToEnd()
+                        If c.Request.Url.AbsolutePath = "/gz" Then
+                            ' gbk text, gzipped, as a server may send it
+                            c.Response.ContentType = "text/plain; charset=gbk"
+                            c.Response.AddHeader("Content-Encoding", "gzip")
+                            Dim ms As New MemoryStream
+                            Using z As New Compression.GZipStream(ms, Compression.CompressionMode.Compress, True)
+                                Dim t = Text.Encoding.GetEncoding("gbk").GetBytes("中文")
+                                z.Write(t, 0, t.Length)
+                            End Using
+                            c.Response.OutputStream.Write(ms.ToArray, 0, CInt(ms.Length))
+                            c.Response.Close()
+                            Continue While
+                        End If
                         c.Response.AppendCookie(New Cookie("sid", "42"))
                         Dim b = Text.Encoding.UTF8.GetBytes(c.Request.HttpMethod & " " & c.Request.Url.Query & body & " " & c.Request.Headers("X-Tag") & " " & c.Request.Headers("Cookie"))
                         c.Response.OutputStream.Write(b, 0, b.Length)
@@ -99,6 +119,9 @@ Public Class CommandsTtoXAndSymbolicTests
             Assert.Contains("[ 1.00000000000000 ]", Cmd.Run("webrunpost(wq,""b=2"")"))
             Assert.Contains("POST b=2 abc sid=42", Cmd.Run("webgetresponsetext(wq)"))
             Assert.Contains("第1个参数必须为Web对象", Cmd.Run("webgeturi(wnone)"))
+            Cmd.Run("webseturi(wq,""http://127.0.0.1:" & port & "/gz"")")
+            Assert.Contains("[ 1.00000000000000 ]", Cmd.Run("webrunget(wq,"""")"))
+            Assert.Contains("中文", Cmd.Run("webgetresponsetext(wq)"))
         Finally
             server.Stop() : server.Close()
             serve.Join(2000)
@@ -273,6 +296,7 @@ Public Class CommandsTtoXAndSymbolicTests
         Assert.Contains("= 5*x*y-y", Cmd.Run("symmatrixtostring(""2*x*y+3*y*x-y"")"))
         Assert.Contains("= x*y", Cmd.Run("symmatrixtostring(""x^2*y/x"")"))
         Assert.Contains("表达式有误x^2+", Cmd.Run("symmatrixtostring(""x^2+"")"))
+        Assert.Contains("= sin(x)+2*y", Cmd.Run("symmatrixtostring(""Sin(X)+2*Y"")"))
     End Sub
 
     <Fact>

@@ -73,6 +73,27 @@ Public Class FilterNetworkTests
     End Sub
 
     <Fact>
+    Public Sub FirOrderComesBackAfterANormalizedFilter()
+        Cmd.Run("firo=ones(40,1)*[2,0]")
+        Dim f = Cmd.Open(Of Global.plugin.FormFIR)(Cmd.Main().ToolStripButton_FIR)
+        Try
+            f.ComboBox_Var.SelectedItem = "firo"
+            f.NumericUpDown_FilterNum.Value = 20
+            f.ComboBox_Method.SelectedIndex = 1                         ' IIR, order 1
+            f.NumericUpDown_FilterNum.Value = 1
+            f.ComboBox_Method.SelectedIndex = 0                         ' FIR again: 20
+            WaitDrawn(f)
+            f.ComboBox_Method.SelectedIndex = 7                         ' 均值滤波, then back to FIR
+            f.ComboBox_Filter2.SelectedIndex = 0
+            WaitDrawn(f)
+            Assert.Equal(20D, f.NumericUpDown_FilterNum.Value)
+        Finally
+            WaitDrawn(f)
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SmoothingFiltersOfATypedSignal()
         Cmd.Run("smx=[0;0;0;6;0;0;0;3;3;3]")
         Dim f = Cmd.Open(Of Global.plugin.FormFIR)(Cmd.Main().ToolStripButton_FIR)
@@ -139,6 +160,16 @@ Public Class FilterNetworkTests
         Dim r = Cmd.Run("networkpredict(nw,[4;5])")
         Assert.Contains("8.99", r) : Assert.Contains("10.99", r)
         Assert.Contains("第2个参数与第1个参数维度不匹配", Cmd.Run("networkpredict(nw,[1,2])"))
+    End Sub
+
+    <Fact>
+    Public Sub NetworkOfOneInputGivesEveryOutput()
+        Cmd.Run("n1in=netcreatelayer("""",1)")
+        Cmd.Run("n1out=netcreateconnectlayer(n1in,""copy"",3)")
+        Cmd.Run("n1w=netcreatework()")
+        Assert.Contains("1.0000", Cmd.Run("networkinit(n1w,n1in,n1out)"))
+        Cmd.Run("n1p=networkpredict(n1w,2)")
+        Assert.Equal(3, Cmd.Matrix("n1p").Length)
     End Sub
 
     <Fact>
@@ -231,6 +262,17 @@ Public Class FilterNetworkTests
                 Assert.Single(d.Texts)
                 Assert.StartsWith(": 最近ID为3, 距离:", d.Texts(0))
                 Assert.Equal(0.1, Double.Parse(d.Texts(0).Split(":"c).Last()), 1)
+            End Using
+            ' A display range that is one point on both axes is refused.
+            Using d As New Dialogs(Function(dlg As Form)
+                                       Dim box = dlg.Controls.OfType(Of TextBox).FirstOrDefault
+                                       If box Is Nothing Then Return False
+                                       box.Text = "5, 5, 5, 5"
+                                       dlg.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "OK").PerformClick()
+                                       Return True
+                                   End Function)
+                f.显示范围ToolStripMenuItem.PerformClick()
+                Assert.Contains("出错: 参数有误", d.Texts)
             End Using
         Finally
             f.Close()

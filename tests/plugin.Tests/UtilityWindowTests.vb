@@ -119,6 +119,14 @@ Public Class UtilityWindowTests
             For Each el In CType(Field(f, "Element"), Global.plugin.Class_FEM_Element())
                 Assert.Equal({0.001, 1, 1, 0.5}, {el.Strain_X, el.Stress_X, el.StressMisses, el.StressMaxShear}.Select(Function(v) Math.Round(v, 9)))
             Next
+            ' A thickness still being typed ("1e", which the filter keeps) is refused, not converted.
+            Using dl As New Dialogs()
+                f.TabControl1.SelectedIndex = 0
+                f.TextBox_Thickss.Text = "1e"
+                f.Button_Run.PerformClick()
+                Assert.True(WaitFor(Function() dl.Texts.Count > 0))
+                Assert.Contains("请填写模型厚度", dl.Texts(0))
+            End Using
         Finally
             f.Close()
             Directory.Delete(d, True)
@@ -274,6 +282,20 @@ Public Class UtilityWindowTests
                 menu.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "导入").PerformClick()
                 Assert.True(WaitFor(Function() dl.Texts.Any(Function(t) t.Contains("数据文件有误"))))
             End Using
+            ' A map file whose header is right but whose data breaks off is refused too.
+            File.WriteAllBytes(bad, {20, 20, 12, 19, 0, 1})
+            Using dl As New Dialogs(PickFile(bad))
+                menu.Items.Cast(Of ToolStripItem).Single(Function(i) i.Text = "导入").PerformClick()
+                Assert.True(WaitFor(Function() dl.Texts.Any(Function(t) t.Contains("数据文件有误"))))
+            End Using
+            ' Dragging the empty panel moves the picture, also after a pause longer than 64 ms.
+            Dim left0 = pic.Left
+            Cursor.Position = panel.PointToScreen(New Point(2, 2))
+            Raise(panel, "OnMouseDown", Mouse(2, 2))
+            Threading.Thread.Sleep(100)
+            MoveTo(panel, 32, 2)
+            Raise(panel, "OnMouseUp", Mouse(32, 2))
+            Assert.Equal(left0 + 30, pic.Left)
         Finally
             f.Close()
             Directory.Delete(d, True)
@@ -522,6 +544,9 @@ Public Class UtilityWindowTests
             For i = 0 To 8
                 Assert.Equal(solution(i), String.Concat(Enumerable.Range(0, 9).Select(Function(j) cells(i, j).Text)))
             Next
+            ' A 0 typed into a cell is no digit of the game: the cell stays empty.
+            cells(0, 2).Text = "0"
+            Assert.Equal("", cells(0, 2).Text)
             ' Two 5s in the first row cannot be solved.
             cells(0, 2).Text = "5"
             For j = 3 To 8 : cells(0, j).Text = "" : Next
@@ -585,6 +610,40 @@ Public Class UtilityWindowTests
             Assert.Contains("可见:True", root)
         Finally
             f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CaptureListsEachChildWindowOnce()
+        ' A panel holding a panel holding a button: the point looked at is the outer panel's free corner.
+        Dim w As New Form With {.Width = 300, .Height = 200, .TopMost = True}
+        Dim outer As New Panel With {.Dock = DockStyle.Fill}
+        Dim inner As New Panel With {.Left = 100, .Top = 60, .Width = 120, .Height = 80}
+        Dim btn As New Button With {.Text = "b"}
+        inner.Controls.Add(btn) : outer.Controls.Add(inner) : w.Controls.Add(outer)
+        w.Show()
+        Application.DoEvents()
+        Dim f = Cmd.Open(Of Global.plugin.FormCapture)(Cmd.Main().ToolStripMenuItem20)
+        Try
+            f.Button_cap.PerformClick()
+            Application.DoEvents()
+            Dim p = outer.PointToScreen(New Point(20, 20))
+            MoveTo(f.PictureBox_, p.X + 20, p.Y + 20)
+            f.PictureBox_.Capture = True
+            Raise(f.PictureBox_, "OnClick", EventArgs.Empty)
+            Dim texts As New List(Of String)
+            Dim walk As Action(Of TreeNodeCollection) = Sub(ns)
+                                                            For Each n As TreeNode In ns
+                                                                texts.Add(n.Text.Substring(0, n.Text.IndexOf(","c)))
+                                                                walk(n.Nodes)
+                                                            Next
+                                                        End Sub
+            walk(f.TreeView_.Nodes)
+            Assert.Contains("句柄:" & btn.Handle.ToString(), texts)
+            Assert.Equal(texts.Count, texts.Distinct().Count())
+        Finally
+            f.Close()
+            w.Close()
         End Try
     End Sub
 
