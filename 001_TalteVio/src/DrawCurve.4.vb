@@ -248,15 +248,8 @@ Partial Public Class DrawCurve
         LineType(p.Pen, Type_)
         ' Style code 128 means no line: the pen style is applied but the line is marked hidden.
         p.IsShowLine = (Type_ <> 128)
-        ' Redrawn directly, because updateDraw would skip a curve whose line was just hidden.
-        If IsShowLabel Then
-            DrawLabel()
-        End If
-        AllCall()
-        If IsSelectArea Then
-            DrawSelect()
-        End If
-        UpData()
+        ' Forced, because updateDraw would skip a curve whose line was just hidden.
+        updateDraw(p, True)
     End Sub
 
 
@@ -599,10 +592,10 @@ Partial Public Class DrawCurve
     End Sub
 
 
-    Private Sub updateDraw(ByRef p As ClassLine)
+    Private Sub updateDraw(ByRef p As ClassLine, Optional force As Boolean = False)
         ' When neither the line nor the markers are visible, nothing of this curve is on screen,
-        ' so the redraw is skipped.
-        If p.IsShowLine Or p.IsShowDataPoint Then
+        ' so the redraw is skipped unless it is forced.
+        If force Or p.IsShowLine Or p.IsShowDataPoint Then
             If IsShowLabel Then
                 DrawLabel()
             End If
