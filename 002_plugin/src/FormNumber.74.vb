@@ -122,6 +122,7 @@ Partial Public Class FormNumber
       f.vForm = Me
       f.vRes = res_
       f.ShowDialog()
+      f.Dispose()
       If res_.ok Then
          ShowMatrix(res_.data2D, 0)
       Else
