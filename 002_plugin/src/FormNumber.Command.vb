@@ -70,12 +70,13 @@ Partial Public Class FormNumber
             ' The handler must be attached before BeginOutputReadLine, or early lines are lost.
             AddHandler p.OutputDataReceived, AddressOf RunCommand_EventHandler
             p.BeginOutputReadLine()
+            Dim errText As System.Threading.Tasks.Task(Of String) = p.StandardError.ReadToEndAsync()
             If isWait = True Then p.WaitForExit()
-            Err = p.ExitCode
+            If p.HasExited Then Err = p.ExitCode
             ' On a nonzero exit code the captured standard output is discarded and replaced by
             ' standard error.
             If Err <> 0 Then
-                Me.History = p.StandardError.ReadToEnd
+                Me.History = errText.Result
             End If
             ' Trailing CRLFs are stripped so the stored value does not end in blank lines.
             Do While Me.History.EndsWith(vbCrLf)
@@ -121,6 +122,7 @@ Partial Public Class FormNumber
                 Return
             End If
             txt = sf.FileName
+            If My.Computer.FileSystem.FileExists(txt) = True Then My.Computer.FileSystem.DeleteFile(txt)
         Else
             ' An existing file is deleted so that Append mode starts from an empty file. A new
             ' path is created empty first, so an unwritable path reports 0 instead of throwing.

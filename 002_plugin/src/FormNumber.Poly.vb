@@ -428,9 +428,9 @@ Partial Public Class FormNumber
         psi.UseShellExecute = False : psi.RedirectStandardOutput = True : psi.RedirectStandardError = True : psi.CreateNoWindow = True
         Try
             Using p As Process = Process.Start(psi)
-                Dim o As String = p.StandardOutput.ReadToEnd, er As String = p.StandardError.ReadToEnd
+                Dim er As Threading.Tasks.Task(Of String) = p.StandardError.ReadToEndAsync(), o As String = p.StandardOutput.ReadToEnd
                 p.WaitForExit()
-                If er.Trim <> "" AndAlso p.ExitCode <> 0 Then DispContant(er.TrimEnd, False) Else ShowSym(o.TrimEnd, 0)
+                If er.Result.Trim <> "" AndAlso p.ExitCode <> 0 Then DispContant(er.Result.TrimEnd, False) Else ShowSym(o.TrimEnd, 0)
             End Using
         Catch ex As Exception
             DispContant("无法运行Python:" & ex.Message, False)
