@@ -74,6 +74,7 @@ Partial Public Class FormNumber
                 DispContant("第2、3个参数不对应", False)
                 Return
             End If
+            If MinX0(0) = "" Then MinX0(0) = (Rand.NextDouble() * 100).ToString()
             If ArryXMax.Length <> 1 Then
                 DispContant("第2、7个参数不对应", False)
                 Return
@@ -320,6 +321,7 @@ Partial Public Class FormNumber
                 DispContant("第2、6个参数不对应", False)
                 Return
             End If
+            If MinX0(0) = "" Then MinX0(0) = (Rand.NextDouble() * 100).ToString()
             If ArryXMax.Length <> 1 Then
                 DispContant("第2、10个参数不对应", False)
                 Return
