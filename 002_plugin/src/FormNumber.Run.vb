@@ -33,9 +33,11 @@ Partial Public Class FormNumber
                 '小波滤波器
                 deep = getSymMatrix(deep)
                 If deep <> "" Then
-                    ' A non-numeric deep makes TryParse set ideep to 0, which targets layer 0
-                    ' instead of all layers; only an empty deep keeps -1.
-                    Integer.TryParse(deep, ideep)
+                    ' A non-numeric deep reports failure and changes no layer; only an empty
+                    ' deep keeps -1.
+                    If Integer.TryParse(deep, ideep) = False Then
+                        Exit Try
+                    End If
                 End If
                 Dim ixMath As Integer = GetMathIndex(filter)
                 If ixMath <> -1 Then
@@ -122,7 +124,6 @@ Partial Public Class FormNumber
                             Do While ws IsNot Nothing
                                 If ws.deep = ideep Then
                                     objflag = 1
-                                    Run_Function.CopyArry(y, ws.rebuildParameterHigh)
                                     Exit Do
                                 Else
                                     ws = ws.nextLayer
