@@ -3,6 +3,7 @@ Public Class FormOptFun
     Dim obj0_ As ModuleExportClass.ClassByOptFunForVibration = Nothing
     Dim obj_ As ModuleExportClass.ClassByOptFunForVibration = Nothing
     Dim objIsSave_ As Boolean = False
+    Dim solver_ As FormRCSolver = Nothing
     Dim gCode_ As String
     Public vSelectIndex As Integer = 0
     Public vMain As FormNumber
@@ -175,14 +176,19 @@ Public Class FormOptFun
     ''' <summary>
     ''' Ownership rule: once exported (objIsSave_), obj_ belongs to the main window and is not
     ''' closed here; only the flag is reset. Otherwise the object is closed before the reference is
-    ''' dropped.
+    ''' dropped, or when the solver window still open for it closes.
     ''' </summary>
     Private Sub freeObject()
         If obj_ Is Nothing Then
             Return
         End If
         If objIsSave_ = False Then
-            obj_.Close()
+            If solver_ IsNot Nothing AndAlso Not solver_.IsDisposed Then
+                Dim old = obj_
+                AddHandler solver_.FormClosed, Sub() old.Close()
+            Else
+                obj_.Close()
+            End If
         Else
             objIsSave_ = False
         End If
@@ -313,6 +319,7 @@ Public Class FormOptFun
         str.AppendLine("  obj(0).CalcError(var)")
         str.AppendLine("End Sub")
         Dim f As New FormRCSolver
+        solver_ = f
         f.setForm(vMain)
         Dim varSize As Integer = obj_.GetVarSize()
         f.vDoneFunPtr = New ModuleFun2.OneFunPtr(AddressOf OptDone)
@@ -332,6 +339,9 @@ Public Class FormOptFun
     Private Sub OptDone()
         ' obj_ is the object the script reached by pointer, so the result reflects the solver's
         ' CalcError calls.
+        If obj_ Is Nothing Then
+            Return
+        End If
         Dim str = obj_.GetResult
         ModuleExportFun.ShowLatex(str, "2D振动-多峰模型")
     End Sub

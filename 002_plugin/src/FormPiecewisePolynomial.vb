@@ -119,7 +119,7 @@ Public Class FormPiecewisePolynomial
 
 
   Dim poly_ As ModuleExportClass.ClassByPiecewisePoly = Nothing,
-    free_ As Boolean = True
+    free_ As Boolean = True, solver_ As FormRCSolver = Nothing
 
   Public vMain As FormNumber
   Private Sub Button_calc_Click(sender As Object, e As EventArgs) Handles Button_calc.Click
@@ -191,9 +191,14 @@ Public Class FormPiecewisePolynomial
 
 
     ' Close the previous object only while this window still owns it. After an export the main
-    ' window holds it, so it must stay alive.
+    ' window holds it, so it must stay alive; a solver window still open for it closes it.
     If free_ And poly_ IsNot Nothing Then
-      poly_.Close()
+      If solver_ IsNot Nothing AndAlso Not solver_.IsDisposed Then
+        Dim old = poly_
+        AddHandler solver_.FormClosed, Sub() old.Close()
+      Else
+        poly_.Close()
+      End If
     End If
 
     poly_ = New ModuleExportClass.ClassByPiecewisePoly
@@ -368,6 +373,7 @@ Public Class FormPiecewisePolynomial
     sBuilder.AppendLine("End Sub")
 
     Dim RunCalc As New FormRCSolver
+    solver_ = RunCalc
     RunCalc.setForm(vMain)
     RunCalc.vDoneFunPtr = New ModuleFun2.OneFunPtr(AddressOf OptDone)
 
