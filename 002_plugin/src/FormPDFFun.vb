@@ -14,6 +14,8 @@ Public Class FormPDFFun
     Private state_ As Byte = 0
     Private vCode_ As String
     Private vLock_ = New Object
+    Private vUpdateLock_ = New Object
+    Private vUpdateThread_ As Threading.Thread = Nothing
 
     Private vIsRun_ As Boolean = False
     Private vOptimizer_ As ClassPDFManger = Nothing
@@ -336,7 +338,7 @@ Public Class FormPDFFun
     Private Sub HideProcess()
         Dim act__ As Action(Of Boolean) = Sub(v As Boolean)
                                               ProgressBar_Process.Hide()
-                                              ContextMenuStrip1.Show()
+                                              ContextMenuStrip1.Enabled = True
                                               Dim h As Integer
                                               h = (ListView_res.Top - ProgressBar_Process.Top) + ListView_res.Height
                                               ListView_res.Top = ProgressBar_Process.Top
@@ -438,8 +440,8 @@ Public Class FormPDFFun
         ' ranking.
         Dim t__ As Threading.Thread = New Threading.Thread(AddressOf Run)
         t__.Start()
-        t__ = New Threading.Thread(AddressOf UpdateThread)
-        t__.Start()
+        vUpdateThread_ = New Threading.Thread(AddressOf UpdateThread)
+        vUpdateThread_.Start()
 
     End Sub
     ''' <summary>
@@ -586,13 +588,15 @@ Public Class FormPDFFun
     End Sub
 
     ''' <summary>
-    ''' Asks the optimizer to stop, then blocks, polling every 64 ms, until Run clears the flag.
+    ''' Asks the optimizer to stop, then polls every 64 ms, still handling messages, until Run clears the flag
+    ''' and UpdateThread, which invokes on this form, has ended.
     ''' </summary>
     Private Sub FormPDFFun_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         If IsRun() Then
             vOptimizer_.StopRun()
             Me.Hide()
-            While (IsRun())
+            While (IsRun() OrElse vUpdateThread_.IsAlive)
+                Application.DoEvents()
                 Threading.Thread.Sleep(64)
             End While
         End If
@@ -656,8 +660,9 @@ Public Class FormPDFFun
                 End Sub
 
         ' The lock keeps Run's final refresh and UpdateThread's refreshes from writing pdf_ and
-        ' pdfEr_ at the same time. IsRun and SetRun wait while a refresh is underway.
-        SyncLock vLock_
+        ' pdfEr_ at the same time. It is separate from the run flag lock, so IsRun and SetRun do
+        ' not wait while a refresh is underway.
+        SyncLock vUpdateLock_
 
             Me.Invoke(setProcess, vOptimizer_.GetProcess())
             ModuleFun4.pdfManger_getSortPDF(vOptimizer_.GetPtr(), pdf_(0), pdfEr_(0))
