@@ -446,6 +446,7 @@ Partial Public Class FormPS
 
             g.DrawImage(p.Bit(p.Bit_Current_Index), 0, 0, w, h)
             g.Save()
+            g.Dispose()
             p.Bit_Current_Index += 1
             p.Bit_Max_Index = p.Bit_Current_Index
 
@@ -478,16 +479,18 @@ Partial Public Class FormPS
             ' outside the bitmap adds no state, but the text settings are still kept.
             x1 = x - p.Left_x : y1 = y - p.Top_y : x2 = CInt(x1 + d.Width) : y2 = CInt(y1 + d.Height)
             If Not (x1 >= p.Bit(p.Bit_Current_Index).Width Or x2 <= 1 Or y1 >= p.Bit(p.Bit_Current_Index).Height Or y2 <= 1) Then
+                g.Dispose()
                 NewBitAddLayer(p, g)
 
-                ' Appended in this order (move (x, y) to the origin, rotate by -angle, move back),
+                ' Appended in this order (move (x1, y1) to the origin, rotate by -angle, move back),
                 ' so the text turns about its anchor.
-                g.TranslateTransform(-x, -y, MatrixOrder.Append)
+                g.TranslateTransform(-x1, -y1, MatrixOrder.Append)
                 g.RotateTransform(-angle, MatrixOrder.Append)
-                g.TranslateTransform(x, y, MatrixOrder.Append)
+                g.TranslateTransform(x1, y1, MatrixOrder.Append)
 
-                g.DrawString(s, tfont, br, x, y, f)
+                g.DrawString(s, tfont, br, x1, y1, f)
             End If
+            g.Dispose()
             TextColor = br : TextAngle = angle : TextFont = tfont : DrawType = 0
             NewDraw()
         Else
@@ -503,7 +506,7 @@ Partial Public Class FormPS
             g.DrawString(s, tfont, br, x, y, f)
 
             If Not (Select_x1 = -1) And Not (Select_x2 = -1) Then
-                g.DrawRectangle(SelectLine, Select_x1, Select_y1, Select_x2 - Select_x1, Select_y2 - Select_y1)
+                g.DrawRectangle(SelectLine, Math.Min(Select_x1, Select_x2), Math.Min(Select_y1, Select_y2), Math.Abs(Select_x2 - Select_x1), Math.Abs(Select_y2 - Select_y1))
             ElseIf Select_P.Length > 2 Then
                 g.DrawPolygon(SelectLine, Select_P)
             End If
@@ -538,6 +541,7 @@ Partial Public Class FormPS
             End If
         Next
         g.Save()
+        g.Dispose()
         ' bit0 keeps the layer composite without any selection outline, so outlines and text
         ' previews are drawn on copies of it.
         bit0 = bmp
@@ -548,9 +552,10 @@ Partial Public Class FormPS
             bmp = New Bitmap(bit0)
             g = Graphics.FromImage(bmp)
             SetHQForGraph(g)
-            g.DrawRectangle(SelectLine, Select_x1, Select_y1, Select_x2 - Select_x1, Select_y2 - Select_y1)
+            g.DrawRectangle(SelectLine, Math.Min(Select_x1, Select_x2), Math.Min(Select_y1, Select_y2), Math.Abs(Select_x2 - Select_x1), Math.Abs(Select_y2 - Select_y1))
 
             g.Save()
+            g.Dispose()
             Image_Is_From_Layer = False
         ElseIf Select_P.Length > 2 Then
             bmp = New Bitmap(bit0)
@@ -559,6 +564,7 @@ Partial Public Class FormPS
             g.DrawPolygon(SelectLine, Select_P)
 
             g.Save()
+            g.Dispose()
             Image_Is_From_Layer = False
         Else
             ' With no selection the composite bit0 itself is shown, and DrawText checks this flag
