@@ -58,6 +58,7 @@ Partial Public Class FormPS
                 With Graphics.FromImage(B)
                     .Clear(DrawLineColor.Color)
                     .Save()
+                    .Dispose()
                 End With
             End If
             ReDim Layer(0)
@@ -154,7 +155,9 @@ Partial Public Class FormPS
                     Dim G As Graphics = Graphics.FromImage(B1)
                     SetHQForGraph(G)
 
-                    G.DrawRectangle(SelectLine, Select_x1, Select_y1, Select_x2 - Select_x1, Select_y2 - Select_y1)
+                    G.DrawRectangle(SelectLine, Math.Min(Select_x1, Select_x2), Math.Min(Select_y1, Select_y2),
+                                    Math.Abs(Select_x2 - Select_x1), Math.Abs(Select_y2 - Select_y1))
+                    G.Dispose()
                     ' Dispose the old preview only when it is a bitmap this form made; while
                     ' Image_Is_From_Layer is set, the picture box shows a layer's own bitmap, and
                     ' disposing it would destroy that layer.
@@ -280,7 +283,8 @@ Partial Public Class FormPS
                     Dim G As Graphics = Nothing
                     NewBitAddLayer(LayerTmp, G)
 
-                    DrawRecgent(Line_x, Line_y, Mouse_x, Mouse_y, G)
+                    DrawRecgent(Line_x - LayerTmp.Left_x, Line_y - LayerTmp.Top_y,
+                                Mouse_x - LayerTmp.Left_x, Mouse_y - LayerTmp.Top_y, G)
                     If LayerTmp.IsVisible Then NewDraw()
                     Line_x = -1
                 End If
@@ -349,7 +353,8 @@ Partial Public Class FormPS
                     Dim G As Graphics = Nothing
                     NewBitAddLayer(LayerTmp, G)
 
-                    DrawPXSBX(Line_x, Line_y, Mouse_x, Mouse_y,
+                    DrawPXSBX(Line_x - LayerTmp.Left_x, Line_y - LayerTmp.Top_y,
+                              Mouse_x - LayerTmp.Left_x, Mouse_y - LayerTmp.Top_y,
                               PingXingSiBianXing_Angle, G, DrawLineColor)
 
                     If LayerTmp.IsVisible Then NewDraw()
@@ -364,7 +369,8 @@ Partial Public Class FormPS
                     Dim G As Graphics = Nothing
                     NewBitAddLayer(LayerTmp, G)
 
-                    DrawDJSBX(Line_x, Line_y, Mouse_x, Mouse_y, DJSBX_r, G, DrawLineColor)
+                    DrawDJSBX(Line_x - LayerTmp.Left_x, Line_y - LayerTmp.Top_y,
+                              Mouse_x - LayerTmp.Left_x, Mouse_y - LayerTmp.Top_y, DJSBX_r, G, DrawLineColor)
 
                     If LayerTmp.IsVisible Then NewDraw()
                     Line_x = -1
@@ -386,10 +392,12 @@ Partial Public Class FormPS
                     SetHQForGraph(G)
 
                     Draw_Test_Length(Line_x, Line_y, Mouse_x, Mouse_y, G)
+                    G.Dispose()
                     If Not Image_Is_From_Layer Then
                         PictureBox_PS.Image.Dispose()
                     End If
                     PictureBox_PS.Image = B1
+                    Image_Is_From_Layer = False
                 Else
                     Line_x = Mouse_x
                     Line_y = Mouse_y
@@ -416,10 +424,12 @@ Partial Public Class FormPS
                     Draw_Test_Angle(LinePoint(0).X, LinePoint(0).Y,
                                      LinePoint(1).X, LinePoint(1).Y,
                                      LinePoint(2).X, LinePoint(2).Y, G)
+                    G.Dispose()
                     If Not Image_Is_From_Layer Then
                         PictureBox_PS.Image.Dispose()
                     End If
                     PictureBox_PS.Image = B1
+                    Image_Is_From_Layer = False
                 Else
                     LinePoint(0).X = Mouse_x
                     LinePoint(0).Y = Mouse_y
@@ -442,10 +452,12 @@ Partial Public Class FormPS
                     SetHQForGraph(G)
 
                     G.DrawLine(DrawLineColor, LinePoint(1), LinePoint(0))
+                    G.Dispose()
                     If Not Image_Is_From_Layer Then
                         PictureBox_PS.Image.Dispose()
                     End If
                     PictureBox_PS.Image = B1
+                    Image_Is_From_Layer = False
                 ElseIf LinePoint(2).X = -1 Then
                     LinePoint(2).X = Mouse_x
                     LinePoint(2).Y = Mouse_y
@@ -458,11 +470,13 @@ Partial Public Class FormPS
                     Draw_Test_Circle(LinePoint(0).X, LinePoint(0).Y,
                      LinePoint(1).X, LinePoint(1).Y,
                      LinePoint(2).X, LinePoint(2).Y, G, isShowCircle_, True, True)
+                    G.Dispose()
 
                     If Not Image_Is_From_Layer Then
                         PictureBox_PS.Image.Dispose()
                     End If
                     PictureBox_PS.Image = B1
+                    Image_Is_From_Layer = False
                 Else
                     LinePoint(0).X = Mouse_x
                     LinePoint(0).Y = Mouse_y
@@ -486,10 +500,12 @@ Partial Public Class FormPS
                     SetHQForGraph(G)
 
                     G.DrawLine(DrawLineColor, LinePoint(1), LinePoint(0))
+                    G.Dispose()
                     If Not Image_Is_From_Layer Then
                         PictureBox_PS.Image.Dispose()
                     End If
                     PictureBox_PS.Image = B1
+                    Image_Is_From_Layer = False
                 ElseIf LinePoint(2).X = -1 Then
                     LinePoint(2).X = Mouse_x
                     LinePoint(2).Y = Mouse_y
@@ -497,9 +513,9 @@ Partial Public Class FormPS
                     Dim G As Graphics = Nothing
                     NewBitAddLayer(LayerTmp, G)
 
-                    Draw_Test_Circle(LinePoint(0).X, LinePoint(0).Y,
-                     LinePoint(1).X, LinePoint(1).Y,
-                     LinePoint(2).X, LinePoint(2).Y, G, True, False, False)
+                    Draw_Test_Circle(LinePoint(0).X - LayerTmp.Left_x, LinePoint(0).Y - LayerTmp.Top_y,
+                     LinePoint(1).X - LayerTmp.Left_x, LinePoint(1).Y - LayerTmp.Top_y,
+                     LinePoint(2).X - LayerTmp.Left_x, LinePoint(2).Y - LayerTmp.Top_y, G, True, False, False)
 
                     If LayerTmp.IsVisible Then NewDraw()
 
@@ -520,10 +536,10 @@ Partial Public Class FormPS
 
                 If Line_Is_Fill Then
 
-                    DrawPoint25(G, drawPointType_, Mouse_x, Mouse_y, drawPointSize_, DrawLineFill)
+                    DrawPoint25(G, drawPointType_, Mouse_x - LayerTmp.Left_x, Mouse_y - LayerTmp.Top_y, drawPointSize_, DrawLineFill)
 
                 Else
-                    DrawPoint25(G, drawPointType_, Mouse_x, Mouse_y, drawPointSize_, DrawLineColor)
+                    DrawPoint25(G, drawPointType_, Mouse_x - LayerTmp.Left_x, Mouse_y - LayerTmp.Top_y, drawPointSize_, DrawLineColor)
                 End If
                 If LayerTmp.IsVisible Then NewDraw()
         End Select
