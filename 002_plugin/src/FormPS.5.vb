@@ -206,6 +206,8 @@ Partial Public Class FormPS
                         Next
 
 
+                        GraphObj.Dispose()
+                        Img.Dispose()
                         If (.Bit_Current_Index + 1) = .Bit.Length Then
                             ReDim Preserve .Bit(.Bit.Length + 16)
                         End If
@@ -294,6 +296,7 @@ Partial Public Class FormPS
             End If
             If Not BitNormLayer Is Nothing Then
                 BitNormLayer = BitNorm(BitNormLayer)
+                If ListView_Layer.Items.Count > 0 Then ReDim Preserve Layer(Layer.Length)
                 NewLayer(BitNormLayer)
                 For Each obj In ListView_Layer.Items
                     obj.Selected = False
@@ -380,10 +383,10 @@ Partial Public Class FormPS
             If Select_x1 <> -1 And Select_x2 <> -1 Then
                 DrawBit = Layer(SelectLayerIndex)
                 NewBitAddLayer(DrawBit, g)
-                Dim x1 As Integer = Select_x1 - DrawBit.Left_x
-                Dim x2 As Integer = Select_x2 - Select_x1
-                Dim y1 As Integer = Select_y1 - DrawBit.Top_y
-                Dim y2 As Integer = Select_y2 - Select_y1
+                Dim x1 As Integer = Math.Min(Select_x1, Select_x2) - DrawBit.Left_x
+                Dim x2 As Integer = Math.Abs(Select_x2 - Select_x1)
+                Dim y1 As Integer = Math.Min(Select_y1, Select_y2) - DrawBit.Top_y
+                Dim y2 As Integer = Math.Abs(Select_y2 - Select_y1)
 
                 g.FillRectangle(DrawLineFill, x1, y1, x2, y2)
                 g.Save()
