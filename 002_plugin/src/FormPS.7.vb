@@ -228,7 +228,7 @@ Partial Public Class FormPS
                     temp_color = 255
 
                 End If
-                color1 = Color.FromArgb(temp_color, temp_color, temp_color)
+                color1 = Color.FromArgb(pixelColor.A, temp_color, temp_color, temp_color)
                 Bits.SetPixel(i, j, color1)
 
             Next
