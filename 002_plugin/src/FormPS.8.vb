@@ -163,7 +163,8 @@ Partial Public Class FormPS
                     SetHQForGraph(g)
                     ' Width and height are derived from the corners. For example, x1 = 10 and x2 =
                     ' 30 give a width of 20.
-                    g.DrawRectangle(SelectLine, Select_x1, Select_y1, Select_x2 - Select_x1, Select_y2 - Select_y1)
+                    g.DrawRectangle(SelectLine, Math.Min(Select_x1, Select_x2), Math.Min(Select_y1, Select_y2), Math.Abs(Select_x2 - Select_x1), Math.Abs(Select_y2 - Select_y1))
+                    g.Dispose()
                     ' A bitmap that came from a layer is not disposed here. After the swap the
                     ' flag is cleared, so the next move disposes this copy.
                     If Image_Is_From_Layer = False Then PictureBox_PS.Image.Dispose()
@@ -182,7 +183,8 @@ Partial Public Class FormPS
                     Dim bit As New Bitmap(bit0)
                     Dim g As Graphics = Graphics.FromImage(bit)
                     SetHQForGraph(g)
-                    g.DrawRectangle(SelectLine, Select_x1, Select_y1, Select_x2 - Select_x1, Select_y2 - Select_y1)
+                    g.DrawRectangle(SelectLine, Math.Min(Select_x1, Select_x2), Math.Min(Select_y1, Select_y2), Math.Abs(Select_x2 - Select_x1), Math.Abs(Select_y2 - Select_y1))
+                    g.Dispose()
                     If Image_Is_From_Layer = False Then PictureBox_PS.Image.Dispose()
                     PictureBox_PS.Image = bit
                     Image_Is_From_Layer = False
@@ -198,7 +200,8 @@ Partial Public Class FormPS
                     Dim bit As New Bitmap(bit0)
                     Dim g As Graphics = Graphics.FromImage(bit)
                     SetHQForGraph(g)
-                    g.DrawRectangle(SelectLine, Select_x1, Select_y1, Select_x2 - Select_x1, Select_y2 - Select_y1)
+                    g.DrawRectangle(SelectLine, Math.Min(Select_x1, Select_x2), Math.Min(Select_y1, Select_y2), Math.Abs(Select_x2 - Select_x1), Math.Abs(Select_y2 - Select_y1))
+                    g.Dispose()
                     If Image_Is_From_Layer = False Then PictureBox_PS.Image.Dispose()
                     PictureBox_PS.Image = bit
                     Image_Is_From_Layer = False
@@ -214,7 +217,8 @@ Partial Public Class FormPS
                     Dim bit As New Bitmap(bit0)
                     Dim g As Graphics = Graphics.FromImage(bit)
                     SetHQForGraph(g)
-                    g.DrawRectangle(SelectLine, Select_x1, Select_y1, Select_x2 - Select_x1, Select_y2 - Select_y1)
+                    g.DrawRectangle(SelectLine, Math.Min(Select_x1, Select_x2), Math.Min(Select_y1, Select_y2), Math.Abs(Select_x2 - Select_x1), Math.Abs(Select_y2 - Select_y1))
+                    g.Dispose()
                     If Image_Is_From_Layer = False Then PictureBox_PS.Image.Dispose()
                     PictureBox_PS.Image = bit
                     Image_Is_From_Layer = False
