@@ -23,13 +23,14 @@ Partial Public Class FormPS
                     If Mouse_x > 0 And Mouse_y > 0 Then
                         ' Bitmap.GetPixel requires the point to lie inside bit0's width and
                         ' height.
-                        Button_Color.BackColor = bit0.GetPixel(Mouse_x, Mouse_y)
+                        If Mouse_x < bit0.Width And Mouse_y < bit0.Height Then Button_Color.BackColor = bit0.GetPixel(Mouse_x, Mouse_y)
                         Dim bit1 As Bitmap = New Bitmap(bit0)
                         Dim g1 As Graphics = Graphics.FromImage(bit1)
                         SetHQForGraph(g1)
                         ' A 20-pixel red cross centred on the point marks the sampled pixel.
                         g1.DrawLine(Pens.Red, Mouse_x - 10, Mouse_y, Mouse_x + 10, Mouse_y)
                         g1.DrawLine(Pens.Red, Mouse_x, Mouse_y - 10, Mouse_x, Mouse_y + 10)
+                        g1.Dispose()
                         ' When the shown image came from a layer, it is not this preview's copy
                         ' and must stay alive. Otherwise the previous preview copy is released
                         ' before it is replaced.
@@ -58,8 +59,9 @@ Partial Public Class FormPS
                         If Select_x1 <> -1 Then
                             ' Width and height run from the start corner to the cursor. For
                             ' example, start (10,20) and cursor (50,80) give a 40 by 60 rectangle.
-                            g1.DrawRectangle(SelectLine, Select_x1, Select_y1, Mouse_x - Select_x1, Mouse_y - Select_y1)
+                            g1.DrawRectangle(SelectLine, Math.Min(Select_x1, Mouse_x), Math.Min(Select_y1, Mouse_y), Math.Abs(Mouse_x - Select_x1), Math.Abs(Mouse_y - Select_y1))
                         End If
+                        g1.Dispose()
                         If Not Image_Is_From_Layer Then
                             PictureBox_PS.Image.Dispose()
                             GC.Collect()
@@ -89,6 +91,7 @@ Partial Public Class FormPS
                         ElseIf Select_P.Length = 2 Then
                             g1.DrawLine(SelectLine, Select_P(0).X, Select_P(0).Y, Mouse_x, Mouse_y)
                         End If
+                        g1.Dispose()
                         If Not Image_Is_From_Layer Then
                             PictureBox_PS.Image.Dispose()
                             GC.Collect()
@@ -140,6 +143,7 @@ Partial Public Class FormPS
                         g1.DrawLine(Pens.Red, Mouse_x, 0, Mouse_x, bit0.Height)
                         '以上是画辅助线
                         If Line_x <> -1 Then g1.DrawLine(DrawLineColor, Mouse_x, Mouse_y, Line_x, Line_y)
+                        g1.Dispose()
                         If Not Image_Is_From_Layer Then
                             PictureBox_PS.Image.Dispose()
                             GC.Collect()
@@ -181,6 +185,7 @@ Partial Public Class FormPS
                                 g1.DrawLines(DrawLineColor, LinePoint)
                             End If
                         End If
+                        g1.Dispose()
                         If Not Image_Is_From_Layer Then
                             PictureBox_PS.Image.Dispose()
                             GC.Collect()
@@ -198,6 +203,7 @@ Partial Public Class FormPS
                     SetHQForGraph(g1)
                     g1.DrawLine(Pens.Red, 0, Mouse_y, bit0.Width, Mouse_y)
                     g1.DrawLine(Pens.Red, Mouse_x, 0, Mouse_x, bit0.Height)
+                    g1.Dispose()
                     If Not Image_Is_From_Layer Then
                         PictureBox_PS.Image.Dispose()
                         GC.Collect()
@@ -238,6 +244,7 @@ Partial Public Class FormPS
                                 g1.DrawCurve(DrawLineColor, LinePoint)
                             End If
                         End If
+                        g1.Dispose()
                         If Not Image_Is_From_Layer Then
                             PictureBox_PS.Image.Dispose()
                             GC.Collect()
@@ -257,6 +264,7 @@ Partial Public Class FormPS
                         g1.DrawLine(Pens.Red, 0, Mouse_y, bit0.Width, Mouse_y)
                         g1.DrawLine(Pens.Red, Mouse_x, 0, Mouse_x, bit0.Height)
                         If Line_x <> -1 Then DrawTable(g1, Line_x, Line_y, Mouse_x, Mouse_y, DrawLineColor)
+                        g1.Dispose()
                         If Not Image_Is_From_Layer Then
                             PictureBox_PS.Image.Dispose()
                             GC.Collect()
@@ -276,6 +284,7 @@ Partial Public Class FormPS
                         g1.DrawLine(Pens.Red, 0, Mouse_y, bit0.Width, Mouse_y)
                         g1.DrawLine(Pens.Red, Mouse_x, 0, Mouse_x, bit0.Height)
                         If Line_x <> -1 Then DrawCircle(g1, Line_x, Line_y, Mouse_x, Mouse_y, DrawLineColor)
+                        g1.Dispose()
                         If Not Image_Is_From_Layer Then
                             PictureBox_PS.Image.Dispose()
                             GC.Collect()
@@ -295,6 +304,7 @@ Partial Public Class FormPS
                         g1.DrawLine(Pens.Red, 0, Mouse_y, bit0.Width, Mouse_y)
                         g1.DrawLine(Pens.Red, Mouse_x, 0, Mouse_x, bit0.Height)
                         If Line_x <> -1 Then Draw_Arrow(g1, Line_x, Line_y, Mouse_x, Mouse_y, Arrow_Length, Arrow_Angle, DrawLineColor, True)
+                        g1.Dispose()
                         If Not Image_Is_From_Layer Then
                             PictureBox_PS.Image.Dispose()
                             GC.Collect()
@@ -314,6 +324,7 @@ Partial Public Class FormPS
                         g1.DrawLine(Pens.Red, 0, Mouse_y, bit0.Width, Mouse_y)
                         g1.DrawLine(Pens.Red, Mouse_x, 0, Mouse_x, bit0.Height)
                         If Line_x <> -1 Then DrawDiamond(Line_x, Line_y, Mouse_x, Mouse_y, g1, DrawLineColor)
+                        g1.Dispose()
                         If Not Image_Is_From_Layer Then
                             PictureBox_PS.Image.Dispose()
                             GC.Collect()
@@ -333,6 +344,7 @@ Partial Public Class FormPS
                         g1.DrawLine(Pens.Red, 0, Mouse_y, bit0.Width, Mouse_y)
                         g1.DrawLine(Pens.Red, Mouse_x, 0, Mouse_x, bit0.Height)
                         If Line_x <> -1 Then DrawRecgent(Line_x, Line_y, Mouse_x, Mouse_y, g1)
+                        g1.Dispose()
                         If Not Image_Is_From_Layer Then
                             PictureBox_PS.Image.Dispose()
                             GC.Collect()
@@ -368,6 +380,7 @@ Partial Public Class FormPS
                                     DrawPie(LinePoint(0).X, LinePoint(0).Y, LinePoint(1).X, LinePoint(1).Y, Mouse_x, Mouse_y, g1, True)
                                 End If
                             End If
+                            g1.Dispose()
                             ' Unlike the other cases, no GC.Collect follows the release here.
                             If Not Image_Is_From_Layer Then PictureBox_PS.Image.Dispose()
                             PictureBox_PS.Image = bit1
@@ -399,6 +412,7 @@ Partial Public Class FormPS
                             ' point to the cursor, so it needs the two points guarded above.
                             Draw_Arrow(g1, LinePoint(LinePoint.Length - 2).X, LinePoint(LinePoint.Length - 2).Y, Mouse_x, Mouse_y, Arrow_Length, Arrow_Angle, DrawLineColor, False)
                         End If
+                        g1.Dispose()
                         If Not Image_Is_From_Layer Then
                             PictureBox_PS.Image.Dispose()
                             GC.Collect()
@@ -418,6 +432,7 @@ Partial Public Class FormPS
                         g1.DrawLine(Pens.Red, 0, Mouse_y, bit0.Width, Mouse_y)
                         g1.DrawLine(Pens.Red, Mouse_x, 0, Mouse_x, bit0.Height)
                         If Line_x <> -1 Then DrawKuoHao(g1, DrawLineColor, KuoHao_r, KuoHao_r2, Line_x, Line_y, Mouse_x, Mouse_y)
+                        g1.Dispose()
                         If Not Image_Is_From_Layer Then
                             PictureBox_PS.Image.Dispose()
                             GC.Collect()
@@ -438,6 +453,7 @@ Partial Public Class FormPS
                         g1.DrawLine(Pens.Red, Mouse_x, 0, Mouse_x, bit0.Height)
                         '以上是画辅助线
                         If Line_x <> -1 Then DrawPXSBX(Line_x, Line_y, Mouse_x, Mouse_y, PingXingSiBianXing_Angle, g1, DrawLineColor)
+                        g1.Dispose()
                         If Not Image_Is_From_Layer Then
                             PictureBox_PS.Image.Dispose()
                             GC.Collect()
@@ -458,6 +474,7 @@ Partial Public Class FormPS
                         g1.DrawLine(Pens.Red, Mouse_x, 0, Mouse_x, bit0.Height)
                         '以上是画辅助线
                         If Line_x <> -1 Then DrawDJSBX(Line_x, Line_y, Mouse_x, Mouse_y, DJSBX_r, g1, DrawLineColor)
+                        g1.Dispose()
                         If Not Image_Is_From_Layer Then
                             PictureBox_PS.Image.Dispose()
                             GC.Collect()
@@ -479,6 +496,7 @@ Partial Public Class FormPS
                             g1.DrawLine(Pens.Red, 0, Mouse_y, bit0.Width, Mouse_y)
                             g1.DrawLine(Pens.Red, Mouse_x, 0, Mouse_x, bit0.Height)
                             If Line_x <> -1 Then Draw_Test_Length(Line_x, Line_y, Mouse_x, Mouse_y, g1)
+                            g1.Dispose()
                             If Not Image_Is_From_Layer Then
                                 PictureBox_PS.Image.Dispose()
                                 GC.Collect()
@@ -510,6 +528,7 @@ Partial Public Class FormPS
                                     Draw_Test_Angle(LinePoint(0).X, LinePoint(0).Y, LinePoint(1).X, LinePoint(1).Y, Mouse_x, Mouse_y, g1)
                                 End If
                             End If
+                            g1.Dispose()
                             If Not Image_Is_From_Layer Then
                                 PictureBox_PS.Image.Dispose()
                                 GC.Collect()
@@ -542,6 +561,7 @@ Partial Public Class FormPS
                                     Draw_Test_Circle(LinePoint(0).X, LinePoint(0).Y, LinePoint(1).X, LinePoint(1).Y, Mouse_x, Mouse_y, g1, isShowCircle_, True, True)
                                 End If
                             End If
+                            g1.Dispose()
                             If Not Image_Is_From_Layer Then
                                 PictureBox_PS.Image.Dispose()
                                 GC.Collect()
@@ -569,6 +589,7 @@ Partial Public Class FormPS
                                     Draw_Test_Circle(LinePoint(0).X, LinePoint(0).Y, LinePoint(1).X, LinePoint(1).Y, Mouse_x, Mouse_y, g1, True, False, True)
                                 End If
                             End If
+                            g1.Dispose()
                             If Not Image_Is_From_Layer Then
                                 PictureBox_PS.Image.Dispose()
                                 GC.Collect()
@@ -592,6 +613,7 @@ Partial Public Class FormPS
                         SetHQForGraph(g1)
                         g1.DrawLine(DrawLineColor, x_, y_, Mouse_x, Mouse_y)
                         g1.Save()
+                        g1.Dispose()
                         ' The image was changed in place, so the box is refreshed explicitly.
                         PictureBox_PS.Refresh()
                     Else
@@ -603,8 +625,7 @@ Partial Public Class FormPS
                 End If
             Case 25
                 If Environment.TickCount - TimeLong > 32 Then
-                    ' This case shifts by 10 instead of 4, has no edge check, does not release the
-                    ' old image and leaves Image_Is_From_Layer unchanged.
+                    ' This case shifts by 10 instead of 4 and has no edge check.
                     Mouse_x = e.X - 10 : Mouse_y = e.Y - 10
                     Dim bit1 As Bitmap = New Bitmap(bit0)
                     Dim g1 As Graphics = Graphics.FromImage(bit1)
@@ -612,7 +633,10 @@ Partial Public Class FormPS
                     g1.DrawLine(Pens.Red, Mouse_x - 10, Mouse_y, Mouse_x + 10, Mouse_y)
                     g1.DrawLine(Pens.Red, Mouse_x, Mouse_y - 10, Mouse_x, Mouse_y + 10)
                     g1.Save()
+                    g1.Dispose()
+                    If Not Image_Is_From_Layer Then PictureBox_PS.Image.Dispose()
                     PictureBox_PS.Image = bit1
+                    Image_Is_From_Layer = False
                     TimeLong = Environment.TickCount
                 End If
             Case 26
@@ -654,7 +678,8 @@ Partial Public Class FormPS
                         SetHQForGraph(g1)
                         g1.DrawLine(Pens.Red, 0, Mouse_y, bit0.Width, Mouse_y)
                         g1.DrawLine(Pens.Red, Mouse_x, 0, Mouse_x, bit0.Height)
-                        If Select_x1 <> -1 Then g1.DrawRectangle(SelectLine, Select_x1, Select_y1, Mouse_x - Select_x1, Mouse_y - Select_y1)
+                        If Select_x1 <> -1 Then g1.DrawRectangle(SelectLine, Math.Min(Select_x1, Mouse_x), Math.Min(Select_y1, Mouse_y), Math.Abs(Mouse_x - Select_x1), Math.Abs(Mouse_y - Select_y1))
+                        g1.Dispose()
                         If Not Image_Is_From_Layer Then
                             PictureBox_PS.Image.Dispose()
                             GC.Collect()
