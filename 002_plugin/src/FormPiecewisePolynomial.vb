@@ -31,6 +31,7 @@ Public Class FormPiecewisePolynomial
     DrawCurve_.GetBitSize()
     DrawCurve_.DrawAxis()
     DrawCurve_.UpData()
+    ComboBox_x_SelectedIndexChanged(Nothing, Nothing)
 
     ' Renders the initial formula once, 100 ms after load; the handler turns the timer off on its
     ' first tick.
@@ -51,7 +52,7 @@ Public Class FormPiecewisePolynomial
   ''' </summary>
   Private Function getBSize() As Integer
     If ComboBox_b.SelectedIndex = 0 Then
-      Dim str As String = RichTextBox_b.Text.Replace(vbCr, ",").Replace(vbLf, "").Replace(" ", "")
+      Dim str As String = RichTextBox_b.Text.Replace(vbCr, ",").Replace(vbLf, ",").Replace(" ", "")
       Try
         ' Converts full-width characters to half-width. If conversion throws, the text is used as
         ' typed.
