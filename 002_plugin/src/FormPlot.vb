@@ -299,6 +299,7 @@ Public Class FormPlot
                 y_Length = j
             End If
         Next
+        g.Dispose()
         ShowMouse = False
         Label_showpoint.Hide()
         If PolorCoor Then
@@ -538,7 +539,7 @@ Public Class FormPlot
                 Dim s As String = InputBoxStr(f, ft, "", Me.Font)
 
                 Try
-                    s.Replace(" ", "")
+                    s = s.Replace(" ", "")
                     If s = "" Then
                         Me.TopMost = htp
                         Exit Sub
@@ -547,6 +548,7 @@ Public Class FormPlot
                     Dim ji As Integer
                     If st.Length Mod 2 <> 0 Then
                         MessageBox.Show("数据个数不是偶数个")
+                        Me.TopMost = htp
                         Exit Sub
                     End If
 
@@ -558,6 +560,7 @@ Public Class FormPlot
                         a(ji) = CInt(st(ji))
                         If a(ji) < 1.0F Or a(ji) > 30.0F Then
                             MessageBox.Show("数据范围有误")
+                            Me.TopMost = htp
                             Exit Sub
                         End If
                         ji -= 1
@@ -715,6 +718,7 @@ Public Class FormPlot
                 p2(1).Y = iii + (pens(i).Width + 2)
 
                 g.DrawLine(pp, p2(0), p2(1))
+                pp.Dispose()
             ElseIf PointType(i) = 9 Then
                 Dim pp As Pen = New Pen(PointBrush(i), pens(i).Width)
                 p2(0).X = l + 15 - (pens(i).Width + 2)
@@ -726,6 +730,7 @@ Public Class FormPlot
                 p2(0).Y = p2(1).Y
                 p2(1).Y = iii + (pens(i).Width + 2)
                 g.DrawLine(pp, p2(0), p2(1))
+                pp.Dispose()
 
             End If
             g.DrawString(PlotName(i), Me.Font, Brushes.Black, l + 32, iii - 6)
@@ -793,6 +798,7 @@ Public Class FormPlot
                 Next
                 ' Polar series are drawn straight onto the outer bitmap; cb1 is not copied in this
                 ' mode.
+                If g1 IsNot g Then g1.Dispose()
                 g1 = g
             Else
                 For i = 0 To i
@@ -1090,6 +1096,7 @@ Public Class FormPlot
 
                         End If
                     End While
+                    pp.Dispose()
                 ElseIf PointType(ii) = 9 Then
                     Dim pp As Pen = New Pen(PointBrush(ii), pens(ii).Width)
                     a = CInt(pens(ii).Width + 2)
@@ -1108,6 +1115,7 @@ Public Class FormPlot
                             g1.DrawLine(pp, p2(0), p2(1))
                         End If
                     End While
+                    pp.Dispose()
                 ElseIf PointType(ii) = 10 Then
                     a = 5 + pens(ii).Width
                     b = a \ 2
@@ -1129,6 +1137,8 @@ Public Class FormPlot
 
         ' The inner plot is placed with its top-left corner at (m, n - j).
         If Not PolorCoor Then g.DrawImage(cb1, m, n - j, k, j)
+        If g1 IsNot g Then g1.Dispose()
+        cb1.Dispose()
         ' Recorded for the mouse readout and the zoom selection. In polar mode these values do not
         ' describe a rectangle, and the features that read them are disabled.
         PointMin(0) = m
@@ -1177,6 +1187,7 @@ Public Class FormPlot
                     g.DrawString(i.ToString & "°", Me.Font, Brushes.Black, p(0))
                     data += Math.PI / 4
                 Next
+                gp.Dispose()
             End If
 
             sf.Alignment = StringAlignment.Far
@@ -1218,7 +1229,10 @@ Public Class FormPlot
             g.TranslateTransform(5, n + i \ 2)
             g.RotateTransform(270)
             g.DrawImage(bsr, 0, 0, i, j)
-            PictureBox_Plot.Image = cb
+            cgsr.Dispose()
+            bsr.Dispose()
+            g.Dispose()
+            ShowPlotImage(cb)
             Exit Sub
         End If
         ' Pixel positions of the ticks on the outer bitmap.
@@ -1280,6 +1294,7 @@ Public Class FormPlot
             For iii = 0 To yk1.Length - 1
                 g.DrawLine(gp, m, yk1(iii), n, yk1(iii))
             Next
+            gp.Dispose()
         End If
         i = xk.Length - 1
         m = (xk1(i) + xk1(0)) \ 2
@@ -1310,8 +1325,20 @@ Public Class FormPlot
         g.TranslateTransform(20, n + i \ 2)
         g.RotateTransform(270)
         g.DrawImage(bs, 0, 0, i, ji)
+        cg.Dispose()
+        bs.Dispose()
+        g.Dispose()
 
-        PictureBox_Plot.Image = cb
+        ShowPlotImage(cb)
+    End Sub
+
+    ''' <summary>
+    ''' Shows img in the picture box and releases the image it replaces.
+    ''' </summary>
+    Private Sub ShowPlotImage(img As Image)
+        Dim oldImage As Image = PictureBox_Plot.Image
+        PictureBox_Plot.Image = img
+        If oldImage IsNot Nothing AndAlso oldImage IsNot img Then oldImage.Dispose()
     End Sub
 
     Private Sub Color_Click(sender As Object, e As EventArgs)
@@ -1346,6 +1373,7 @@ Public Class FormPlot
                     CurveNameLength = len
                 End If
             Next
+            g.Dispose()
             Plot()
         End If
         Me.TopMost = htp
@@ -1377,8 +1405,13 @@ Public Class FormPlot
             Try
                 j = CInt(s)
                 ' Values outside 1 to 72, or equal to the current width, change nothing.
-                If j < 1 Or j > 72 Or j = pens(i).Width Then Exit Sub
+                If j < 1 Or j > 72 Or j = pens(i).Width Then
+                    Me.TopMost = htp
+                    Exit Sub
+                End If
             Catch ex As Exception
+                Me.TopMost = htp
+                Exit Sub
             End Try
             pens(i).Width = j
             Plot()
@@ -1479,7 +1512,8 @@ Public Class FormPlot
                 g.DrawLine(System.Drawing.Pens.Blue, Point1.X, e.Y, e.X, e.Y)
                 g.DrawLine(System.Drawing.Pens.Blue, Point1.X, Point1.Y, e.X, Point1.Y)
             End If
-            PictureBox_Plot.Image = bmp
+            g.Dispose()
+            ShowPlotImage(bmp)
         End If
         ' SizeWE and SizeNS are set by MouseDown at the right or bottom edge. Dragging then
         ' changes the window size, never to 50 pixels or less.
@@ -1669,9 +1703,9 @@ Public Class FormPlot
     Private Sub 间距ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 间距ToolStripMenuItem.Click
         Dim htp As Boolean = Me.TopMost
         Me.TopMost = False
-        ' The default text is the step between the first two labels, so it needs at least two
-        ' labels that parse as numbers.
-        Dim s As String = InputBoxStr("输入每个刻度的间隔值", "间隔", CStr(CDbl(yk(1)) - CDbl(yk(0))), Me.Font)
+        ' The default text is the step between the first two tick values, or empty when there is
+        ' only one tick.
+        Dim s As String = InputBoxStr("输入每个刻度的间隔值", "间隔", If(y_Value.Length > 1, CStr(y_Value(1) - y_Value(0)), ""), Me.Font)
         Dim se As Double = 0
         Try
             se = CDbl(s)
@@ -1691,6 +1725,7 @@ Public Class FormPlot
 
                 If k > y_Length Then y_Length = k
             Next
+            g.Dispose()
             Plot()
         End If
         Me.TopMost = htp
@@ -1711,7 +1746,7 @@ Public Class FormPlot
         Me.TopMost = htp
         ' Keeps the current step. A start of 0 means automatic placement, and a start above Min_y
         ' is refused.
-        If SetCoordinateObj(Max_Y, Min_y, y_Value, yk, CDbl(yk(1)) - CDbl(yk(0)), se) Then
+        If SetCoordinateObj(Max_Y, Min_y, y_Value, yk, If(y_Value.Length > 1, y_Value(1) - y_Value(0), 0), se) Then
             y_Length = 0
             Dim k As Integer
             Dim g As Graphics = PictureBox_Plot.CreateGraphics
@@ -1720,6 +1755,7 @@ Public Class FormPlot
 
                 If k > y_Length Then y_Length = k
             Next
+            g.Dispose()
             Plot()
         End If
     End Sub
@@ -1757,6 +1793,7 @@ Public Class FormPlot
             Dim k As Integer = CInt(g.MeasureString(yk(i), Me.Font).Width)
             If k > y_Length Then y_Length = k
         End While
+        g.Dispose()
         Plot()
         Me.TopMost = htp
     End Sub
@@ -1764,7 +1801,7 @@ Public Class FormPlot
     Private Sub 间距ToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles 间距ToolStripMenuItem1.Click
         Dim htp As Boolean = Me.TopMost
         Me.TopMost = False
-        Dim s As String = InputBoxStr("输入每个刻度的间隔值", "间隔", CStr(CDbl(xk(1)) - CDbl(xk(0))), Me.Font)
+        Dim s As String = InputBoxStr("输入每个刻度的间隔值", "间隔", If(x_Value.Length > 1, CStr(x_Value(1) - x_Value(0)), ""), Me.Font)
         Dim se As Double = 0
         Try
             se = CDbl(s)
@@ -1792,7 +1829,7 @@ Public Class FormPlot
             Exit Sub
         End Try
         Me.TopMost = htp
-        If SetCoordinateObj(Max_X, Min_x, x_Value, xk, CDbl(xk(1)) - CDbl(xk(0)), se) Then
+        If SetCoordinateObj(Max_X, Min_x, x_Value, xk, If(x_Value.Length > 1, x_Value(1) - x_Value(0), 0), se) Then
             Plot()
         End If
     End Sub
@@ -1912,7 +1949,7 @@ Public Class FormPlot
             ymax = t
         End If
 
-        If xmin < Min_x Or xmax > Max_X Or ymin < Min_y Or Min_y > Max_Y Then
+        If xmin < Min_x Or xmax > Max_X Or ymin < Min_y Or ymax > Max_Y Then
             MessageBox.Show("选区范围没有任何数据", "失败")
         Else
             ' The new window receives an explicit range, so its Load skips the data scan unless
@@ -1937,7 +1974,7 @@ Public Class FormPlot
             f.BackColorIn_Plot = BackColorIn_Plot
             Dim i As Integer
             i = Matrix_x.Length - 1
-            ReDim f.PlotName(i), f.PointType(i), f.PointBrush(i), f.pens(i), f.IsCourv(i), f.ShowLine(i)
+            ReDim f.PlotName(i), f.PointType(i), f.PointBrush(i), f.pens(i), f.IsCourv(i), f.ShowLine(i), f.pensFill(i), f.FillColor(i)
             Dim j As Int32 = Matrix_y.Length - 1
             i = 0
 
@@ -1948,6 +1985,8 @@ Public Class FormPlot
                 f.pens(i) = pens(i)
                 f.IsCourv(i) = IsCourv(i)
                 f.ShowLine(i) = ShowLine(i)
+                f.pensFill(i) = pensFill(i)
+                f.FillColor(i) = FillColor(i)
                 i += 1
             End While
             f.IsImplicitFunction = Me.IsImplicitFunction
