@@ -241,6 +241,7 @@ Partial Public Class FormPlotData
                 DrawSearch(g)
                 g.DrawLine(Draw10Pen, 0, y, PictureBox_obj.Width, y)
                 g.DrawLine(Draw10Pen, x, 0, x, PictureBox_obj.Height)
+                g.Dispose()
                 PictureBox_obj.Image.Dispose()
                 GC.Collect()
                 PictureBox_obj.Image = BitTemp
