@@ -143,6 +143,7 @@ Partial Public Class FormPlotData
         ' Draws the disabled (grey) rendering of BitTemp2 onto itself. The base image is changed
         ' in place, so later views start from the grey pixels.
         ControlPaint.DrawImageDisabled(g, BitTemp2, 0, 0, Color.Transparent)
+        g.Dispose()
         BitTemp.Dispose()
         BitTemp = New Bitmap(BitTemp2)
         PictureBox_obj.Image.Dispose()
@@ -242,7 +243,7 @@ Partial Public Class FormPlotData
                 DataStr = regex1.Replace(DataStr, "")
                 ' Turns every run of ";" and line breaks into a single ";", so blank lines and ";"
                 ' at line ends give no empty segments.
-                Dim regex2 As New System.Text.RegularExpressions.Regex("[;\n]+")
+                Dim regex2 As New System.Text.RegularExpressions.Regex("[;\r\n]+")
                 DataStr = regex2.Replace(DataStr, ";")
 
                 ' Worked example: "x = [1,2,3];\ny = [4,5,6]" becomes "1,2,3;4,5,6" after the two
@@ -370,6 +371,7 @@ Partial Public Class FormPlotData
     Private Sub 颜色ToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles 颜色ToolStripMenuItem2.Click
         Dim mCorlor As New ColorDialog
         If mCorlor.ShowDialog = DialogResult.OK Then
+            If PointBrush IsNot Brushes.Black Then PointBrush.Dispose()
             PointBrush = New SolidBrush(mCorlor.Color)
             If RadioButton_SelectID.Checked And CheckBox_Draw.Checked Then
                 绘制曲线ToolStripMenuItem_Click(Nothing, Nothing)
@@ -497,6 +499,7 @@ LL0:
             SetHQForGraph(g)
             g.DrawLine(Draw10Pen, temp1, temp2 + 10, temp1, temp2 - 10)
             g.DrawLine(Draw10Pen, temp1 + 10, temp2, temp1 - 10, temp2)
+            g.Dispose()
             If MouseIsMove Then
                 ' The cursor is placed 8 px down and right of the requested point, so the cursor
                 ' sits beside the cross and does not hide it.
@@ -514,6 +517,7 @@ LL0:
             SetHQForGraph(g)
             g.DrawLine(Draw10Pen, 0, y0, PictureBox_obj.Width, y0)
             g.DrawLine(Draw10Pen, x0, 0, x0, PictureBox_obj.Height)
+            g.Dispose()
             ' Mode 0 draws the crosshair but never moves the system cursor.
             If MouseShow = 0 Then
                 PictureBox_obj.Image.Dispose()
@@ -584,6 +588,7 @@ LL0:
                 SetHQForGraph(g)
                 g.DrawLine(Draw10Pen, x0, y0 + 10, x0, y0 - 10)
                 g.DrawLine(Draw10Pen, x0 + 10, y0, x0 - 10, y0)
+                g.Dispose()
                 PictureBox_obj.Image = BitTemp
                 Exit Sub
             End If
