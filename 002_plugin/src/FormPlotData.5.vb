@@ -23,7 +23,7 @@ Partial Public Class FormPlotData
                 ' Strict ">" puts the new point after any existing points with the same x, so
                 ' points with equal x keep the order they were added in. Example: with x values 1,
                 ' 3, 3, 5, a new x of 3 goes in at index 3.
-                If CInt(ListView_data.Items(N1).SubItems(1).Text) > NumericUpDown_x3.Value Then
+                If CDec(ListView_data.Items(N1).SubItems(1).Text) > NumericUpDown_x3.Value Then
 
 
                     ListView_data.Items.Insert(N1, ListView_Item2)
@@ -59,6 +59,7 @@ Partial Public Class FormPlotData
         Dim g As Graphics = Graphics.FromImage(Me.PictureBox_obj.Image)
         SetHQForGraph(g)
         Me.DrawSearch(g)
+        g.Dispose()
     End Sub
 
     Private Sub ToolStripButton_open_Click(sender As Object, e As EventArgs) Handles ToolStripButton_open.Click
@@ -165,6 +166,7 @@ Partial Public Class FormPlotData
         g.DrawLine(Me.Draw10Pen, Me.Color_x2, Me.Color_y, Me.Color_x, Me.Color_y)
         g.DrawLine(Me.Draw10Pen, Me.Color_x, Me.Color_y2, Me.Color_x, Me.Color_y)
         g.DrawLine(Me.Draw10Pen, Me.Color_x2, Me.Color_y2, Me.Color_x2, Me.Color_y)
+        g.Dispose()
         ' The old displayed image is disposed before the new one is assigned, so only BitTemp
         ' stays in use.
         Me.PictureBox_obj.Image.Dispose()
