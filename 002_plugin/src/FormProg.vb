@@ -45,15 +45,13 @@ Public Class FormProg
 
             ' 变量
             m = Nothing
-            m = reg.Match(line_str)
-            ' Regex.Match never returns Nothing. A failed match has Length 0, so this selects
-            ' nothing and colours nothing.
-            If m IsNot Nothing Then
+            ' Every bracketed name on the line is coloured, one match at a time.
+            For Each m In reg.Matches(line_str)
                 rich_.SelectionStart = idx + m.Index
                 rich_.SelectionLength = m.Length
                 rich_.SelectionColor = Color.DarkRed
-                m = Nothing
-            End If
+            Next
+            m = Nothing
 
             '注释
             reg = New System.Text.RegularExpressions.Regex("//")
@@ -112,13 +110,12 @@ Public Class FormProg
                 Dim m As System.Text.RegularExpressions.Match
 
                 ' 变量
-                m = reg.Match(line_str)
-                If m IsNot Nothing Then
+                For Each m In reg.Matches(line_str)
                     rich_.SelectionStart = idx + m.Index
                     rich_.SelectionLength = m.Length
                     rich_.SelectionColor = Color.DarkRed
-                    m = Nothing
-                End If
+                Next
+                m = Nothing
 
                 '注释
                 reg = New System.Text.RegularExpressions.Regex("//")
