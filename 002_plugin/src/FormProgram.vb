@@ -223,10 +223,10 @@ NowIs2:
         Dim s, h As String
         Dim i, indexD, v As Integer
         If RichTextBox_HighlightFunction.Lines.Count > 0 And n1 >= 0 And n1 <= n2 Then
-            ' The whole text is reset to the plain colour first, even when only lines n1 to n2 are
-            ' recoloured. Colours outside that range are therefore lost.
-            RichTextBox_HighlightFunction.SelectionStart = 0
-            RichTextBox_HighlightFunction.SelectionLength = RichTextBox_HighlightFunction.TextLength
+            ' Only lines n1 to n2 are reset to the plain colour first, before they are
+            ' recoloured. Colours outside that range are therefore kept.
+            RichTextBox_HighlightFunction.SelectionStart = RichTextBox_HighlightFunction.GetFirstCharIndexFromLine(n1)
+            RichTextBox_HighlightFunction.SelectionLength = RichTextBox_HighlightFunction.GetFirstCharIndexFromLine(n2) + RichTextBox_HighlightFunction.Lines(n2).Length - RichTextBox_HighlightFunction.SelectionStart
             RichTextBox_HighlightFunction.SelectionColor = RichTextBox_Code.ForeColor
 
             For i = n1 To n2
@@ -417,7 +417,7 @@ Endddd:
         str = str.Replace("<F=", "<FONT color=""")
         Dim space As String = "<P style=""MARGIN:0cm 0cm 0pt"">"
         str = space & str.Replace(vbLf, space)
-        space = "<div style=""MARGIN:0cm 0cm 0pt;FONT-FAMILY:" & RichTextBox_Code.Font.FontFamily.Name & ";" & RichTextBox_Code.Font.Size.ToString() & "pt;"">"
+        space = "<div style=""MARGIN:0cm 0cm 0pt;FONT-FAMILY:" & RichTextBox_Code.Font.FontFamily.Name & ";FONT-SIZE:" & RichTextBox_Code.Font.Size.ToString() & "pt;"">"
         str = space & "<meta http-equiv=""content-type"" content=""text/html;charset=gbk""/><FONT color=""" & FormNumber.GetHtmlColor(RichTextBox_Code.ForeColor.ToArgb) & """>" & str & "</FONT></div>"
         My.Computer.FileSystem.WriteAllText(FileName, str, False, System.Text.Encoding.Default)
     End Sub
@@ -516,9 +516,10 @@ Endddd:
                         End If
                     End If
                     Application.DoEvents()
+                    Dim popState As Integer = IsPop
                     IsPop = -1
                     RichTextBox_Code.Rtf = RichTextBox_HighlightFunction.Rtf
-                    IsPop = 0
+                    IsPop = popState
 
                     '取消选择
                     RichTextBox_Code.SelectionStart = startIndex2
@@ -771,7 +772,7 @@ NowIs:
                 Case Else
                     If ff.ToLower.StartsWith("do") Then
                         ff = "Loop"
-                        GoTo NoSub
+                        GoTo isEnd
                     End If
                     GoTo NoSub
             End Select
@@ -831,7 +832,7 @@ CheckBrace:
                 RichTextBox_Code.SelectionLength = lineText.Length
                 RichTextBox_Code.SelectedText = ff
                 RichTextBox_Code.SelectionLength = 0
-                RichTextBox_Code.SelectionStart = start
+                RichTextBox_Code.SelectionStart = start + ff.Length - lineText.Length
                 IsPop = v1
 
                 tab = Mid(ff, 1, ff.Length - 1)
@@ -1159,7 +1160,7 @@ isEnd2:
         Else
             comment = "//"
         End If
-        s = FormNumber.RegReplace(s, " *" & comment & " *", "")
+        s = FormNumber.RegReplace(s, "(?m)^ *" & comment & " *", "")
         s = FormNumber.RegReplace(s, "^ *" & comment & " *", "") '第一行在移除注释时不再消除
         Call ColorText(s)
     End Sub
@@ -1172,7 +1173,7 @@ isEnd2:
 
     Private Sub ToolStripMenuItem7_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem7.Click
         Dim s As String = RichTextBox_Code.SelectedText
-        s = FormNumber.RegReplace(s, " +", "")
+        s = FormNumber.RegReplace(s, "(?m)^ +", "")
         s = FormNumber.RegReplace(s, "^ +", "")
         Call ColorText(s)
     End Sub
@@ -1384,7 +1385,7 @@ isEnd2:
             inFun = s
         End If
 
-        CreateExe(exePath, RichTextBox_Code.Text, inFun, IsVbNET) '生成可执行文件
+        CreateExe(exePath, (RichTextBox_Code.Text), inFun, IsVbNET) '生成可执行文件
     End Sub
 
     ''' <summary>
