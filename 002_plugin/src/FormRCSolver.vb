@@ -163,7 +163,7 @@ Public Class FormRCSolver
         End If
         ' Reversed bounds are swapped per dimension rather than rejected, so min 5 and max -5
         ' become -5..5.
-        For i As Long = 0 To optimizer_.vVarDim - 1
+        For i As Long = 0 To Math.Min(optimizer_.vVarDim, Math.Min(optimizer_.vVarMax.Length, optimizer_.vVarMin.Length)) - 1
             If optimizer_.vVarMax(i) < optimizer_.vVarMin(i) Then
                 Dim v = optimizer_.vVarMin(i)
                 optimizer_.vVarMin(i) = optimizer_.vVarMax(i)
@@ -345,7 +345,7 @@ L1:
         Dim x As Integer = vForm_.GetMathIndex(a_)
         If x = -1 Then
             Dim v_ As Double
-            If Double.TryParse(a_, v_) Then
+            If Double.TryParse(a_, v_) AndAlso Math.Abs(v_) < Long.MaxValue Then
                 ' The Double-to-Long conversion rounds to nearest with ties to even, so "2.5"
                 ' gives 2 and "1e9" gives 1000000000.
                 ret = v_
@@ -364,9 +364,9 @@ L1:
         Dim x As Integer = vForm_.GetMathIndex(a_)
         If x = -1 Then
             Dim v_ As Double
-            If Double.TryParse(a_, v_) Then
-                ' Same rounding as GetInt; a value outside Integer range raises OverflowException
-                ' here.
+            If Double.TryParse(a_, v_) AndAlso v_ >= Integer.MinValue AndAlso v_ <= Integer.MaxValue Then
+                ' Same rounding as GetInt; a value outside Integer range is reported as invalid
+                ' below.
                 ret = v_
             Else
                 MessageBox.Show("参数[" + tip.Text + "]有误", "警告", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -488,6 +488,7 @@ L1:
                 ColorLine(n5, vbox_)
             Next
             RichTextBox_code.Rtf = vbox_.Rtf
+            vbox_.Dispose()
             RichTextBox_code.SelectionStart = ns
             RichTextBox_code.SelectionLength = 0
             vUpdate_ = True
@@ -785,8 +786,9 @@ L2:
             Case Keys.Tab
                 Dim n = RichTextBox_code.SelectionStart
                 RichTextBox_code.SelectedText = "    "
-                RichTextBox_code.SelectionStart = n + 5
+                RichTextBox_code.SelectionStart = n + 4
                 RichTextBox_code.SelectionLength = 0
+                e.SuppressKeyPress = True
         End Select
     End Sub
 
