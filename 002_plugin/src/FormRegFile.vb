@@ -66,6 +66,9 @@ Public Class FormRegFile
             For Each i In ListView_File.SelectedItems
                 Me.ListView_File.Items.Remove(i)
             Next
+            For n = 0 To ListView_File.Items.Count - 1
+                ListView_File.Items(n).Text = (n + 1).ToString()
+            Next
             ' Results are cleared because each one maps to a file row through its stored ID.
             ListView_Reg.Items.Clear()
         End If
@@ -176,7 +179,12 @@ Public Class FormRegFile
 
         Dim num = 0
         For Each i As ListViewItem In ListView_File.Items
-            Dim cont = My.Computer.FileSystem.ReadAllText(i.SubItems(2).Text, System.Text.Encoding.Default)
+            Dim cont As String = ""
+            Try
+                cont = My.Computer.FileSystem.ReadAllText(i.SubItems(2).Text, System.Text.Encoding.Default)
+            Catch ex As Exception
+                Continue For
+            End Try
             For Each j As Match In reg_.Matches(cont)
                 num += 1
                 Dim temp = New ListViewItem(num.ToString())
@@ -203,11 +211,25 @@ Public Class FormRegFile
         '全文本替换
         Dim cut = 0
         For Each i As ListViewItem In ListView_File.Items
-            Dim cont = My.Computer.FileSystem.ReadAllText(i.SubItems(2).Text, System.Text.Encoding.Default)
+            Try
+                Dim cont As String
+                Dim enc As System.Text.Encoding
+                Dim head(2) As Byte
+                Using sr = New StreamReader(i.SubItems(2).Text, System.Text.Encoding.Default)
+                    sr.BaseStream.Read(head, 0, 3)
+                    sr.BaseStream.Position = 0
+                    cont = sr.ReadToEnd()
+                    enc = sr.CurrentEncoding
+                End Using
+                ' UTF-8 is written back with a byte-order mark only where the file had one.
+                If TypeOf enc Is System.Text.UTF8Encoding AndAlso Not head.SequenceEqual(enc.GetPreamble()) Then enc = New System.Text.UTF8Encoding(False)
 
-            cont = reg_.Replace(cont, AddressOf ReplaceFun)
+                cont = reg_.Replace(cont, AddressOf ReplaceFun)
 
-            My.Computer.FileSystem.WriteAllText(i.SubItems(2).Text, cont, False)
+                My.Computer.FileSystem.WriteAllText(i.SubItems(2).Text, cont, False, enc)
+            Catch ex As Exception
+                Continue For
+            End Try
             cut += 1
             SetBar(cut)
         Next
@@ -228,7 +250,7 @@ Public Class FormRegFile
             Catch ex As Exception
                 Continue For
             End Try
-            Dim sr = New StreamReader(fs)
+            Dim sr = New StreamReader(fs, System.Text.Encoding.Default)
             While sr.EndOfStream = False
                 Dim tpStr = sr.ReadLine()
                 For Each j As Match In reg_.Matches(tpStr)
@@ -266,8 +288,15 @@ Public Class FormRegFile
                 Continue For
             End Try
             fileTemp = New FileStream(tempFileName, FileMode.Create)
-            Dim sw = New StreamWriter(fileTemp)
-            Dim sr = New StreamReader(fileOld)
+            Dim head(2) As Byte
+            fileOld.Read(head, 0, 3)
+            fileOld.Position = 0
+            Dim sr = New StreamReader(fileOld, System.Text.Encoding.Default)
+            sr.Peek()
+            Dim enc = sr.CurrentEncoding
+            ' UTF-8 is written back with a byte-order mark only where the file had one.
+            If TypeOf enc Is System.Text.UTF8Encoding AndAlso Not head.SequenceEqual(enc.GetPreamble()) Then enc = New System.Text.UTF8Encoding(False)
+            Dim sw = New StreamWriter(fileTemp, enc)
             While sr.EndOfStream = False
                 ' StreamWriter.WriteLine ends every line with Environment.NewLine, including the
                 ' last one.
