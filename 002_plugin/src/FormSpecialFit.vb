@@ -354,7 +354,7 @@ Public Class FormSpecialFit
                 Case "class" : s = "Class"
                 Case "structure" : s = "Structure"
                 Case Else
-                    If s.StartsWith("do") Then s = "Loop"
+                    If s.StartsWith("do") Then s = "Loop" : GoTo Run
                     GoTo Indent
             End Select
 
@@ -410,11 +410,13 @@ Indent:
                 RichTextBox_Code.SelectedText = " = "
                 RichTextBox_Code.SelectionLength = 0
                 RichTextBox_Code.SelectionStart = i + 3
+                e.SuppressKeyPress = True
             Case Keys.Tab
                 i = RichTextBox_Code.SelectionStart
                 RichTextBox_Code.SelectedText = "    "
-                RichTextBox_Code.SelectionStart = i + 5
+                RichTextBox_Code.SelectionStart = i + 4
                 RichTextBox_Code.SelectionLength = 0
+                e.SuppressKeyPress = True
         End Select
     End Sub
     Private Sub ListBox_Tip_DoubleClick(sender As Object, e As EventArgs) Handles ListBox_Tip.DoubleClick
@@ -530,7 +532,14 @@ Indent:
                                              End Sub
 
         While cal_.IsRun
-            If InvokeRequired = True Then Invoke(sub_disp, True) Else sub_disp(True)
+            If IsDisposed Then Return
+            Try
+                If InvokeRequired = True Then Invoke(sub_disp, True) Else sub_disp(True)
+            Catch ex As ObjectDisposedException
+                Return
+            Catch ex As InvalidOperationException
+                Return
+            End Try
             Thread.Sleep(128)
         End While
 
@@ -560,6 +569,7 @@ Indent:
         ' while 2.5 becomes 2, differs by 0.5, and prints "2.5".
         disp = New Func(Of Double, String)(
             Function(v As Double) As String
+                If Double.IsNaN(v) OrElse Math.Abs(v) >= Long.MaxValue Then Return v.ToString
                 Dim r As Long = v
                 If Math.Abs(r - v) < 0.0000000000000001 Then Return r.ToString Else Return v.ToString
             End Function)
