@@ -112,6 +112,7 @@ Public Class FormStock
                 ListView_Stock.Items.Clear()
                 Return
             End If
+            ReDim value(tmp - 1)
 
             ' The name goes to native code as ANSI and is freed right after the call.
             Dim ptr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(searchTxt_)
@@ -206,11 +207,15 @@ Public Class FormStock
         Next
         If vMax = 0 Then
             MessageBox.Show("没有任何有效数据")
+            g.Dispose()
+            bmp.Dispose()
+            ft.Dispose()
             Return
         End If
         ' Widest line width over 120, rounded to whole, plus one gives the column count; a 250 px
         ' line gives 2 + 1 = 3 columns.
         Dim vColum As Integer = hMax / 120 + 1
+        g.Dispose()
         bmp.Dispose()
         ' Each cell gets 36 px of horizontal and 16 px of vertical padding.
         hMax += 36
@@ -238,15 +243,21 @@ Public Class FormStock
             End If
         Next
         g.Save()
+        g.Dispose()
+        ft.Dispose()
 
         Dim dialog = New SaveFileDialog()
         dialog.Filter = "*.jpeg|*.jpeg"
         If dialog.ShowDialog() = DialogResult.OK Then
             bmp.Save(dialog.FileName, Imaging.ImageFormat.Jpeg)
             MessageBox.Show("保存成功", "成功")
+            dialog.Dispose()
+            bmp.Dispose()
             Return
         End If
         MessageBox.Show("保存失败")
+        dialog.Dispose()
+        bmp.Dispose()
 
     End Sub
 End Class
