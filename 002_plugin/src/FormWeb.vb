@@ -157,7 +157,7 @@ Public Class FormWeb
         ElseIf vHex_ Then
             msg.AppendLine("成功, 并获得如下数据")
             ' Bytes are written without zero padding, so 10 shows as "a", not "0a".
-            msg.Append(Convert.ToString(isok.Value(0), 16))
+            If isok.Value.Length > 0 Then msg.Append(Convert.ToString(isok.Value(0), 16))
             For i = 1 To isok.Value.Length - 1
                 msg.Append(" ")
                 msg.Append(Convert.ToString(isok.Value(i), 16))
