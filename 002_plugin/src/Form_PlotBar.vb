@@ -139,6 +139,7 @@ Public Class Form_PlotBar
             vx = g.MeasureString(KF(i).Name, SLAM_Font_Label).Width
             If vx > SLAM_w Then SLAM_w = vx
         Next
+        g.Dispose()
     End Sub
     ''' <summary>
     '''  根据设置的 SLAM_Min_x, SLAM_Max_x,SLAM_Min_y SLAM_Max_y, SLAM_Min_z SLAM_Max_z
@@ -281,7 +282,7 @@ Public Class Form_PlotBar
                 d = 1.0 / Math.Sqrt(d)
                 k(0, 0) = vx * d : k(0, 1) = vy * d : k(0, 2) = vz * d
                 '
-                juzhen(0, 0) = la : juzhen(0, 1) = lb : juzhen(0, 2) = lc : jtemp(0) = ld
+                juzhen(0, 0) = la : juzhen(0, 1) = lb : juzhen(0, 2) = lc : jtemp(0) = 0.0
                 juzhen(1, 0) = vx : juzhen(1, 1) = vy : juzhen(1, 2) = vz : jtemp(1) = 0.0
                 '
                 d = juzhen(0, 1) * juzhen(1, 2) - juzhen(0, 2) * juzhen(1, 1)
@@ -484,6 +485,8 @@ Public Class Form_PlotBar
         g.DrawString("x", Me.Font, SB_B, ST(1))
         g.DrawString("y", Me.Font, SB_B, ST(2))
         g.DrawString("z", Me.Font, SB_B, ST(3))
+        g.Dispose()
+        If PictureBox_obj.Image IsNot Nothing Then PictureBox_obj.Image.Dispose()
         PictureBox_obj.Image = bit
     End Sub
     ''' <summary>
@@ -1488,6 +1491,7 @@ ab:     For i = 1 To KF.Length - 1
             v1 -= by
         Next
         g1.Save()
+        g1.Dispose()
         If PictureBox_obj.Image IsNot Nothing Then PictureBox_obj.Image.Dispose()
         PictureBox_obj.Image = bitmap1
     End Sub
@@ -1801,6 +1805,8 @@ ab:     For i = 1 To KF.Length - 1
                         bg = Graphics.FromImage(tempbit)
                         SetHQForGraph(bg)
                         bg.DrawLine(Pens.Black, KF(SLAM_Add_KF_Index_i).Point(SLAM_Add_KF_Index_j).X, KF(SLAM_Add_KF_Index_i).Point(SLAM_Add_KF_Index_j).Y, e.X, e.Y)
+                        bg.Dispose()
+                        If PictureBox_obj.Image IsNot Nothing Then PictureBox_obj.Image.Dispose()
                         PictureBox_obj.Image = tempbit
                         MouseTime = Environment.TickCount
                     End If
@@ -1977,6 +1983,7 @@ ab:     For i = 1 To KF.Length - 1
                     If Draw_x < g.MeasureString(MaxY.ToString, ValueFont).Width Then Draw_x = g.MeasureString(MaxY.ToString, ValueFont).Width
                     Draw_x += 16.0F + g.MeasureString("y", AxisFont).Height
                     Draw_Width = PictureBox_obj.Width - Draw_x - 40
+                    g.Dispose()
                     If Draw_Width > 10 And Draw_Height > 10 Then DrawBar()
                 Case 1
                     Dim g As Graphics = PictureBox_obj.CreateGraphics
@@ -1986,6 +1993,7 @@ ab:     For i = 1 To KF.Length - 1
                     If Draw_x < g.MeasureString(MaxY.ToString, ValueFont).Width Then Draw_x = g.MeasureString(MaxY.ToString, ValueFont).Width
                     Draw_x += 16.0F + g.MeasureString("y", AxisFont).Height
                     Draw_Width = PictureBox_obj.Width - Draw_x - 40
+                    g.Dispose()
                     If Draw_Width > 10 And Draw_Height > 10 Then DrawArea()
                 Case 2
                     DrawMatrixArea()
@@ -2140,7 +2148,7 @@ ab:     For i = 1 To KF.Length - 1
                 ReDim BarY_X_Witdh(BarUp_Y.Length - 1)
                 BarY_X_Witdh_Stard = 0
                 For i = 1 To BarUp_Y.Length - 1
-                    If BarY_X_Witdh_Stard < Math.Abs(BarY_X_Witdh(i) - BarY_X_Witdh(i - 1)) Then BarY_X_Witdh_Stard = Math.Abs(BarY_X_Witdh(i) - BarY_X_Witdh(i - 1))
+                    If BarY_X_Witdh_Stard < Math.Abs(BarX(i) - BarX(i - 1)) Then BarY_X_Witdh_Stard = Math.Abs(BarX(i) - BarX(i - 1))
                 Next
                 If BarY_X_Witdh_Stard = 0.0 Then BarY_X_Witdh_Stard = 1.0
                 BarY_X_Witdh_Stard *= 0.8
@@ -2159,6 +2167,7 @@ ab:     For i = 1 To KF.Length - 1
         If Draw_x < g.MeasureString(MaxY.ToString, ValueFont).Width Then Draw_x = g.MeasureString(MaxY.ToString, ValueFont).Width
         Draw_x += 16.0F + g.MeasureString("y", AxisFont).Height
         Draw_Width = PictureBox_obj.Width - Draw_x - 40
+        g.Dispose()
         GetStep(MaxY, MinY, StartY, StepY)
         ' Keeps each bar's top at or above its bottom, so heights stay non-negative.
         For i = 0 To BarUp_Y.Length - 1
@@ -2268,6 +2277,7 @@ ab:     For i = 1 To KF.Length - 1
             g1.DrawString(YAxisName, AxisFont, Brushes.Black, Value, start_y, st)
         End If
         g1.Save()
+        g1.Dispose()
         ' Disposes the previous picture before replacing it.
         If PictureBox_obj.Image IsNot Nothing Then PictureBox_obj.Image.Dispose()
         PictureBox_obj.Image = bitmap1
@@ -2300,7 +2310,6 @@ ab:     For i = 1 To KF.Length - 1
         p = Draw_x + (BarX(0) - MinX) * Float1
         start_y = Draw_y - (BarUp_Y(0) - MinY) * Float2
         dy = Draw_y - (BarDown_Y(0) - MinY) * Float2
-        g1.DrawString(XLabel(0).ToString, ValueFont, Brushes.Black, Value, Draw_y + 6 + 2, st)
         For count = 1 To bc
             dx = Draw_x + (BarX(count) - MinX) * Float1
             Draw_y_Height = Draw_y - (BarUp_Y(count) - MinY) * Float2
@@ -2308,7 +2317,6 @@ ab:     For i = 1 To KF.Length - 1
             ar(0).X = p : ar(1).X = p : ar(0).Y = start_y : ar(1).Y = dy
             ar(2).X = dx : ar(3).X = dx : ar(2).Y = start_y_Height : ar(3).Y = Draw_y_Height
             g1.FillPolygon(BarColor, ar)
-            g1.DrawString(XLabel(count).ToString, ValueFont, Brushes.Black, Value, Draw_y + 6 + 2, st)
             p = dx : start_y = Draw_y_Height : dy = start_y_Height
         Next
         For count = 0 To bc
@@ -2353,6 +2361,7 @@ ab:     For i = 1 To KF.Length - 1
             g1.DrawString(YAxisName, AxisFont, Brushes.Black, Value, start_y, st)
         End If
         g1.Save()
+        g1.Dispose()
         If PictureBox_obj.Image IsNot Nothing Then PictureBox_obj.Image.Dispose()
         PictureBox_obj.Image = bitmap1
         Me.PictureBox_obj.Refresh()
