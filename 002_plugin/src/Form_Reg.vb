@@ -8,7 +8,7 @@ Public Class Form_Reg
     Private rep As String
     ''' <summary>
     ''' On .NET Framework, Encoding.Default is the system ANSI code page. It stays in use for saving
-    ''' until a file under 3 MiB is opened.
+    ''' until a file is opened.
     ''' </summary>
     Private FileEncoding As Encoding = Encoding.Default
     Private vSrcFile_ As String = ""
@@ -28,6 +28,8 @@ Public Class Form_Reg
         Dim c As Integer
         If RadioButton_ByIndex.Checked Then
             src = RichTextBox_Text.Text
+            If f < 1 Then f = 1
+            If t < f Then t = f
             ' A start past the end of the text clears the text.
             If src.Length < f Then
                 RichTextBox_Text.Clear()
@@ -46,6 +48,7 @@ Public Class Form_Reg
             Exit Sub
         End If
         Dim ls() As String = RichTextBox_Text.Lines
+        If f < 1 Then f = 1
         If f > ls.Length Then
             RichTextBox_Text.Clear()
             Exit Sub
@@ -211,19 +214,23 @@ Public Class Form_Reg
             Dim sr As StreamReader = New StreamReader(f, True)
             Dim cot As New StringBuilder
             Dim t As Integer = 0
-            cot.AppendLine(sr.ReadLine())
-            Do Until (sr.EndOfStream)
-                Application.DoEvents()
-                t = t + 1
-                If t >= 512 Then
-                    t = 0
-                    RichTextBox_Text.AppendText(cot.ToString)
-                    cot.Clear()
-                End If
-                '读取下一行数据
+            Try
                 cot.AppendLine(sr.ReadLine())
-            Loop
-            sr.Close()
+                Do Until (sr.EndOfStream)
+                    Application.DoEvents()
+                    t = t + 1
+                    If t >= 512 Then
+                        t = 0
+                        RichTextBox_Text.AppendText(cot.ToString)
+                        cot.Clear()
+                    End If
+                    '读取下一行数据
+                    cot.AppendLine(sr.ReadLine())
+                Loop
+                FileEncoding = sr.CurrentEncoding
+            Finally
+                sr.Close()
+            End Try
             RichTextBox_Text.AppendText(cot.ToString)
             RichTextBox_Text.Enabled = True
             Button_Apply.Enabled = True
