@@ -160,7 +160,7 @@ Module Module3D
             For j As Integer = 0 To 3
                 lp2.Add(lp(j))
             Next
-            lp2.Sort(Function(x, y) x.x < y.x)
+            lp2.Sort(Function(x, y) If(x.x = y.x, x.y.CompareTo(y.y), x.x.CompareTo(y.x)))
             ' Indexes 2 and 3 are taken in reverse x order. Draw joins consecutive indexes plus 0
             ' to 3, so this order decides which corners share an edge.
             vDownPoint(0) = lp2(0)
@@ -172,7 +172,7 @@ Module Module3D
             For j As Integer = 0 To 3
                 lp2.Add(lp(j + 4))
             Next
-            lp2.Sort(Function(x, y) x.x < y.x)
+            lp2.Sort(Function(x, y) If(x.x = y.x, x.y.CompareTo(y.y), x.x.CompareTo(y.x)))
 
             vUpPoint(0) = lp2(0)
             vUpPoint(1) = lp2(1)
@@ -957,9 +957,12 @@ Module Module3D
                     g.DrawString(GetValueStr(vColorMin_), vFont, Brushes.Black, New PointF(ck1, ct2), sf)
 
                     g.Save()
+                    sf.Dispose()
                 End If
+                b.Dispose()
             End If
 
+            g.Dispose()
             Return bit
         End Function
 
@@ -1005,6 +1008,10 @@ Module Module3D
                     cz = cz + 1
                 Loop
 
+                If Math.Round(u, 4) >= 10 Then
+                    u = u / 10
+                    cz = cz + 1
+                End If
                 gs = Math.Round(u, 4).ToString
                 Do While gs.EndsWith("0")
                     gs = Mid(gs, 1, gs.Length - 1)
