@@ -119,7 +119,7 @@ Module ModuleCART
             WriteInteger(cart_GetClassNum(ptr_), fw)
             WriteInteger(varNum_, fw)
             Dim flag(varNum_ - 1) As Boolean
-            cart_GetFlag(ptr_, flag(0))
+            cart_GetFlagArray(ptr_, flag)
             Write1D_Boolean(flag, fw)
 
             ' Breadth-first walk. Each node's id is its position in allNode, so the root is 0 and
@@ -167,7 +167,7 @@ Module ModuleCART
             If varNum_ <= 0 OrElse flag Is Nothing OrElse flag.Length <> varNum_ Then
                 Throw New IO.InvalidDataException("Invalid variable count.")
             End If
-            cart_SetFlag(ptr_, flag(0), flag.Length)
+            cart_SetFlag(ptr_, flag, flag.Length)
 
             Dim N As Integer = ReadInteger(fr) - 1
             ' Each node record takes at least 16 bytes, so more nodes than remaining bytes \ 16
@@ -272,7 +272,7 @@ Module ModuleCART
             ' varNum_ comes from x.Height(). It is the count that the saved flag array and the
             ' compare index checks are validated against.
             varNum_ = x.Height()
-            cart_SetData(ptr_, x.ptr, y.ptr, isClass(0), outIsClass)
+            cart_SetDataArray(ptr_, x.ptr, y.ptr, isClass, outIsClass)
         End Sub
 
         Private Sub RunTree()
@@ -332,14 +332,18 @@ Module ModuleCART
     End Sub
     <System.Runtime.InteropServices.DllImport(".\Calculator\MathLib.dll", CallingConvention:=Runtime.InteropServices.CallingConvention.StdCall)> Public Function cart_GetRoot(tree As IntPtr) As IntPtr
     End Function
-    <System.Runtime.InteropServices.DllImport(".\Calculator\MathLib.dll", CallingConvention:=Runtime.InteropServices.CallingConvention.StdCall)> Public Sub cart_SetFlag(tree As IntPtr, ByRef flag As Boolean, n As Integer)
+    <System.Runtime.InteropServices.DllImport(".\Calculator\MathLib.dll", CallingConvention:=Runtime.InteropServices.CallingConvention.StdCall)> Public Sub cart_SetFlag(tree As IntPtr, flag As Boolean(), n As Integer)
     End Sub
     <System.Runtime.InteropServices.DllImport(".\Calculator\MathLib.dll", CallingConvention:=Runtime.InteropServices.CallingConvention.StdCall)> Public Function cart_GetFlag(tree As IntPtr, ByRef flag As Boolean) As Integer
+    End Function
+    <System.Runtime.InteropServices.DllImport(".\Calculator\MathLib.dll", EntryPoint:="cart_GetFlag", CallingConvention:=Runtime.InteropServices.CallingConvention.StdCall)> Private Function cart_GetFlagArray(tree As IntPtr, <Runtime.InteropServices.Out()> flag As Boolean()) As Integer
     End Function
     <System.Runtime.InteropServices.DllImport(".\Calculator\MathLib.dll", CallingConvention:=Runtime.InteropServices.CallingConvention.StdCall)> Public Function cart_Predict(tree As IntPtr, ByRef x As Double) As Double
     End Function
 
     <System.Runtime.InteropServices.DllImport(".\Calculator\MathLib.dll", CallingConvention:=Runtime.InteropServices.CallingConvention.StdCall)> Public Function cart_SetData(tree As IntPtr, x As IntPtr, y As IntPtr, ByRef isClass As Double, outClass As Boolean) As Integer
+    End Function
+    <System.Runtime.InteropServices.DllImport(".\Calculator\MathLib.dll", EntryPoint:="cart_SetData", CallingConvention:=Runtime.InteropServices.CallingConvention.StdCall)> Private Function cart_SetDataArray(tree As IntPtr, x As IntPtr, y As IntPtr, isClass As Boolean(), outClass As Boolean) As Integer
     End Function
     <System.Runtime.InteropServices.DllImport(".\Calculator\MathLib.dll", CallingConvention:=Runtime.InteropServices.CallingConvention.StdCall)> Public Sub cart_Stop(tree As IntPtr)
     End Sub

@@ -33,7 +33,7 @@ API void cart_SetClassNum(cart_t *t, int32_t n) { t->nClass = n; }
 API int32_t cart_GetClassNum(cart_t *t) { return t->nClass; }
 API void cart_SetRoot(cart_t *t, node_t *r) { if (t->root != r) node_free(t->root); t->root = r; if (r) t->isClass = r->isClass; }
 API void *cart_GetRoot(cart_t *t) { return t->root; }
-/* the VB side passes one Boolean by reference, so one 4-byte flag is read and written */
+/* the VB side passes its Boolean flags as an array of 4-byte flags; this stand-in keeps the first */
 API void cart_SetFlag(cart_t *t, const int32_t *f, int32_t n) { free(t->flag); t->flag = calloc(1, sizeof(int32_t)); t->flag[0] = n > 0 ? f[0] : 0; t->nflag = n; }
 API int32_t cart_GetFlag(cart_t *t, int32_t *f) { if (f) f[0] = t->flag ? t->flag[0] : 0; return t->nflag; }
 API double cart_Predict(cart_t *t, const double *x)
@@ -46,7 +46,7 @@ API double cart_Predict(cart_t *t, const double *x)
 extern int32_t api_Data2D_GetRowNum(void *);
 extern int32_t api_Data2D_GetColNum(void *);
 extern void api_Data2D_GetValue(void *, double *);
-API int32_t cart_SetData(cart_t *t, void *x, void *y, const double *isClass, int32_t outClass)
+API int32_t cart_SetData(cart_t *t, void *x, void *y, const int32_t *isClass, int32_t outClass)
 {
   if (!x || !y) return 0;
   int m = api_Data2D_GetRowNum(x), n = api_Data2D_GetColNum(x);
@@ -54,7 +54,7 @@ API int32_t cart_SetData(cart_t *t, void *x, void *y, const double *isClass, int
   free(t->x); free(t->y); t->x = malloc(sizeof(double) * m * n); t->y = malloc(sizeof(double) * api_Data2D_GetRowNum(y) * api_Data2D_GetColNum(y));
   api_Data2D_GetValue(x, t->x); api_Data2D_GetValue(y, t->y);
   t->m = m; t->n = n; t->isClass = outClass != 0;
-  if (isClass) { cart_SetFlag(t, (int32_t[]){ *isClass != 0 }, n); }
+  if (isClass) { cart_SetFlag(t, isClass, n); }
   t->nClass = t->flag && t->flag[0] ? n : 0; t->nReal = n - t->nClass;
   return m;
 }
