@@ -201,6 +201,7 @@ Public Module ModuleExportClass
             ' The counts come first because they are needed to create the handle before the
             ' parameters can be applied.
             vn_ = Read1D_Integer(fr)
+            Me.Close()
             vHandle_ = optFun_createVibration(vn_(0), vn_(1), vn_(2), vn_(3), vn_(4), vn_(5))
             Dim var() As Double = Read1D_Double(fr)
             optFun_setAllParam(vHandle_, var(0), var.Length)
@@ -431,6 +432,7 @@ Public Module ModuleExportClass
             ' Both arrays are resized to the native variable count before the native call fills
             ' them.
             Dim n As Integer = optFun_getVarSize(vHandle_) - 1
+            If n < 0 Then Return False
             ReDim vMin(n)
             ReDim vMax(n)
             optFun_getRangeVar(vHandle_, vMin(0), vMax(0))
@@ -747,9 +749,12 @@ Public Module ModuleExportClass
             Dim s As String
             If ptr_ = IntPtr.Zero Then Return ""
             s = Marshal.PtrToStringAnsi(piecePoly_getResult(ptr_))
-            ' Also replaces the clipboard text. Clipboard.SetText needs an STA thread and rejects
-            ' an empty string.
-            Clipboard.SetText(s)
+            ' Also replaces the clipboard text when there is text and the thread is STA.
+            ' Clipboard.SetText needs an STA thread and rejects an empty string.
+            If Not String.IsNullOrEmpty(s) AndAlso
+                Threading.Thread.CurrentThread.GetApartmentState() = Threading.ApartmentState.STA Then
+                Clipboard.SetText(s)
+            End If
             Return s
         End Function
 
