@@ -1111,7 +1111,7 @@ Public Module ModuleExportFun
         Redim resPlural(n2)
         xCount = 0
         For i = 0 To n2
-            resPlural(i) = New Plural(x(xCount, xCount + 1))
+            resPlural(i) = New Plural With {.Real = x(xCount, 0), .Imag = x(xCount + 1, 0)}
             xCount += 2
         Next
         Return resPlural
@@ -3093,10 +3093,9 @@ Public Module ModuleExportFun
 
     Public Function LineProgSP(ByRef w(,) As Double, startIndex As Integer, endIndex As Integer, ByRef outPathIndex() As Integer) As Double
         Dim obj As New ClassLingProgShortPath
-        ' Node indices arrive 1-based and are passed 0-based. LineProgSP2 passes them unchanged.
-        obj.Solve(w, startIndex - 1, endIndex - 1)
+        obj.Solve(w, startIndex, endIndex)
         If obj.state = SolutionState_E.Success_E Or
-            obj.state <> SolutionState_E.PossibleSuccess_E Then
+            obj.state = SolutionState_E.PossibleSuccess_E Then
             ' outPathIndex is reused when its length already matches and replaced otherwise.
             If outPathIndex.Length <> obj.bestPath.Length Then
                 ReDim outPathIndex(obj.bestPath.Length - 1)
@@ -3116,7 +3115,7 @@ Public Module ModuleExportFun
         Dim obj As New ClassLingProgShortPath
         obj.Solve2(abw, startIndex, endIndex)
         If obj.state = SolutionState_E.Success_E Or
-            obj.state <> SolutionState_E.PossibleSuccess_E Then
+            obj.state = SolutionState_E.PossibleSuccess_E Then
             If outPathIndex.Length <> obj.bestPath.Length Then
                 ReDim outPathIndex(obj.bestPath.Length - 1)
             End If
@@ -3248,6 +3247,7 @@ Public Module ModuleExportFun
         AddHandler symShow.Resize, AddressOf SymShow_Resize
         ' ShowDialog blocks the caller until the window is closed.
         symShow.ShowDialog()
+        symShow.Dispose()
     End Sub
 
     Private Sub SymShow_Resize(sender As Form, e As EventArgs)
@@ -3587,10 +3587,10 @@ Public Module ModuleExportFun
         End If
         ' outU and outD are reused when already n x n and replaced otherwise. The native result
         ' decides the return value.
-        If outU.Length <> A.Length Or outU.GetLength(0) <> n Then
+        If outU Is Nothing OrElse outU.Length <> A.Length OrElse outU.GetLength(0) <> n Then
             ReDim outU(n - 1, n - 1)
         End If
-        If outD.Length <> A.Length Or outD.GetLength(0) <> n Then
+        If outD Is Nothing OrElse outD.Length <> A.Length OrElse outD.GetLength(0) <> n Then
             ReDim outD(n - 1, n - 1)
         End If
         Return matrixEVD(A(0, 0), n, outU(0, 0), outD(0, 0)) <> 0
@@ -3686,7 +3686,7 @@ Public Module ModuleExportFun
         ' and g and zero for any missing constraint count.
         If H Is Nothing Then
             If Not g Is Nothing Then
-                Return 0
+                Return Double.NaN
             End If
             If A Is Nothing Then
                 If b Is Nothing Then
@@ -3726,7 +3726,7 @@ Public Module ModuleExportFun
                     Return Double.NaN
                 End If
                 ' 传入的是系数和值，有不等式和等式
-                If C.GetLength(0) <> n Or d.Length * n <> C.Length Then
+                If C.GetLength(0) <> d.Length Or d.Length * n <> C.Length Then
                     Return Double.NaN
                 End If
                 If x.Length <> n Then
