@@ -198,6 +198,7 @@ Partial Public Module ModuleFun
         ''''''''''''''''''''开始写入了
         ReDim y(7)
         e = vec.GetEnumerator()
+        Try
         While e.MoveNext
             v = e.Current
             Dim ty As String = v.GetType().ToString()
@@ -246,8 +247,9 @@ Partial Public Module ModuleFun
             End Select
             file.Flush()
         End While
-
-        file.Close()
+        Finally
+            file.Close()
+        End Try
 
         Return RowNum
     End Function
@@ -327,13 +329,13 @@ Partial Public Module ModuleFun
                 ' A fixed browser-like user agent is sent with the request.
                 r.UserAgent = "Mozilla/5.0 (Macintosh; Intel Mac OS X 10_7_0) AppleWebKit/535.11 (KHTML, like Gecko) Chrome/17.0.963.56 Safari/535.11"
                 r.Method = "GET"
-                Dim i As System.Net.HttpWebResponse = CType(r.GetResponse(), System.Net.HttpWebResponse)
+                Using i As System.Net.HttpWebResponse = CType(r.GetResponse(), System.Net.HttpWebResponse)
                 If i IsNot Nothing Then
-                    Dim IO As System.IO.Stream = i.GetResponseStream()
+                    Using IO As System.IO.Stream = i.GetResponseStream()
                     If IO IsNot Nothing Then
                         ' Create overwrites any existing file. The loop copies 4096-byte blocks
                         ' until Read returns 0.
-                        Dim f2 As System.IO.FileStream = New System.IO.FileStream(f, System.IO.FileMode.Create)
+                        Using f2 As System.IO.FileStream = New System.IO.FileStream(f, System.IO.FileMode.Create)
                         Dim R2 As Integer = 1
                         Dim p() As Byte = New Byte(4095) {}
                         While R2 <> 0
@@ -341,11 +343,14 @@ Partial Public Module ModuleFun
                             f2.Write(p, 0, R2)
                         End While
                         f2.Close()
+                        End Using
                         IO.Close()
                         i.Close()
                         Return True
                     End If
+                    End Using
                 End If
+                End Using
             End If
         Catch ex As Exception
         End Try
@@ -627,12 +632,12 @@ Partial Public Module ModuleFun
         ' rectangle.
         If Math.Abs(x1 - x2) < r + r Then
             ''''''''填矩形，单了
-            g.FillRectangle(br, x1, y1, x2 - x1, y2 - y1)
+            g.FillRectangle(br, Math.Min(x1, x2), Math.Min(y1, y2), Math.Abs(x2 - x1), Math.Abs(y2 - y1))
             Return
         End If
 
         If Math.Abs(y1 - y2) < r + r Then
-            g.FillRectangle(br, x1, y1, x2 - x1, y2 - y1)
+            g.FillRectangle(br, Math.Min(x1, x2), Math.Min(y1, y2), Math.Abs(x2 - x1), Math.Abs(y2 - y1))
             Return
         End If
 
