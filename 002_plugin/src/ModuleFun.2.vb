@@ -233,6 +233,7 @@ Partial Public Module ModuleFun
         Dim k(0 To 1023) As Byte
         Dim ra As New Random(System.Environment.TickCount)
         Dim fs As New FileStream(FPath, FileMode.Open, FileAccess.Read)
+        Try
         ' Counts every byte after the key byte, including the flag byte. The payload itself is
         ' always an even number of UTF-16 bytes.
         Dim rest As Integer = fs.Length - 1
@@ -267,8 +268,10 @@ Partial Public Module ModuleFun
         If s.Length <> 0 AndAlso AscW(Mid(s, s.Length, 1)) = 65533 Then
             s = Mid(s, 1, s.Length - 1)
         End If
-        fs.Close()
         Return (flag)
+        Finally
+            fs.Close()
+        End Try
     End Function
 
     Public Function RunVBCode$(ByRef code$, ByRef asm As Reflection.Assembly, Optional ByVal exePath$ = "")
@@ -360,7 +363,7 @@ Partial Public Module ModuleFun
                     bs2.Append(", Error Code:")
                     ' Error line numbers refer to the combined source in code, not the user's
                     ' text. Because code is ByRef, the caller also receives that combined source.
-                    bs2.Append(Trim(vbArray(var.Line - 1)))
+                    If var.Line > 0 Then bs2.Append(Trim(vbArray(var.Line - 1)))
                     bs2.Append(vbCrLf)
                 Next
                 Return (bs2.ToString)
@@ -441,10 +444,11 @@ Partial Public Module ModuleFun
         box = New Text.RegularExpressions.Regex("\blg\b", RegexOptions.IgnoreCase)
         code = box.Replace(code, "log10")
         ' These whole-word, case-insensitive swaps apply anywhere in the text, including strings
-        ' and comments. A user variable named e, pi, ln, lg or inf is renamed as well.
-        box = New Text.RegularExpressions.Regex("\be\b", RegexOptions.IgnoreCase)
+        ' and comments, but e and pi not after a dot (Math.E stays). A user variable named e, pi,
+        ' ln, lg or inf is renamed as well.
+        box = New Text.RegularExpressions.Regex("(?<!\.)\be\b", RegexOptions.IgnoreCase)
         code = box.Replace(code, "Math.E")
-        box = New Text.RegularExpressions.Regex("\bpi\b", RegexOptions.IgnoreCase)
+        box = New Text.RegularExpressions.Regex("(?<!\.)\bpi\b", RegexOptions.IgnoreCase)
         code = box.Replace(code, "Math.PI")
 
         bs.Append(vbCrLf)
@@ -647,7 +651,7 @@ Partial Public Module ModuleFun
                 f.Top = f.MousePosition.Y - Input_y
                 Input_t = Environment.TickCount
             End If
-            Input_Mouse = True
+            Input_Mouse = Control.MouseButtons <> MouseButtons.None
         End If
     End Sub
 
