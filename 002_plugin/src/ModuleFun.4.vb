@@ -199,7 +199,12 @@ lab:
                 ' For odd n this is the element of rank n \ 2, the median.
                 Return vecData(index(i))
             Else
-                Return (vecData(index(i)) + vecData(index(i - 1))) / 2
+                ' Entries before position i are unsorted, so take their largest as rank n2 - 1.
+                Dim mx As Double = vecData(index(0))
+                For j = 1 To i - 1
+                    If vecData(index(j)) > mx Then mx = vecData(index(j))
+                Next
+                Return (vecData(index(i)) + mx) / 2
             End If
         End If
     End Function
