@@ -290,6 +290,7 @@ L2:
         Dim files As FileStream = New FileStream(gifFilePath, FileMode.Create)
         Dim ms As MemoryStream = New MemoryStream()
         Dim writer As New BinaryWriter(files)
+        Try
         Dim GifHead() As Byte = New Byte() {33, 255, 11, 78, 69, 84, 83, 67, 65, 80, 69, 50, 46, 48, 3, 1, 0, 0, 0}
         Dim GifGraphCtrlExt(7) As Byte
         Dim readbuff(0) As Byte
@@ -328,8 +329,10 @@ L2:
             ' Clears the stream so the next ToArray holds only the next frame.
             ms.SetLength(0)
         Next
-        writer.Close()
-        files.Close()
+        Finally
+            writer.Close()
+            files.Close()
+        End Try
 
     End Sub
 
@@ -401,6 +404,7 @@ L2:
 
         Dim image As Type = asm.GetType("iTextSharp.text.Image")
         Dim d, w As Object
+        Dim fsOut As FileStream = Nothing
         Dim imgW, imgH As Integer
         Try
             imgW = vecImg(0).width
@@ -408,7 +412,8 @@ L2:
             ' Every page uses the first image's size and zero margins. An empty vecImg makes this
             ' throw, and the method returns False.
             d = Activator.CreateInstance(doc, Activator.CreateInstance(rect, imgW, imgH), 0, 0, 0, 0)
-            w = AsmGetMethod(wri, "GetInstance").Invoke(Nothing, New Object() {d, New FileStream(f, FileMode.Create)})
+            fsOut = New FileStream(f, FileMode.Create)
+            w = AsmGetMethod(wri, "GetInstance").Invoke(Nothing, New Object() {d, fsOut})
 
             d.Open()
 
@@ -437,6 +442,7 @@ L2:
             w.Close()
             Return True
         Catch ex As Exception
+            If fsOut IsNot Nothing Then fsOut.Close()
             Return False
         End Try
     End Function
