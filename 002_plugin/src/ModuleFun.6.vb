@@ -86,7 +86,7 @@ Partial Public Module ModuleFun
             ' CInt rounds to the nearest integer, with halves going to the even value. So 2.5
             ' marks page 2 and 3.5 marks page 4.
             Dim dd As Integer = CInt(d)
-            If dd < numberOfPages And dd >= 0 Then
+            If dd <= numberOfPages And dd >= 0 Then
                 boolnum(dd) = True
             End If
         Next
@@ -273,21 +273,28 @@ Partial Public Module ModuleFun
         ByVal j As Integer, ByVal th As Integer)
         Dim p As Integer
         Dim q As Integer
-        ' A zero in out means the pixel has not been visited. It is set to 255 before the
-        ' neighbours are scanned, so the recursion cannot come back to this pixel.
-        If out((i), (j)) = 0 Then
-            '本像素未被扫描
-            out(i, j) = 255
-            For p = -1 To 1
-                For q = -1 To 1
-                    ' The scan covers the pixel and its 8 neighbours. Every pixel reached must
-                    ' therefore have a neighbour on each side, or the index falls outside the
-                    ' array.
-                    If src(i + p, j + q) >= th Then
-                        ImageTrace(src, out, i + p, j + q, th)
-                    End If
+        Dim pending As New System.Collections.Generic.Stack(Of Integer())
+        pending.Push(New Integer() {i, j})
+        While pending.Count > 0
+            Dim cur As Integer() = pending.Pop()
+            i = cur(0)
+            j = cur(1)
+            ' A zero in out means the pixel has not been visited. It is set to 255 before the
+            ' neighbours are scanned, so the trace never processes this pixel twice.
+            If out((i), (j)) = 0 Then
+                '本像素未被扫描
+                out(i, j) = 255
+                For p = -1 To 1
+                    For q = -1 To 1
+                        ' The scan covers the pixel and its 8 neighbours. Every pixel reached must
+                        ' therefore have a neighbour on each side, or the index falls outside the
+                        ' array.
+                        If src(i + p, j + q) >= th Then
+                            pending.Push(New Integer() {i + p, j + q})
+                        End If
+                    Next
                 Next
-            Next
-        End If
+            End If
+        End While
     End Sub
 End Module
