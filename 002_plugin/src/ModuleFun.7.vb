@@ -109,10 +109,10 @@ Partial Public Module ModuleFun
                     Case Else
                         g1 = dstIntensity(i + 1, j - 1) : g2 = dstIntensity(i - 1, j + 1)
                 End Select
-                If (out(i, j) < g1) Or (out(i, j) < g2) Then
+                If (dstIntensity(i, j) < g1) Or (dstIntensity(i, j) < g2) Then
                     src(i, j) = 0
                 Else
-                    src(i, j) = out(i, j)
+                    src(i, j) = dstIntensity(i, j)
                 End If
             Next
         Next
@@ -162,7 +162,9 @@ Partial Public Module ModuleFun
         ImageToGray(img, src)
         ImageEdgeDetectionByCanny(src, out, gaussPar, th_High, th_Low)
         dst = New Bitmap(img.Width, img.Height)
-        Graphics.FromImage(dst).Clear(Color.White)
+        Using g As Graphics = Graphics.FromImage(dst)
+            g.Clear(Color.White)
+        End Using
         For i As Integer = 0 To img.Width - 1
             For j As Integer = 0 To img.Height - 1
                 ' Any non-zero edge value becomes a black pixel on white.
@@ -492,11 +494,13 @@ Partial Public Module ModuleFun
         Try
             ' Graphics.FromImage throws for indexed pixel formats. Those are redrawn into a new
             ' 32bpp bitmap, and drawable ones are returned as they are.
-            Graphics.FromImage(bit)
+            Graphics.FromImage(bit).Dispose()
             Return bit
         Catch ex As Exception
             Dim nb As New Bitmap(bit.Width, bit.Height)
-            Graphics.FromImage(nb).DrawImage(bit, 0, 0)
+            Using g As Graphics = Graphics.FromImage(nb)
+                g.DrawImage(bit, 0, 0)
+            End Using
             Return nb
         End Try
     End Function
