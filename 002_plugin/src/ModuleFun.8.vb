@@ -69,7 +69,7 @@ Partial Public Module ModuleFun
         If lorentzNum <> 0 Then
             ReDim ret_Lorentz(lorentzNum - 1, 2)
             For i = 0 To lorentzNum - 1
-                ret_Lorentz(i, 0) = p2.lorentz(i) * rx
+                ret_Lorentz(i, 0) = p2.lorentz(i) * rx * ry * ry
                 ret_Lorentz(i, 1) = retPara(rp) * ry + addX
                 ' A/((x-c)^2+w) falls to half height at |x-c| = sqrt(w). That half width is scaled
                 ' back to x units.
@@ -454,7 +454,7 @@ Partial Public Module ModuleFun
             ReDim ret(rows, 1)
         End If
         Dim retL As New List(Of KeyValuePair(Of UInt32, List(Of Double)))(xLi)
-        retL.Sort(Function(x, y) x.Key > y.Key)
+        retL.Sort(Function(x, y) y.Key.CompareTo(x.Key))
         Dim ir = 0
         For Each i In retL
             For Each j In i.Value
@@ -512,7 +512,7 @@ Partial Public Module ModuleFun
                 End If
             Next
         Next
-        xy.Sort(Function(x, y) (x.Key < y.Key))
+        xy.Sort(Function(x, y) x.Key.CompareTo(y.Key))
         ' Inclusive bound because position 0 of each list holds p's own value.
         For i = 0 To data.Count
             Dim m2(0, 0) As Double
