@@ -54,7 +54,7 @@ Partial Public Module ModuleFun
     ''' </summary>
     Public Declare Function LoadLibrary Lib "kernel32" Alias "LoadLibraryA" (ByVal PathName As String) As IntPtr
     Public Declare Function LoadLibraryA Lib "kernel32" (ByVal PathName As String) As IntPtr
-    Public Declare Function LoadLibraryW Lib "kernel32" (ByVal PathName As String) As IntPtr
+    Public Declare Unicode Function LoadLibraryW Lib "kernel32" (ByVal PathName As String) As IntPtr
     Public Declare Function FreeLibrary Lib "kernel32" (ByVal h As IntPtr) As Boolean
     ''' <summary>
     ''' GetProcAddress only accepts an ANSI name, which is what Declare without Auto sends.
@@ -95,7 +95,7 @@ Partial Public Module ModuleFun
     ''' title.
     ''' </summary>
     Public Declare Function FindWindowExA Lib "user32" (ByVal hwnd As IntPtr, ByVal hwnd2 As IntPtr, ByVal lpsz1 As String, ByVal lpsz2 As String) As Integer
-    Public Declare Auto Function FindWindowA Lib "user32" Alias "FindWindowA" (ByVal ClassName As String, ByVal WindowTitle As String) As IntPtr
+    Public Declare Function FindWindowA Lib "user32" Alias "FindWindowA" (ByVal ClassName As String, ByVal WindowTitle As String) As IntPtr
     ''' <summary>
     ''' hWndInsertAfter also accepts the special values 0 for top, 1 for bottom, -1 for topmost and
     ''' -2 for not topmost. wFlags combines SWP_ flags.
