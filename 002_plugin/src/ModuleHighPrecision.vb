@@ -447,7 +447,7 @@ Public Module ModuleHighPrecision
         Public Sub New(v As Double)
             ' Double.ToString writes its exponent with an uppercase "E", which is what Create
             ' splits on.
-            Dim s = v.ToString
+            Dim s = v.ToString(Globalization.CultureInfo.InvariantCulture)
             Create(s)
         End Sub
 
@@ -572,7 +572,7 @@ Public Module ModuleHighPrecision
 
         Public Shared Operator +(x As Int64, y As ClassHPNumber) As ClassHPNumber
             Dim a As New ClassHPNumber
-            Dim b As New ClassHPNumber(CDbl(x))
+            Dim b As New ClassHPNumber(x.ToString)
             a.ptr_ = hp_Fun2(b.ptr_, y.ptr_, FractionFun_E.Add_E, precisionNum_)
             b.Dispose()
             Return a
@@ -580,7 +580,7 @@ Public Module ModuleHighPrecision
 
         Public Shared Operator +(x As ClassHPNumber, y As Int64) As ClassHPNumber
             Dim a As New ClassHPNumber
-            Dim b As New ClassHPNumber(CDbl(y))
+            Dim b As New ClassHPNumber(y.ToString)
             a.ptr_ = hp_Fun2(x.ptr_, b.ptr_, FractionFun_E.Add_E, precisionNum_)
             b.Dispose()
             Return a
@@ -604,7 +604,7 @@ Public Module ModuleHighPrecision
 
         Public Shared Operator -(x As Int64, y As ClassHPNumber) As ClassHPNumber
             Dim a As New ClassHPNumber
-            Dim b As New ClassHPNumber(CDbl(x))
+            Dim b As New ClassHPNumber(x.ToString)
             a.ptr_ = hp_Fun2(b.ptr_, y.ptr_, FractionFun_E.Sub_E, precisionNum_)
             b.Dispose()
             Return a
@@ -612,7 +612,7 @@ Public Module ModuleHighPrecision
 
         Public Shared Operator -(x As ClassHPNumber, y As Int64) As ClassHPNumber
             Dim a As New ClassHPNumber
-            Dim b As New ClassHPNumber(CDbl(y))
+            Dim b As New ClassHPNumber(y.ToString)
             a.ptr_ = hp_Fun2(x.ptr_, b.ptr_, FractionFun_E.Sub_E, precisionNum_)
             b.Dispose()
             Return a
@@ -642,7 +642,7 @@ Public Module ModuleHighPrecision
 
         Public Shared Operator *(x As Int64, y As ClassHPNumber) As ClassHPNumber
             Dim a As New ClassHPNumber
-            Dim b As New ClassHPNumber(CDbl(x))
+            Dim b As New ClassHPNumber(x.ToString)
             a.ptr_ = hp_Fun2(b.ptr_, y.ptr_, FractionFun_E.Mul_E, precisionNum_)
             b.Dispose()
             Return a
@@ -650,7 +650,7 @@ Public Module ModuleHighPrecision
 
         Public Shared Operator *(x As ClassHPNumber, y As Int64) As ClassHPNumber
             Dim a As New ClassHPNumber
-            Dim b As New ClassHPNumber(CDbl(y))
+            Dim b As New ClassHPNumber(y.ToString)
             a.ptr_ = hp_Fun2(x.ptr_, b.ptr_, FractionFun_E.Mul_E, precisionNum_)
             b.Dispose()
             Return a
@@ -680,7 +680,7 @@ Public Module ModuleHighPrecision
 
         Public Shared Operator /(x As Int64, y As ClassHPNumber) As ClassHPNumber
             Dim a As New ClassHPNumber
-            Dim b As New ClassHPNumber(CDbl(x))
+            Dim b As New ClassHPNumber(x.ToString)
             a.ptr_ = hp_Fun2(b.ptr_, y.ptr_, FractionFun_E.Div_E, precisionNum_)
             b.Dispose()
             Return a
@@ -688,7 +688,7 @@ Public Module ModuleHighPrecision
 
         Public Shared Operator /(x As ClassHPNumber, y As Int64) As ClassHPNumber
             Dim a As New ClassHPNumber
-            Dim b As New ClassHPNumber(CDbl(y))
+            Dim b As New ClassHPNumber(y.ToString)
             a.ptr_ = hp_Fun2(x.ptr_, b.ptr_, FractionFun_E.Div_E, precisionNum_)
             b.Dispose()
             Return a
@@ -708,6 +708,7 @@ Public Module ModuleHighPrecision
             Dim a As New ClassHPNumber
             Dim b As New ClassHPNumber(n)
             a.ptr_ = hp_Fun2(x.ptr_, b.ptr_, FractionFun_E.Pow2_E, precisionNum_)
+            b.Dispose()
             Return a
         End Operator
 
@@ -718,9 +719,10 @@ Public Module ModuleHighPrecision
         End Operator
 
         Public Shared Operator ^(x As Int64, n As ClassHPNumber) As ClassHPNumber
-            Dim a As New ClassHPNumber(CDbl(x))
+            Dim a As New ClassHPNumber(x.ToString)
             Dim b As New ClassHPNumber
             b.ptr_ = hp_Fun2(a.ptr_, n.ptr_, FractionFun_E.Pow2_E, precisionNum_)
+            a.Dispose()
             Return b
         End Operator
 
@@ -728,6 +730,7 @@ Public Module ModuleHighPrecision
             Dim a As New ClassHPNumber(x)
             Dim b As New ClassHPNumber
             b.ptr_ = hp_Fun2(a.ptr_, n.ptr_, FractionFun_E.Pow2_E, precisionNum_)
+            a.Dispose()
             Return b
         End Operator
 
@@ -1123,7 +1126,7 @@ Public Module ModuleHighPrecision
 
             Dim lst As New List(Of Int64)
             Dim v2 = v
-            While v2 > 10000000
+            While v2 >= 10000000
                 lst.Add(v2 Mod 10000000)
                 v2 = v2 \ 10000000
             End While
