@@ -455,7 +455,7 @@ Public Module ModuleLineProg
                 If item.express.mapExpress.Count = 1 Then
                     Dim v As LineProgVar = item.express.mapExpress.ElementAt(0).Key
                     Dim m As Double = item.express.mapExpress.ElementAt(0).Value
-                    If item.equType = LineProgEquation_E.LessEqual_E Then
+                    If item.equType = LineProgEquation_E.LessEqual_E Or item.equType = LineProgEquation_E.Less_E Then
                         If m < 0 Then
                             If (-item.constant) < 0 Then
                                 v.SetZero(False) '不需要变量为0.
@@ -463,7 +463,7 @@ Public Module ModuleLineProg
                                 v.SetZero(True)
                             End If
                         End If
-                    ElseIf item.equType = LineProgEquation_E.GreaterEqual_E Then
+                    ElseIf item.equType = LineProgEquation_E.GreaterEqual_E Or item.equType = LineProgEquation_E.Greater_E Then
                         If m > 0 Then
                             If item.constant < 0 Then
                                 v.SetZero(False) '不需要变量为0.
@@ -986,7 +986,7 @@ Public Module ModuleLineProg
         ' 2*damp*(s-b)*A(j,i) to dx of each variable in the row.
         Dim penalty As Func(Of Double, Double) =
             Function(damp As Double) As Double
-                Dim sum As String = 0.0
+                Dim sum As Double = 0.0
                 Dim s As Double = 0.0
                 For Each item As Int01_DP_Express_t In sdps
                     s = 0.0
