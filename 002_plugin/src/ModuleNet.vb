@@ -567,7 +567,7 @@ Module ModuleNet
                     If tl.input1 Is Nothing Then
                         Return "层" & tl.name & "未设置输入层"
                     Else
-                        If Not tl.n + 1 >= tl.input1.n + tl.startIndex Then
+                        If tl.n + tl.startIndex > tl.input1.n + 1 Then
                             Return "层" & tl.name & "的位置索引范围有误"
                         End If
                     End If
@@ -715,7 +715,7 @@ Module ModuleNet
                             If Not tl.input1.n = tl.n Then
                                 Return "层" & tl.name & "与其第1输入层维度不匹配"
                             Else
-                                If tl.var.m = 1 And tl.var.n = 2 Then
+                                If tl.var IsNot Nothing AndAlso tl.var.m = 1 AndAlso tl.var.n = 2 Then
                                 Else
                                     Return "层" & tl.name & "变量必须为2个元素的向量"
                                 End If
@@ -807,7 +807,7 @@ Module ModuleNet
         Dim r As Double = 1 / div
         ' The size is computed in Double so the check cannot overflow. Example: 60000 images of
         ' 784 pixels need 16 + 47,040,000 bytes.
-        If n < 1 Or n < 1 Or w < 1 Or fs.Length < 16.0 + m * CDbl(n) Then
+        If n < 1 Or h < 1 Or w < 1 Or fs.Length < 16.0 + m * CDbl(n) Then
             fs.Close()
             Return Nothing
         End If
