@@ -161,8 +161,8 @@ Partial Module ModuleNetFun
         Dim temp As Double
         Dim loga As Double
         If net.var_.a_.Length = 1 Then '一个参数
-            loga = Math.Log(net.var_.a_(0, 0))
             For i = 0 To net.y_.Length - 1
+                loga = Math.Log(net.input_.y_(i))
                 ' dy*y*a/x equals dy*a*x^(a-1), using the stored forward output. This needs a
                 ' nonzero x.
                 temp = net.dy_(i) * net.y_(i)
@@ -174,14 +174,14 @@ Partial Module ModuleNetFun
                 For i = 0 To net.y_.Length - 1
                     temp = net.dy_(i) * net.y_(i)
                     net.input_.dy_(0) += temp * net.var_.a_(i, 0) / net.input_.y_(0)
-                    net.var_.da_(i, 0) += temp * Math.Log(net.var_.a_(i, 0))
+                    net.var_.da_(i, 0) += temp * Math.Log(net.input_.y_(0))
                 Next
 
             Else
                 For i = 0 To net.y_.Length - 1
                     temp = net.dy_(i) * net.y_(i)
                     net.input_.dy_(i) += temp * net.var_.a_(i, 0) / net.input_.y_(i)
-                    net.var_.da_(i, 0) += temp * Math.Log(net.var_.a_(i, 0))
+                    net.var_.da_(i, 0) += temp * Math.Log(net.input_.y_(i))
                 Next
             End If
         End If
