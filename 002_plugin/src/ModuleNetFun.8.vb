@@ -31,8 +31,12 @@ Partial Module ModuleNetFun
         ' Loops over y_'s length, so input_.y_ needs at least that many entries.
         Dim max As Integer = net.y_.Length - 1
         Dim sum As Double = 0
+        Dim top As Double = Double.NegativeInfinity
         For I = 0 To max
-            net.y_(I) = Math.Exp(net.input_.y_(I))
+            If net.input_.y_(I) > top Then top = net.input_.y_(I)
+        Next
+        For I = 0 To max
+            net.y_(I) = Math.Exp(net.input_.y_(I) - top)
             sum += net.y_(I)
         Next
         sum = 1 / sum
