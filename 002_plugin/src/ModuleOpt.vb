@@ -164,8 +164,8 @@ Module ModuleOpt
             jacobian_(0)(1, 2) = b * (x + y)
             jacobian_(0)(1, 3) = -z
 
-            jacobian_(0)(2, 0) = -b
-            jacobian_(0)(2, 1) = a
+            jacobian_(0)(2, 0) = y
+            jacobian_(0)(2, 1) = -x
             jacobian_(0)(2, 2) = z ^ 2
             jacobian_(0)(2, 3) = 1
         End Sub
