@@ -297,6 +297,17 @@ Public Class NetWork_c
                         vecLayer.Add(iL.input2)
                     End If
                 End If
+                For Each iL2 In iL.vecInput
+                    If Not setLayer.Contains(iL2) Then
+                        setLayer.Add(iL2)
+                        vecLayer.Add(iL2)
+                    End If
+                Next
+                For Each iL2 In iL.vecVar
+                    If Not setVar.Contains(iL2) Then
+                        setVar.Add(iL2)
+                    End If
+                Next
                 i += 1
             End While
             For Each iL In setVar
