@@ -762,8 +762,8 @@ Public Class ClassNonOptimizer_Fun
         End If
 
         NormVar(bestVar_)
-        ' normFun_ receives bestOther_ here, not other_.
-        Me.normFun_.Invoke(bestVar_, data_, Me.bestOther_)
+        ' normFun_ receives other_, the object that CalFun passes to fun_.
+        Me.normFun_.Invoke(bestVar_, data_, Me.other_)
         Me.bestError_ = CalFun(bestVar_)
     End Sub
 
