@@ -195,6 +195,7 @@ Class OptNetSet_c
         ' Solve blocks until the native run finishes, so it gets its own thread. The printer stops
         ' once Solve clears isRun_.
         Dim thread_ As New Thread(AddressOf Solve)
+        isRun_ = True
         thread_.Start()
 
         ' 构建一个线程专门用于打印输出
@@ -300,11 +301,14 @@ Class OptNetSet_c
                                        sb.Append((CInt(ResValue(8) * 10000) / 100).ToString())
                                        sb.Append("%")
                                    End If
+                               Else
+                                   Return
                                End If
                            Else
                                ' Summary layout: ResValue(1) = 1 means a score, followed by the
                                ' loop total, iteration total, best value and current training
                                ' error.
+                               sb.Clear()
                                sb.Append("LoopSum:")
                                sb.Append(ResValue(2).ToString())
                                sb.Append(", IterSum:")
