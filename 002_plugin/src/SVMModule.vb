@@ -192,6 +192,7 @@ Module SVMModule
             limitNum_ = limitNum
             lp_ = lp
             limitScore_ = s
+            svm_limit(ptr_, limitScore_, limitNum_, lp_)
         End Sub
 
         Public Sub Solve(ByRef obj As RichTextBox, ByVal t As Integer)
