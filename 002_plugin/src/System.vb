@@ -96,8 +96,8 @@ Public Class ClassHPCmd
     ''' </summary>
     Private mapNewExpress_ As New Dictionary(Of String, ClassPluralExpress)
     ''' <summary>
-    ''' Integer constants and global values each get one node. These maps are kept for the life of
-    ''' this object and are not cleared per line.
+    ''' Integer constants and global values each get one node per line. These maps are cleared
+    ''' with the name map at the start of each line.
     ''' </summary>
     Private mapIntExpress_ As New Dictionary(Of Int64, ClassPluralExpress)
     Private mapGExpress_ As New Dictionary(Of IntPtr, ClassPluralExpress)
@@ -109,7 +109,7 @@ Public Class ClassHPCmd
     ''' </summary>
     Private regFun_ As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("[a-z\d_]*\([^\(\)]+\)", Text.RegularExpressions.RegexOptions.IgnoreCase)
     Private regPow_ As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("[a-z_\d]+\^[a-z_\d]+", Text.RegularExpressions.RegexOptions.IgnoreCase)
-    Private regOK_ As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("[a-zA-Z\d_\+\-\*\/]+")
+    Private regOK_ As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("[a-zA-Z\d_\+\-\*\/\^]+")
     ''' <summary>
     ''' Two or more operators in a row, such as "*-", are rejected outright.
     ''' </summary>
@@ -154,7 +154,7 @@ Public Class ClassHPCmd
         End If
         retName = "ans"
         ' Spaces are stripped before any pattern runs, so "a + b" parses like "a+b".
-        line = line.Replace(" ", "").Replace(vbCr, " ").Replace(vbLf, "")
+        line = line.Replace(" ", "").Replace(vbCr, "").Replace(vbLf, "")
 
         If regError_.IsMatch(line) Then
             errorCode_ = regError_.Match(line).Value + "有误"
@@ -198,6 +198,8 @@ Public Class ClassHPCmd
         ' errorCode_ starts as Nothing and its Length is read below, so it must be set here.
         errorCode_ = ""
         mapNewExpress_.Clear()
+        mapIntExpress_.Clear()
+        mapGExpress_.Clear()
 
         ' Numbers become node names before functions are parsed. This keeps decimal points and
         ' exponents out of the later checks, which allow only letters, digits, underscores and
@@ -212,6 +214,9 @@ Public Class ClassHPCmd
             End If
             line = regFun_.Replace(line, AddressOf Me.ReplaceForFun)
         End While
+        If errorCode_.Length <> 0 Then
+            Return False
+        End If
 
         ReplaceForNorm(line)
 
@@ -345,7 +350,7 @@ Public Class ClassHPCmd
 
         Dim re As New Text.RegularExpressions.Regex("[\+\-\*\/]+")
         If re.IsMatch(cmd) = False Then
-            Dim o = GetExpress(cmd)
+            Dim o = GetExpress(cmd.ToLower)
             If o Is Nothing Then
                 errorCode_ = "无法识别" + cmd
                 Return ""
@@ -365,7 +370,7 @@ Public Class ClassHPCmd
         Dim idx As Integer = cmd.IndexOf("$")
         While idx <> -1
             Dim fun As String = Mid(cmd, idx, 1)
-            Dim left As String = Mid(cmd, 1, idx - 1)
+            Dim left As String = Mid(cmd, 1, idx - 2)
             Dim right As String = Mid(cmd, idx + 2, cmd.Length - idx - 1)
             Dim tmp1 As String = ""
             Dim tmp2 As String = ""
