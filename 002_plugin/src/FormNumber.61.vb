@@ -270,11 +270,12 @@ Partial Public Class FormNumber
     End Sub
 
     ''' <summary>
-    ''' ResizeEnd is not raised when a window is maximized, so this SizeChanged handler does the
-    ''' same re-layout, but only in the maximized state.
+    ''' ResizeEnd is not raised when a window is maximized or restored, so this SizeChanged handler
+    ''' does the same re-layout in the maximized state and on leaving it (the last state is kept in Tag).
     ''' </summary>
     Private Sub PlotMulPic_Deactivate(ByVal sender As Object, ByVal e As EventArgs) Handles Me.SizeChanged
-        If CType(sender, Form).WindowState <> FormWindowState.Maximized Then Exit Sub
+        Dim last As Object = CType(sender, Form).Tag : CType(sender, Form).Tag = CType(sender, Form).WindowState
+        If CType(sender, Form).WindowState <> FormWindowState.Maximized AndAlso Not Equals(last, FormWindowState.Maximized) Then Exit Sub
         If CType(sender, Form).Width <= 100 Or CType(sender, Form).Height <= 100 Then Exit Sub
         Dim objs As New ArrayList
         PlotMulPic_GetObjFromVar(sender, objs)

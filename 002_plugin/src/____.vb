@@ -6,13 +6,16 @@ Public Class 二维绘图
         End If
     End Sub
 
+    Private lastWindowState As FormWindowState = FormWindowState.Normal
+
     ''' <summary>
-    ''' Maximizing does not raise ResizeEnd, so the redraw is triggered from SizeChanged here.
+    ''' Maximizing and restoring do not raise ResizeEnd, so the redraw is triggered from SizeChanged here.
     ''' </summary>
     Private Sub 二维绘图_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
-        If Me.WindowState = FormWindowState.Maximized Then
+        If Me.WindowState = FormWindowState.Maximized OrElse (lastWindowState = FormWindowState.Maximized AndAlso Me.WindowState = FormWindowState.Normal) Then
             二维绘图_ResizeEnd(Nothing, Nothing)
         End If
+        lastWindowState = Me.WindowState
     End Sub
 
     Private Sub 二维绘图_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
