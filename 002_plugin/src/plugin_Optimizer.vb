@@ -87,12 +87,12 @@ Public Class OptimizerMethodByAdaMax
         Dim v2b As Double = 1.0 - beta2_
         For i As Integer = 0 To iend
             v1_(i) = beta1_ * v1_(i) + v1b * dx(i)
-            v2_(i) = beta2_ * v2_(i) + v2b * dx(i) * dx(i)
+            v2_(i) = System.Math.Max(beta2_ * v2_(i), System.Math.Abs(dx(i)))
         Next
         Dim b1 As Double = 1.0 / (1.0 - beat1t_)
         Dim b2 As Double = 1.0 / (1.0 - beta2t_)
         For i As Integer = 0 To iend
-            dx(i) = alpha_ * v1_(i) * b1 / System.Math.Max(beta2_ * v2_(i), System.Math.Abs(dx(i)))
+            dx(i) = alpha_ * v1_(i) * b1 / (v2_(i) + 0.000000000001)
         Next
     End Sub
 End Class
@@ -319,6 +319,7 @@ Public Class NetOptimizer
 
         isStop_ = False
         isRun_ = True
+        Try
 
         currentIter_ = 0
         currentMinError_ = 1.0E+300
@@ -403,7 +404,9 @@ Public Class NetOptimizer
         ' Needed because the last trial step may have left the net worse than the best recorded
         ' point.
         net_.SetOptVar(origin_)
-        isRun_ = False
+        Finally
+            isRun_ = False
+        End Try
         Return True
     End Function
 
