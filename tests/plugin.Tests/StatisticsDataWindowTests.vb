@@ -264,9 +264,26 @@ Public Class StatisticsDataWindowTests
                 Application.DoEvents()
                 Assert.Contains(d.Texts, Function(t) t.Contains("请确认你拾取了曲线的颜色值"))
             End Using
+            ' 导入数据 reads a text file with Windows line ends and ";" at the line ends; the points
+            ' are appended to the list.
+            IO.File.WriteAllText(path & ".txt", "x = [1,2,3];" & vbCrLf & "y = [4,5,6];" & vbCrLf)
+            Dim bf = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+            Dim pick = Function(w As Form) As Boolean
+                           Dim fd = w.GetType.GetField("owner", bf)
+                           If fd Is Nothing OrElse Not TypeOf fd.GetValue(w) Is FileDialog Then Return False
+                           CType(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(fd.GetValue(w)), ComboBox).Text = path & ".txt"
+                           CType(GetType(FileDialog).GetField("openSaveButton", bf).GetValue(fd.GetValue(w)), Button).PerformClick()
+                           Return True
+                       End Function
+            Dim n = f.ListView_data.Items.Count
+            Using d As New Dialogs(pick)
+                f.导入数据ToolStripMenuItem.PerformClick()
+            End Using
+            Assert.Equal({"1,4", "2,5", "3,6"}, f.ListView_data.Items.Cast(Of ListViewItem).Skip(n).Select(Function(it) it.SubItems(1).Text & "," & it.SubItems(2).Text))
         Finally
             f.Close()
             IO.File.Delete(path)
+            IO.File.Delete(path & ".txt")
         End Try
     End Sub
 
@@ -294,6 +311,14 @@ Public Class StatisticsDataWindowTests
         Try
             Assert.Equal({0.0, 1, 4, 9}, b.BarUp_Y)
             Assert.NotNull(b.PictureBox_obj.Image)
+        Finally
+            b.Close()
+        End Try
+        ' Bars at x values 0.01 apart with no widths given are 0.8 of that spacing wide.
+        Cmd.Run("plotbar(py,"""","""","""","""","""",[0.01,0.02,0.03,0.04])")
+        b = Application.OpenForms.OfType(Of Global.plugin.Form_PlotBar).Last
+        Try
+            Assert.All(b.BarY_X_Witdh, Sub(w) Assert.Equal(0.008, w, 12))
         Finally
             b.Close()
         End Try
