@@ -173,6 +173,17 @@ Public Class FilterNetworkTests
     End Sub
 
     <Fact>
+    Public Sub NetworkTakesAPartOfItsInput()
+        ' 8 nodes from position 3 of a 10-node input end on its last node.
+        Cmd.Run("gpin=netcreatelayer("""",10)")
+        Cmd.Run("gpl=netcreatelayer(""getpart"",8)")
+        Cmd.Run("netlayersetinput1(gpl,gpin)")
+        Cmd.Run("netlayersetpos(gpl,3)")
+        Cmd.Run("gpw=netcreatework()")
+        Assert.Contains("1.0000", Cmd.Run("networkinit(gpw,gpin,gpl)"))
+    End Sub
+
+    <Fact>
     Public Sub SvmSeparatesTwoClasses()
         Cmd.Run("svx=[0,0;1,0;0,1;3,3;4,3;3,4]")
         Cmd.Run("svy=[-1;-1;-1;1;1;1]")
