@@ -497,8 +497,8 @@ Partial Public Class FormPS
                     If y2 >= .bit(0).Height Then y2 = .bit(0).Height
                     If x1 + 3 > x2 Or y1 + 3 > y2 Then BitCut = Nothing : Exit Sub
                     BitCut = New Bitmap(x2 - x1, y2 - y1)
-                    ' Select_P is shifted in place into layer coordinates, so the points stay
-                    ' shifted after this call returns and any later use sees layer coordinates.
+                    ' Select_P is shifted in place into layer coordinates for the mask, and is
+                    ' shifted back once the mask has been filled.
                     For x = 0 To Select_P.Length() - 1
                         Select_P(x).X -= .Left_x
                         Select_P(x).Y -= .Top_y
@@ -511,6 +511,11 @@ Partial Public Class FormPS
                     Dim vC As Color = Color.White : vR = vC.ToArgb()
                     vF.Clear(Color.White)
                     vF.FillPolygon(Brushes.Black, Select_P) : vF.Save()
+                    For x = 0 To Select_P.Length() - 1
+                        Select_P(x).X += .Left_x
+                        Select_P(x).Y += .Top_y
+                    Next
+                    vF.Dispose()
                     Dim xT, yT As Int32, vC2 As Color
                     For xT = x1 To x2 - 1
                         For yT = y1 To y2 - 1
@@ -518,6 +523,7 @@ Partial Public Class FormPS
                             If vC2.ToArgb <> vR Then BitCut.SetPixel(xT - x1, yT - y1, .bit(.Bit_Current_Index).GetPixel(xT, yT))
                         Next
                     Next
+                    v.Dispose()
                 End With
             End If
         End If
@@ -608,7 +614,7 @@ Partial Public Class FormPS
 
     Private Sub 完毕绘制ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 完毕绘制ToolStripMenuItem.Click
         If DrawType = 16 Then
-            If LinePoint.Length() > 1 Then
+            If LinePoint.Length() > 2 Then
                 With Layer(SelectLayerIndex)
                     ' Drops the last entry of LinePoint before drawing, as the curve tool does.
                     ReDim Preserve LinePoint(0 To LinePoint.Length() - 2)
@@ -713,7 +719,7 @@ Partial Public Class FormPS
 
     Private Sub 半径ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 半径ToolStripMenuItem.Click
         Dim h As Int32
-        If Double.TryParse(InputBoxStr("半径>0", "角度", DJSBX_r.ToString(), Me.Font), h) Then If h > 0 Then DJSBX_r = h
+        If Int32.TryParse(InputBoxStr("半径>0", "角度", DJSBX_r.ToString(), Me.Font), h) Then If h > 0 Then DJSBX_r = h
     End Sub
 
     Private Sub 替换颜色容差ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 替换颜色容差ToolStripMenuItem.Click
