@@ -167,6 +167,46 @@ Public Class UtilityWindowTests
         End Try
     End Sub
 
+    ''' <summary>Clicks the picture at (x, y), as a left click does; the tools use the point 4 px up-left.</summary>
+    Private Shared Sub ClickPicture(f As Global.plugin.FormPS, x As Integer, y As Integer)
+        Threading.Thread.Sleep(80)
+        MoveTo(f.PictureBox_PS, x, y)
+        Raise(f.PictureBox_PS, "OnMouseDown", Mouse(x, y))
+        Raise(f.PictureBox_PS, "OnClick", EventArgs.Empty)
+    End Sub
+
+    <Fact>
+    Public Sub ImageReversedFillOnePointArrowClearGrey()
+        Dim f = Cmd.Open(Of Global.plugin.FormPS)(Cmd.Main().ToolStripMenuItem4)
+        Try
+            Using dl As New Dialogs(Answer("40,20"))
+                f.新建ToolStripMenuItem.PerformClick()
+            End Using
+            f.执行ToolStripMenuItem.PerformClick()
+            ' A selection from (30,14) up-left to (10,4) is filled red like one made the other way.
+            f.矩形ToolStripMenuItem.PerformClick()
+            ClickPicture(f, 34, 18)
+            ClickPicture(f, 14, 8)
+            f.填充ToolStripMenuItem.PerformClick()
+            Assert.Equal({Color.Red.ToArgb, Color.FromArgb(76, 76, 76).ToArgb}, {Layer0(f).GetPixel(20, 9).ToArgb, Layer0(f).GetPixel(5, 9).ToArgb})
+            ' A multi-point arrow of one point draws nothing (and raises nothing).
+            f.曲线箭头ToolStripMenuItem.PerformClick()
+            f.开启ToolStripMenuItem5.PerformClick()
+            ClickPicture(f, 20, 12)
+            f.完毕绘制ToolStripMenuItem.PerformClick()
+            Assert.Equal(2, CType(Field(f, "Layer"), Global.plugin.Class_PS())(0).Bit_Current_Index)
+            ' Grey keeps a transparent image transparent.
+            f.CheckBox_T.Checked = True
+            Using dl As New Dialogs(Answer("40,20"))
+                f.新建ToolStripMenuItem.PerformClick()
+            End Using
+            f.执行ToolStripMenuItem.PerformClick()
+            Assert.Equal(0, Layer0(f).GetPixel(5, 5).A)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
     ' ---------- 证件制图: a 1-inch photo (25 × 35) cut from the image ----------
     <Fact>
     Public Sub CertificatePhotoKeepsRatio()
