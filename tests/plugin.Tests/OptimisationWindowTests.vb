@@ -50,6 +50,14 @@ Public Class OptimisationWindowTests
                 Assert.Equal("警告: [种群数量]范围有误", d.Texts(0))
             End Using
             f.ComboBox_Population.Text = "30"
+            ' A local iteration count beyond the Integer range is refused, not an overflow.
+            f.ComboBox_localIter.Text = "1e10"
+            Using d As New Dialogs
+                f.Button_calc.PerformClick()
+                WaitFor(Function() d.Texts.Count > 0)
+                Assert.Equal("警告: 参数[局部终止]有误", d.Texts(0))
+            End Using
+            f.ComboBox_localIter.Text = "200"
             f.Button_calc.PerformClick()
             WaitFor(Function() f.RichTextBox_Result.Text.Contains("最佳解"))
             ' The minimum of (x-1)^2 + (y+2)^2 + 3 is 3 at (1, -2).
