@@ -180,6 +180,8 @@ Public Class StatisticsDataWindowTests
             Assert.Equal("测试甲", f.ListView_Stock.Items(0).SubItems(1).Text)
             f.TextBox_Search.Text = "测试乙"
             Assert.Equal("000002", f.ListView_Stock.Items(0).SubItems(2).Text)
+            f.TextBox_Search.Text = "测试"
+            Assert.Equal(2, f.ListView_Stock.Items.Count)
             ' Stored under today's date in the parameter order: high, low, open, close, change.
             Dim st As New Global.plugin.ClassStock(Global.plugin.ModuleFun4.StockType_E.ShangHai_E, 600001)
             Assert.Equal({12.8}, st.GetParams(Now, Now, Global.plugin.ModuleFun4.StockParamType_E.MaxPrice_E))
