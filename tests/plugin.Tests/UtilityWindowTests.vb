@@ -554,6 +554,13 @@ Public Class UtilityWindowTests
             Assert.Equal({"x=[1]", "y=[22]"}, File.ReadAllLines(Path.Combine(d, "a.txt")))
             Assert.Equal({"z=[333]"}, File.ReadAllLines(Path.Combine(d, "b.txt")))
             Assert.Equal("w=4444" & vbLf, File.ReadAllText(Path.Combine(d, "c.log")))
+            ' A whole-text run (a pattern with "\n") skips a listed file that is gone.
+            File.Delete(Path.Combine(d, "b.txt"))
+            f.RichTextBox_Reg.Text = "\d+]\n"
+            f.TabControl_Main.SelectedTab = f.TabPage_Find
+            f.Button_Apply.PerformClick()
+            Assert.True(WaitFor(Function() Not running()))
+            Assert.Equal(2, f.ListView_Reg.Items.Count)
             Using dl As New Dialogs()
                 f.RichTextBox_Reg.Text = "[1"
                 f.Button_Apply.PerformClick()
