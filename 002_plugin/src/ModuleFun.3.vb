@@ -95,33 +95,33 @@ Partial Public Module ModuleFun
             End Function
         f1 = xinfo.Key
         f2 = yinfo.Key
-        ' Paths are compared ignoring case and spaces. Each branch below handles one way the
+        ' Paths are compared ignoring case. Each branch below handles one way the
         ' target can coincide with the sources.
-        If f1.ToLower.Replace(" ", "") = f2.Replace(" ", "").ToLower Then
-            If f1.ToLower.Replace(" ", "") = f.ToLower.Replace(" ", "") Then
+        If f1.ToLower = f2.ToLower Then
+            If f1.ToLower = f.ToLower Then
                 ' This merges a file with itself into itself. A temporary copy serves as the
                 ' source, so the file is never read while it is being appended to. The result
                 ' holds the content twice.
                 Dim ff As String = My.Computer.FileSystem.GetTempFileName
-                My.Computer.FileSystem.CopyFile(f1, ff)
+                My.Computer.FileSystem.CopyFile(f1, ff, True)
                 If fun(f1, ff) = False Then
                     Return False
                 End If
                 My.Computer.FileSystem.DeleteFile(ff)
                 Return True
             Else
-                ' CopyFile without overwrite throws if f already exists.
-                My.Computer.FileSystem.CopyFile(f1, f)
+                ' CopyFile overwrites f if it already exists.
+                My.Computer.FileSystem.CopyFile(f1, f, True)
                 Return fun(f, f1)
             End If
-        ElseIf f1.ToLower.Replace(" ", "") = f.ToLower.Replace(" ", "") Then
+        ElseIf f1.ToLower = f.ToLower Then
             ' The target is the first source, so f2 is appended in place.
             Return fun(f1, f2)
-        ElseIf f2.ToLower.Replace(" ", "") = f.ToLower.Replace(" ", "") Then
+        ElseIf f2.ToLower = f.ToLower Then
             ' The target is the second source, but its content must come last. The merge is built
             ' in a temporary copy of f1, which then replaces f2.
             Dim ff As String = My.Computer.FileSystem.GetTempFileName
-            My.Computer.FileSystem.CopyFile(f1, ff)
+            My.Computer.FileSystem.CopyFile(f1, ff, True)
             If fun(ff, f2) = False Then
                 Return False
             End If
@@ -129,7 +129,7 @@ Partial Public Module ModuleFun
             My.Computer.FileSystem.MoveFile(ff, f2)
             Return True
         Else
-            My.Computer.FileSystem.CopyFile(f1, f)
+            My.Computer.FileSystem.CopyFile(f1, f, True)
             Return fun(f, f2)
         End If
     End Function
@@ -239,7 +239,7 @@ Partial Public Module ModuleFun
             length = length + 1
             start0 = find0
         Next
-        sub_lines(length) = Mid(f, find0, f.Length + 1 - find0)
+        sub_lines(length) = Mid(f, start0, f.Length + 1 - start0)
         ' A formula that ends in an operator leaves an empty last piece, so m is reduced and
         ' sub_lines(m) becomes the last non-empty piece.
         If sub_lines(length) = "" Then m = m - 1
