@@ -649,14 +649,16 @@ Partial Public Module ModuleFun
                 Return "文件" & f & "第" & lineindex.ToString & "行数据有误:"
             End If
             fImg = Mid(str, 1, temp1)
+            Dim temp_img As Drawing.Bitmap = Nothing
             Try
-                Dim temp_img As Drawing.Bitmap = CType(Drawing.Image.FromFile(fImg), Drawing.Bitmap)
+                temp_img = CType(Drawing.Image.FromFile(fImg), Drawing.Bitmap)
                 ' The first image fixes the size every later image must match.
                 If imgWidth = 0 Then
                     imgWidth = temp_img.Width
                     imgHeight = temp_img.Height
                 Else
                     If (imgWidth <> temp_img.Width) Or (imgHeight <> temp_img.Height) Then
+                        temp_img.Dispose()
                         reader.Close()
                         Return "文件" & f & "第" & lineindex.ToString & "行图片尺寸和其它图片不一致"
                     End If
@@ -664,6 +666,7 @@ Partial Public Module ModuleFun
                 img.Add(ImageTo1D(temp_img, reverse, row))
                 temp_img.Dispose()
             Catch ex As Exception
+                If temp_img IsNot Nothing Then temp_img.Dispose()
                 reader.Close()
                 Return "文件" & f & "第" & lineindex.ToString & "行数据有误:"
             End Try
