@@ -336,11 +336,12 @@ Public Module ModuleFun3
         fs.Close()
 
         Try
-            ' MoveFile without overwrite fails when dstFile already exists, and then False is
-            ' returned.
+            ' MoveFile without overwrite fails when dstFile already exists; the temp file is then
+            ' deleted and False is returned.
             My.Computer.FileSystem.MoveFile(myTempFile, dstFile)
             Return True
         Catch e As Exception
+            My.Computer.FileSystem.DeleteFile(myTempFile)
             Return False
         End Try
     End Function
@@ -353,15 +354,17 @@ Public Module ModuleFun3
             httpWebReq_.Timeout = 500
             httpWebReq_.Method = "GET"
 
-            Dim stream_Read1_ As IO.Stream = httpWebReq_.GetResponse().GetResponseStream
-            If Not stream_Read1_.CanRead Then
-                Return ""
-            End If
+            Using resp_ As Net.WebResponse = httpWebReq_.GetResponse()
+                Dim stream_Read1_ As IO.Stream = resp_.GetResponseStream
+                If Not stream_Read1_.CanRead Then
+                    Return ""
+                End If
 
-            Dim ms_ As New IO.MemoryStream
-            stream_Read1_.CopyTo(ms_)
-            ' The body is always decoded as UTF-8, whatever charset the server reports.
-            Return System.Text.Encoding.UTF8.GetString(ms_.ToArray)
+                Dim ms_ As New IO.MemoryStream
+                stream_Read1_.CopyTo(ms_)
+                ' The body is always decoded as UTF-8, whatever charset the server reports.
+                Return System.Text.Encoding.UTF8.GetString(ms_.ToArray)
+            End Using
         Catch e As Exception
             Return ""
         End Try
