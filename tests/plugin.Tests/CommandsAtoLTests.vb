@@ -271,6 +271,11 @@ Public Class CommandsAtoLTests
             Assert.Equal({"x1", "x2", "y1", "y2"}, File.ReadAllLines(Path.Combine(d, "m.txt")))
             Cmd.Run($"fileinterlace(""{a};{b}"",""{d}/i.txt"")")
             Assert.Equal({"x1", "y1", "x2", "y2"}, File.ReadAllLines(Path.Combine(d, "i.txt")))
+            ' two sources whose paths differ only by a space are two files
+            Dim a2 = Path.Combine(d, "a .txt")
+            File.WriteAllText(a2, "z")
+            Cmd.Run($"filemergebybinary(""{a}"",""{a2}"",""{d}/fm.txt"")")
+            Assert.Equal("x1" & vbLf & "x2" & vbLf & "z", File.ReadAllText(Path.Combine(d, "fm.txt")))
             Assert.Contains("文件不存在", Cmd.Run($"fileread(""{d}/none.txt"")"))
         Finally
             Directory.Delete(d, True)

@@ -29,6 +29,15 @@ Public Class CommandsNtoSTests
     End Sub
 
     <Fact>
+    Public Sub MultiPeakFitGivesTheLorentzAmplitudeInDataUnits()
+        ' y = 1 + 8/((x-10)^2+4) on x = 0, 0.5 .. 20: amplitude 8, centre 10, half width 2
+        Dim rows = Enumerable.Range(0, 41).Select(Function(i) String.Format(Globalization.CultureInfo.InvariantCulture, "{0},{1:R}", i / 2, 1 + 8 / ((i / 2 - 10) ^ 2 + 4)))
+        Cmd.Run("mpd=[" & String.Join(";", rows) & "]")
+        Cmd.Run("[mpe,mp0,mpg,mpl]=multipeakfit(mpd,0,1)")
+        Assert.InRange(Cmd.Matrix("mpl")(0, 0), 7.9, 8.1)
+    End Sub
+
+    <Fact>
     Public Sub ConstrainedOptimisation()
         ' minimum of (x-1)^2+(y-2)^2 with x+y<1 and x>0.5: the corner (0.5, 0.5)
         Dim r = Cmd.Run("nlinprog(""(x-1)^2+(y-2)^2"",""x+y<1,x>0.5"",""x,y"")")
