@@ -90,9 +90,9 @@ Partial Public Class FormNumber
                 ' off that fixed point.
                 If x0 = k Then
                     If x0 = 0.0# Then
-                        k = Y_min + max11 * math_sin(y0 * 1.23456 + r + 0.23)
+                        k = Y_min + max11 * Abs(math_sin(y0 * 1.23456 + r + 0.23))
                     Else
-                        k = Y_min + max11 * math_sin(x0)
+                        k = Y_min + max11 * Abs(math_sin(x0))
                     End If
                 End If
                 y(i, j) = k
@@ -302,6 +302,7 @@ Partial Public Class FormNumber
                 Application.DoEvents()
 
                 F_Stream2 = New System.IO.FileStream(Filename_, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
+                Try
                 num = 0
                 fs = 1
                 Do While fs > 0
@@ -333,7 +334,10 @@ Partial Public Class FormNumber
                     ' created when the length divides evenly into 1024-byte blocks.
                     If F_Stream2.Position >= F_Stream2.Length Then fs = 0
                 Loop
-                F_Stream2.Close()
+                Finally
+                    If F_Stream1 IsNot Nothing Then F_Stream1.Close()
+                    F_Stream2.Close()
+                End Try
             Next
             t_os = Environment.TickCount - t_os
             DispContant("文件分割完毕,共耗时:" & t_os.ToString & "ms", False)
