@@ -138,6 +138,9 @@ Public Class TemplateCommandTests
         Cmd.Run("ng=nlinfitga(""a*x+b"",""a,b"",""x"",y,x)")
         ' the genetic search is random: near the line, not on it
         Assert.InRange(Cmd.Matrix("ng")(0, 0), 1.89, 2.09) : Assert.InRange(Cmd.Matrix("ng")(0, 1), 0.75, 1.35)
+        ' one unknown and no start value: a random start, and the lower bound -10000 still holds
+        Cmd.Run("ns=nlinsolvega(""u+3"",""u"")")
+        Assert.Equal(-3, Cmd.Matrix("ns")(0, 0), 3)
         Assert.Contains("nlinFitPSO函数只接受5-16个参数", Cmd.Run("nlinfitpso(""a*x+b"",""a,b"",""x"",y)"))
     End Sub
 
