@@ -51,6 +51,11 @@ Public Class CommandsTtoXAndSymbolicTests
         Dim low2 = Cmd.Run("wavelet1d_getlowdata(ww,2)")
         Assert.Contains("5.000000000000", low2) : Assert.Contains("13.000000000000", low2)
         Assert.Contains("8.000000000000", Cmd.Run("wavelet1d_rebuild(ww)"))
+        ' Layer 1's own low band written back rebuilds the same signal.
+        Cmd.Run("wl=wavelet1d_getlowdata(ww,1)")
+        Cmd.Run("wavelet1d_setlowdata(ww,wl,1)")
+        Cmd.Run("wavelet1d_rebuild(ww)")
+        Assert.Equal({1.0, 2, 3, 4, 5, 6, 7, 8}, CType(Cmd.Matrix("ans"), Double(,)).Cast(Of Double).Select(Function(v) Math.Round(v, 9)))
         ' Detail below the threshold 0.2 is cut: each pair becomes its mean.
         Cmd.Run("wn=wavelet1d_create([4,4.1,3.9,4,8,8.2,7.9,8],""db1"")")
         Cmd.Run("wavelet1d_decomposition(wn,1)")
