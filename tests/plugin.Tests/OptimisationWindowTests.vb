@@ -285,6 +285,26 @@ Public Class OptimisationWindowTests
     End Sub
 
     <Fact>
+    Public Sub SpecialFittingModelChangedWhileItsSolverIsOpen()
+        Cmd.Run("vib=[0,2;1,5;2,2;3,-1;4,2;5,5;6,2;7,-1;8,2]")
+        Dim f = Cmd.Open(Of Global.plugin.FormOptFun)(Cmd.Main().多峰拟合ToolStripMenuItem)
+        Try
+            f.ComboBox_xy.Text = "vib"
+            f.Button_run.PerformClick()
+            Dim s = Application.OpenForms.OfType(Of Global.plugin.FormRCSolver).Last
+            Try
+                ' The ellipse model drops the vibration object; the solver's end then calls back.
+                f.ComboBox_Type.SelectedIndex = 2
+                s.vDoneFunPtr.Invoke()
+            Finally
+                s.Close()
+            End Try
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub EllipseAndEllipsoidFits()
         ' Points of x^2/9 + y^2/4 = 1 and of x^2/9 + y^2/4 + z^2 = 1.
         Cmd.Run("el=[3,0;-3,0;0,2;0,-2;1.8,1.6;-1.8,1.6;1.8,-1.6;-1.8,-1.6]")
