@@ -88,6 +88,26 @@ Public Class StatisticsDataWindowTests
     End Sub
 
     <Fact>
+    Public Sub ProbabilityFitWindowClosesDuringARun()
+        ' Closing stops the fit and waits for it while its threads still refresh the window.
+        Cmd.Run("sample=[1,2,3,4,5,6,7,8,9,10,11,12,13,14,15,16,17,18,19,20]")
+        Dim f = Cmd.Open(Of Global.plugin.FormPDFFun)(Cmd.Main().ToolStripMenuItem15)
+        f.TabControl1.SelectedTab = f.TabPage2
+        f.ComboBox_data.Text = "sample"
+        f.NumericUpDown_nbirdNum.Value = 1000
+        f.NumericUpDown_IterNum.Value = 1000000
+        f.Button_Solve.PerformClick()
+        Dim sw = Stopwatch.StartNew()
+        Do
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop Until f.ListView_res.Items.Count > 0 OrElse sw.ElapsedMilliseconds > 30000
+        Assert.True(f.ProgressBar_Process.Visible)
+        f.Close()
+        Assert.True(f.IsDisposed)
+    End Sub
+
+    <Fact>
     Public Sub KernelDensityOfTypedData()
         Cmd.Run("kd=[1,2,3,5,8]")
         Dim f = Cmd.Open(Of Global.plugin.FormKDE)(Cmd.Main().ToolStripMenuItem17)
