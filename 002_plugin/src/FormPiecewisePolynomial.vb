@@ -31,6 +31,7 @@ Public Class FormPiecewisePolynomial
     DrawCurve_.GetBitSize()
     DrawCurve_.DrawAxis()
     DrawCurve_.UpData()
+    ComboBox_x_SelectedIndexChanged(Nothing, Nothing)
 
     ' Renders the initial formula once, 100 ms after load; the handler turns the timer off on its
     ' first tick.
@@ -51,7 +52,7 @@ Public Class FormPiecewisePolynomial
   ''' </summary>
   Private Function getBSize() As Integer
     If ComboBox_b.SelectedIndex = 0 Then
-      Dim str As String = RichTextBox_b.Text.Replace(vbCr, ",").Replace(vbLf, "").Replace(" ", "")
+      Dim str As String = RichTextBox_b.Text.Replace(vbCr, ",").Replace(vbLf, ",").Replace(" ", "")
       Try
         ' Converts full-width characters to half-width. If conversion throws, the text is used as
         ' typed.
@@ -119,7 +120,7 @@ Public Class FormPiecewisePolynomial
 
 
   Dim poly_ As ModuleExportClass.ClassByPiecewisePoly = Nothing,
-    free_ As Boolean = True
+    free_ As Boolean = True, solver_ As FormRCSolver = Nothing
 
   Public vMain As FormNumber
   Private Sub Button_calc_Click(sender As Object, e As EventArgs) Handles Button_calc.Click
@@ -191,9 +192,14 @@ Public Class FormPiecewisePolynomial
 
 
     ' Close the previous object only while this window still owns it. After an export the main
-    ' window holds it, so it must stay alive.
+    ' window holds it, so it must stay alive; a solver window still open for it closes it.
     If free_ And poly_ IsNot Nothing Then
-      poly_.Close()
+      If solver_ IsNot Nothing AndAlso Not solver_.IsDisposed Then
+        Dim old = poly_
+        AddHandler solver_.FormClosed, Sub() old.Close()
+      Else
+        poly_.Close()
+      End If
     End If
 
     poly_ = New ModuleExportClass.ClassByPiecewisePoly
@@ -368,6 +374,7 @@ Public Class FormPiecewisePolynomial
     sBuilder.AppendLine("End Sub")
 
     Dim RunCalc As New FormRCSolver
+    solver_ = RunCalc
     RunCalc.setForm(vMain)
     RunCalc.vDoneFunPtr = New ModuleFun2.OneFunPtr(AddressOf OptDone)
 

@@ -50,6 +50,14 @@ Public Class OptimisationWindowTests
                 Assert.Equal("警告: [种群数量]范围有误", d.Texts(0))
             End Using
             f.ComboBox_Population.Text = "30"
+            ' A local iteration count beyond the Integer range is refused, not an overflow.
+            f.ComboBox_localIter.Text = "1e10"
+            Using d As New Dialogs
+                f.Button_calc.PerformClick()
+                WaitFor(Function() d.Texts.Count > 0)
+                Assert.Equal("警告: 参数[局部终止]有误", d.Texts(0))
+            End Using
+            f.ComboBox_localIter.Text = "200"
             f.Button_calc.PerformClick()
             WaitFor(Function() f.RichTextBox_Result.Text.Contains("最佳解"))
             ' The minimum of (x-1)^2 + (y+2)^2 + 3 is 3 at (1, -2).
@@ -274,6 +282,26 @@ Public Class OptimisationWindowTests
                 f.Close()
             End Try
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub SpecialFittingModelChangedWhileItsSolverIsOpen()
+        Cmd.Run("vib=[0,2;1,5;2,2;3,-1;4,2;5,5;6,2;7,-1;8,2]")
+        Dim f = Cmd.Open(Of Global.plugin.FormOptFun)(Cmd.Main().多峰拟合ToolStripMenuItem)
+        Try
+            f.ComboBox_xy.Text = "vib"
+            f.Button_run.PerformClick()
+            Dim s = Application.OpenForms.OfType(Of Global.plugin.FormRCSolver).Last
+            Try
+                ' The ellipse model drops the vibration object; the solver's end then calls back.
+                f.ComboBox_Type.SelectedIndex = 2
+                s.vDoneFunPtr.Invoke()
+            Finally
+                s.Close()
+            End Try
+        Finally
+            f.Close()
+        End Try
     End Sub
 
     <Fact>

@@ -88,6 +88,26 @@ Public Class StatisticsDataWindowTests
     End Sub
 
     <Fact>
+    Public Sub ProbabilityFitWindowClosesDuringARun()
+        ' Closing stops the fit and waits for it while its threads still refresh the window.
+        Cmd.Run("sample=[1,2,3,4,5,6,7,8,9,10,11,12,13,14,15,16,17,18,19,20]")
+        Dim f = Cmd.Open(Of Global.plugin.FormPDFFun)(Cmd.Main().ToolStripMenuItem15)
+        f.TabControl1.SelectedTab = f.TabPage2
+        f.ComboBox_data.Text = "sample"
+        f.NumericUpDown_nbirdNum.Value = 1000
+        f.NumericUpDown_IterNum.Value = 1000000
+        f.Button_Solve.PerformClick()
+        Dim sw = Stopwatch.StartNew()
+        Do
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop Until f.ListView_res.Items.Count > 0 OrElse sw.ElapsedMilliseconds > 30000
+        Assert.True(f.ProgressBar_Process.Visible)
+        f.Close()
+        Assert.True(f.IsDisposed)
+    End Sub
+
+    <Fact>
     Public Sub KernelDensityOfTypedData()
         Cmd.Run("kd=[1,2,3,5,8]")
         Dim f = Cmd.Open(Of Global.plugin.FormKDE)(Cmd.Main().ToolStripMenuItem17)
@@ -180,6 +200,8 @@ Public Class StatisticsDataWindowTests
             Assert.Equal("测试甲", f.ListView_Stock.Items(0).SubItems(1).Text)
             f.TextBox_Search.Text = "测试乙"
             Assert.Equal("000002", f.ListView_Stock.Items(0).SubItems(2).Text)
+            f.TextBox_Search.Text = "测试"
+            Assert.Equal(2, f.ListView_Stock.Items.Count)
             ' Stored under today's date in the parameter order: high, low, open, close, change.
             Dim st As New Global.plugin.ClassStock(Global.plugin.ModuleFun4.StockType_E.ShangHai_E, 600001)
             Assert.Equal({12.8}, st.GetParams(Now, Now, Global.plugin.ModuleFun4.StockParamType_E.MaxPrice_E))
@@ -264,9 +286,26 @@ Public Class StatisticsDataWindowTests
                 Application.DoEvents()
                 Assert.Contains(d.Texts, Function(t) t.Contains("请确认你拾取了曲线的颜色值"))
             End Using
+            ' 导入数据 reads a text file with Windows line ends and ";" at the line ends; the points
+            ' are appended to the list.
+            IO.File.WriteAllText(path & ".txt", "x = [1,2,3];" & vbCrLf & "y = [4,5,6];" & vbCrLf)
+            Dim bf = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+            Dim pick = Function(w As Form) As Boolean
+                           Dim fd = w.GetType.GetField("owner", bf)
+                           If fd Is Nothing OrElse Not TypeOf fd.GetValue(w) Is FileDialog Then Return False
+                           CType(GetType(FileDialog).GetField("fileNameComboBox", bf).GetValue(fd.GetValue(w)), ComboBox).Text = path & ".txt"
+                           CType(GetType(FileDialog).GetField("openSaveButton", bf).GetValue(fd.GetValue(w)), Button).PerformClick()
+                           Return True
+                       End Function
+            Dim n = f.ListView_data.Items.Count
+            Using d As New Dialogs(pick)
+                f.导入数据ToolStripMenuItem.PerformClick()
+            End Using
+            Assert.Equal({"1,4", "2,5", "3,6"}, f.ListView_data.Items.Cast(Of ListViewItem).Skip(n).Select(Function(it) it.SubItems(1).Text & "," & it.SubItems(2).Text))
         Finally
             f.Close()
             IO.File.Delete(path)
+            IO.File.Delete(path & ".txt")
         End Try
     End Sub
 
@@ -294,6 +333,14 @@ Public Class StatisticsDataWindowTests
         Try
             Assert.Equal({0.0, 1, 4, 9}, b.BarUp_Y)
             Assert.NotNull(b.PictureBox_obj.Image)
+        Finally
+            b.Close()
+        End Try
+        ' Bars at x values 0.01 apart with no widths given are 0.8 of that spacing wide.
+        Cmd.Run("plotbar(py,"""","""","""","""","""",[0.01,0.02,0.03,0.04])")
+        b = Application.OpenForms.OfType(Of Global.plugin.Form_PlotBar).Last
+        Try
+            Assert.All(b.BarY_X_Witdh, Sub(w) Assert.Equal(0.008, w, 12))
         Finally
             b.Close()
         End Try
