@@ -338,7 +338,6 @@ Public Class FormPDFFun
     Private Sub HideProcess()
         Dim act__ As Action(Of Boolean) = Sub(v As Boolean)
                                               ProgressBar_Process.Hide()
-                                              ContextMenuStrip1.Enabled = True
                                               Dim h As Integer
                                               h = (ListView_res.Top - ProgressBar_Process.Top) + ListView_res.Height
                                               ListView_res.Top = ProgressBar_Process.Top
