@@ -2,7 +2,7 @@ Imports System.Text.RegularExpressions
 Partial Public Class FormNumber
     Inherits Form
 
-    ' Commands of Case_n (FormNumber.10.vb): nonlinear fitting, solving and minimising. The
+    ' Commands of Case_n (FormNumber.CaseN.vb): nonlinear fitting, solving and minimising. The
     ' expressions are compiled once by RunVBCode into a residual routine; one dispatcher
     ' (NLinRun) then runs a swarm, differential evolution or Levenberg-Marquardt search on it.
 

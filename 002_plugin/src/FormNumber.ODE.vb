@@ -2,9 +2,9 @@ Imports System.Text.RegularExpressions
 Partial Public Class FormNumber
     Inherits Form
 
-    ' The initial-value ODE solvers of Case_o (Formnumber.22.vb): odesolverk4, odesolveeuler,
+    ' The initial-value ODE solvers of Case_o (FormNumber.CaseO.vb): odesolverk4, odesolveeuler,
     ' odesolveadams, odesolverk36, odesolverk23, odesolvehamming and odesolverk24.
-    ' Arguments (as SolveODE45 in FormNumber.73.vb, without the name arguments):
+    ' Arguments (as SolveODE45 in FormNumber.HypergeoIntegrals.vb, without the name arguments):
     '   f   the right sides y' = f(x, y): a symbol vector with one expression per equation, or
     '       one text with the expressions separated by ";". Variables x and y1..yn (y for y1).
     '   x0  the start point; y0 the start values (n numbers);

@@ -1,7 +1,7 @@
 Partial Public Class FormNumber
     Inherits Form
 
-    ' The object and control commands of Case_o (Formnumber.22.vb) and Case_s (FormNumber.13.vb):
+    ' The object and control commands of Case_o (FormNumber.CaseO.vb) and Case_s (FormNumber.CaseS.vb):
     ' they work on object variables (ObjVar_) such as the forms and controls made by objcreate.
 
     ''' <summary>The object held by variable s; shows an error when s is no object variable.</summary>

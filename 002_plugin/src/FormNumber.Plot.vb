@@ -2,8 +2,8 @@ Imports System.Text.RegularExpressions
 Partial Public Class FormNumber
     Inherits Form
 
-    ' Plot commands of Case_p (FormNumber.12.vb). Curves go to a 二维绘图 window the way Plot
-    ' (FormNumber.61.vb) fills it; bars and areas go to Form_PlotBar.
+    ' Plot commands of Case_p (FormNumber.CaseP.vb). Curves go to a 二维绘图 window the way Plot
+    ' (FormNumber.PlotWindows.vb) fills it; bars and areas go to Form_PlotBar.
 
     Private Function PlotMatrix1D(ByVal s As String, ByVal k As Integer, ByRef v() As Double) As Boolean
         Dim m As Matrix = Nothing

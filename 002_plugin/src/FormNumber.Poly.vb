@@ -2,7 +2,7 @@ Imports System.Text.RegularExpressions
 Partial Public Class FormNumber
     Inherits Form
 
-    ' Commands of Case_p (FormNumber.12.vb) on polynomials, polygons, planes, complex numbers,
+    ' Commands of Case_p (FormNumber.CaseP.vb) on polynomials, polygons, planes, complex numbers,
     ' taxes, sound and Python. Coefficient vectors are in descending powers.
 
     ''' <summary>polyvalue(a,x): the polynomial with coefficients a at every element of x.</summary>

@@ -3,7 +3,7 @@ Imports plugin.ModuleFun2
 Partial Public Class FormNumber
     Inherits Form
 
-    ' Helpers of the commands in Case_r (FormNumber.24.vb), shared by the s commands too.
+    ' Helpers of the commands in Case_r (FormNumber.CaseR.vb), shared by the s commands too.
 
     ''' <summary>Reads argument k as a number (a literal, a 1×1 matrix or "inf"); shows the error otherwise.</summary>
     Private Function ArgDouble(ByVal s As String, ByVal k As Integer, ByRef v As Double) As Boolean

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Case_Rock (FormNumber.23.vb): a circular opening of radius r0 in Hoek-Brown rock (exponent
+''' Case_Rock (FormNumber.CaseQ.vb): a circular opening of radius r0 in Hoek-Brown rock (exponent
 ''' a = 0.5) under the far-field stress p0 and the support pressure pi, by the closed-form
 ''' elastic-plastic solution in scaled stresses S = σ/(mb·σci) + s/mb². Parameters, in order, after
 ''' any leading arguments of the command: p0, pi, σci, mb, s (1), r0 (1), E (10000), ν (0.25);

@@ -2,7 +2,7 @@ Imports System.IO
 Partial Public Class FormNumber
     Inherits Form
 
-    ' Commands of Case_s (FormNumber.13.vb): equations, strings, sorting, data by index or range,
+    ' Commands of Case_s (FormNumber.CaseS.vb): equations, strings, sorting, data by index or range,
     ' point clouds, e-mail and the support vector machine.
 
     ''' <summary>solveequation(A,b): x with A x = b (least squares when A is not square).</summary>

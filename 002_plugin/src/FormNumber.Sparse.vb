@@ -1,7 +1,7 @@
 Partial Public Class FormNumber
     Inherits Form
 
-    ' The sparse-matrix commands of Case_s (FormNumber.13.vb). A sparse matrix variable is the
+    ' The sparse-matrix commands of Case_s (FormNumber.CaseS.vb). A sparse matrix variable is the
     ' triplet matrix that ClassSparse.GetValue reads: one row (value, row, col) per element, 1-based.
 
     Private Function GetSparseArg(ByVal s As String, ByVal k As Integer, ByRef sp As ClassSparse) As Boolean

@@ -2,7 +2,7 @@ Imports plugin.ModuleFun2
 Partial Public Class FormNumber
     Inherits Form
 
-    ' The symbolic-matrix commands of Case_s (FormNumber.13.vb). A symbolic matrix is an object
+    ' The symbolic-matrix commands of Case_s (FormNumber.CaseS.vb). A symbolic matrix is an object
     ' variable holding a ClassSymMatrix; an expression (text or symbol) is read as a 1×1 one.
     ' Results are new object variables in Names(0).
 

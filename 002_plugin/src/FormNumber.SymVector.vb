@@ -1,7 +1,7 @@
 Partial Public Class FormNumber
     Inherits Form
 
-    ' The symbol-vector and data commands of Case_s (FormNumber.13.vb). A symbol vector is a
+    ' The symbol-vector and data commands of Case_s (FormNumber.CaseS.vb). A symbol vector is a
     ' symbol variable (SymValue_) holding a list of strings; results go to Names(0).
 
     ''' <summary>The items of symbol vector s, or s itself as one item when it is no symbol.</summary>

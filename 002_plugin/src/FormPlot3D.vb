@@ -1,7 +1,7 @@
 Imports System.Drawing.Drawing2D
 
 ''' <summary>
-''' The 3D plot window of Plot3D (FormNumber.36.vb): one X, Y, Z matrix triple per set, drawn as
+''' The 3D plot window of Plot3D (FormNumber.RegexSearch.vb): one X, Y, Z matrix triple per set, drawn as
 ''' DrawType says: 0 lines (plot3, one per column), -1 points (plotpoint3d), 1 cloud (coloured
 ''' cells), 2 surf (coloured cells with mesh), 4 contour lines, 8 cloud2 and 16 surf2 (cells shaded
 ''' between their corner colours). Colours run blue (low z) to red (high z). Drag to turn the view.

@@ -2,7 +2,7 @@ Imports System.Globalization
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' The functions of complex arguments of the main window (Run_a .. Run_s, FormNumber.40 to .45):
+''' The functions of complex arguments of the main window (Run_a .. Run_s):
 ''' each test types an expression into the expression box (算式解析) of the main window as
 ''' ProgramStartup opens it, presses Enter through the box's KeyDown handler, and reads the answer.
 ''' Expected values from mpmath.

@@ -1,7 +1,7 @@
 Partial Public Class FormNumber
     Inherits Form
 
-    ' The SLAM geometry commands of Case_s (FormNumber.13.vb) that work on matched point sets:
+    ' The SLAM geometry commands of Case_s (FormNumber.CaseS.vb) that work on matched point sets:
     ' row k of the first point matrix pairs with row k of the second.
 
     ''' <summary>Argument k as a point matrix: rows of 2 (or, with homog, 3 homogeneous) values; homogeneous rows come back divided by their third value.</summary>

@@ -1,6 +1,6 @@
 Imports System.Text.RegularExpressions
 ''' <summary>
-''' The last commands of Case_s (FormNumber.13.vb) and Case_o (Formnumber.22.vb): expression weight
+''' The last commands of Case_s (FormNumber.CaseS.vb) and Case_o (FormNumber.CaseO.vb): expression weight
 ''' and constant term, value maps, surface moves, the stored sparse matrix, ODE parameter fitting
 ''' and code obfuscation.
 ''' </summary>

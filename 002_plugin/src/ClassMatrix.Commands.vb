@@ -1,7 +1,7 @@
 Imports System.Numerics
 
 ''' <summary>
-''' ClassMatrix members behind the command helpers of FormNumber.46 to .67: big integers, band and
+''' ClassMatrix members behind the command helpers of the command window (FormNumber): big integers, band and
 ''' least-squares solves, fits, linear programs (through MathLib's lineProg_*), SE3 Lie-group
 ''' formulas, point clouds, image-to-text, files, ping and reflection.
 ''' </summary>
