@@ -1,5 +1,5 @@
 /* Stand-in for the maker's native MathLib.dll: shared helpers of the fun3_*.c files (the functions
-   that myMath3.vb, ModuleNet.vb, SVMModule.vb, ModuleCART.vb and ModuleExpressSearch.vb call). */
+   that ModuleFun4.vb, ModuleNet.vb, SVMModule.vb, ModuleCART.vb and ModuleExpressSearch.vb call). */
 #ifndef FUN3_H
 #define FUN3_H
 #include "mathlib.h"

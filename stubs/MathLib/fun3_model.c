@@ -1,5 +1,5 @@
 /* Stand-in for the maker's native MathLib.dll: the time model (tmodel_*) and the piecewise
-   polynomial fit (piecePoly_*) of myMath3.vb. The time model keeps observed and predicted values
+   polynomial fit (piecePoly_*) of ModuleFun4.vb. The time model keeps observed and predicted values
    and their derivatives, which the program's callback fills row by row; the piecewise polynomial is
    an equality-constrained least-squares fit (smoothness at the breakpoints, fixed values), solved
    with GSL's SVD. */

@@ -1,6 +1,6 @@
 /* Stand-in for the maker's native MathLib.dll: probability distributions (pdf_*), fitting them to
    data (pdfManger_*), kernel density estimates (pdfManger_KDE*) and the smooth line through points
-   (api_SmoothLine_*), as myMath3.vb declares them. Densities and distribution functions come from
+   (api_SmoothLine_*), as ModuleFun4.vb declares them. Densities and distribution functions come from
    GSL; fitting minimises the squared distance to the empirical CDF with GSL's simplex minimiser. */
 #include "fun3.h"
 #include <pthread.h>

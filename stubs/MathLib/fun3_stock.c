@@ -1,4 +1,4 @@
-/* Stand-in for the maker's native MathLib.dll: the stock store of myMath3.vb (stock_*). A plain
+/* Stand-in for the maker's native MathLib.dll: the stock store of ModuleFun4.vb (stock_*). A plain
    stand-in for the maker's stock data feed: it fetches nothing, it keeps in memory the stocks and
    daily rows the program gives it (stock_setData), searches them, and saves them to / loads them
    from the file the caller names. A stock's handle is its 1-based number in the store (the VB side
