@@ -31,7 +31,7 @@ Partial Public Class DrawCurve
         Dim j, NxLength, NyLength As Integer
         Dim NewY As Double
         ' Single-element x arrays mean both curves use Lines(0).x, so y is copied index for index.
-        If l.x.Length = CInt(1) And l2.x.Length = CInt(1) Then
+        If l.x.Length = 1 And l2.x.Length = 1 Then
             Dim l1 As ClassLine = Lines(0)
             ' When TimeAddLong is nonzero, only the first TimeAddIndex points are processed.
             If TimeAddLong = 0 Then NxLength = l2.x.Length - 1 Else NxLength = TimeAddIndex - 1
@@ -55,7 +55,7 @@ Partial Public Class DrawCurve
                             Next
                             NewY = l.x(j) - l.x(j - 1)
                             ' A repeated source x takes y(j) instead of dividing by zero.
-                            If NewY = CDbl(0) Then
+                            If NewY = 0 Then
                                 l2.y(Index) = l.y(j)
                             Else
                                 ' For source points (0,10) and (2,20) and target x 1, the slope is
@@ -78,7 +78,7 @@ Partial Public Class DrawCurve
                                 Continue For
                             End If
                             NewY = l.x(j) - l.x(j - 1)
-                            If NewY = CDbl(0) Then
+                            If NewY = 0 Then
                                 l2.y(Index) = l.y(j)
                             Else
                                 NewY = (l.y(j) - l.y(j - 1)) / NewY
@@ -106,7 +106,7 @@ Partial Public Class DrawCurve
     Public Sub AddCurveToMenuStrip(Index As Integer)
         '创建一级菜单
         Dim MenuStrip As ToolStripMenuItem = CType(曲线ToolStripMenuItem.DropDownItems.Add(Lines(Index).Name), ToolStripMenuItem)
-        CType(MenuStrip, ToolStripMenuItem).ToolTipText = Index.ToString
+        MenuStrip.ToolTipText = Index.ToString
         Dim MenuStrip2 As ToolStripMenuItem = CType(MenuStrip.DropDownItems.Add("隐藏"), ToolStripMenuItem)
         AddHandler MenuStrip2.Click, AddressOf Hide_Click
         MenuStrip2 = CType(MenuStrip.DropDownItems.Add("名称"), ToolStripMenuItem)
@@ -245,7 +245,7 @@ Partial Public Class DrawCurve
         Dim x(0), y(0) As Double
         ' A one-element path counts as no path.
         If PathPoint.Length = 1 Then Exit Sub
-        Nx = PathPoint.Length - CInt(1)
+        Nx = PathPoint.Length - 1
         Ny = Bit_Line.Height + Bit_Draw_y
         Dim NewY, Min_Y, Zoom_Y As Double
         If py.YAxisIsLeft Then
@@ -273,7 +273,7 @@ Partial Public Class DrawCurve
                     If px.x(Index1) <= x(Index2) Then Exit For
                 Next
                 NewY = x(Index2) - x(Index2 - 1)
-                If NewY = CDbl(0) Then
+                If NewY = 0 Then
                     py.y(Index1) = y(Index2)
                 Else
                     NewY = (y(Index2) - y(Index2 - 1)) / NewY
@@ -290,7 +290,7 @@ Partial Public Class DrawCurve
         Dim tmp1, tmp2, tmp3 As Double
         tmp3 = py.y(0)
         If px.x(0) <= Max And px.x(0) >= Min AndAlso n <> 0 Then py.y(0) = (tmp3 + py.y(1)) * 0.5
-        If n >= CInt(2) Then
+        If n >= 2 Then
             tmp1 = tmp3
             tmp2 = py.y(1)
             Dim Index As Integer
@@ -303,7 +303,7 @@ Partial Public Class DrawCurve
                 If px.x(Index - 1) <= Max And px.x(Index - 1) >= Min Then py.y(Index - 1) = (tmp3 + tmp2) * 0.25 + tmp1 * 0.5
             Next
             If px.x(n) <= Max And px.x(n) >= Min Then py.y(n) = (tmp1 + tmp2) * 0.5
-        ElseIf n = CInt(1) Then
+        ElseIf n = 1 Then
             py.y(1) = py.y(0)
         End If
     End Sub
@@ -416,7 +416,7 @@ Partial Public Class DrawCurve
         End If
         ' Doubling makes YK the full spread, so offsets lie within ±span·k/100. For an axis span
         ' of 200 and k 1.5, YK is 6 and offsets fall within ±3.
-        YK = YK * k / CDbl(100)
+        YK = YK * k / 100
         YK += YK
         For Index = 0 To n
             If px.x(Index) >= Min And px.x(Index) <= Max Then

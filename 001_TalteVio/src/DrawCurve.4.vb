@@ -158,7 +158,7 @@ Partial Public Class DrawCurve
     End Sub
 
     Private Sub SetToRight_Click(t As ToolStripMenuItem, e As EventArgs)
-        Dim Line As ClassLine = CType(Lines(t.OwnerItem.ToolTipText), ClassLine)
+        Dim Line As ClassLine = Lines(t.OwnerItem.ToolTipText)
         Dim index As Integer
 
         If Line.YAxisIsLeft Then
