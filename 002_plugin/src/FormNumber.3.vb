@@ -661,7 +661,7 @@ Partial Public Class FormNumber
             s = Reg_Matrix.Match(str).Value
             Reg_Arry = New Regex("[a-z][\da-z_]* *\= *\[[^\]]+\]")
             For Each m In Reg_Arry.Matches(s)
-                a = CStr(m.Value)
+                a = m.Value
                 k = a.IndexOf("=")
                 b = Mid(a, 1, k).Replace(" ", "")
                 ' Starts just after "[" and drops the closing "]": "x=[1 2]" gives "1 2".
@@ -690,7 +690,7 @@ Partial Public Class FormNumber
             s = Reg_symbol.Match(str).Value
             Reg_Arry = New Regex("[a-z][\da-z_]* *\=.+")
             For Each m In Reg_Arry.Matches(s)
-                a = CStr(m.Value)
+                a = m.Value
                 k = a.IndexOf("=")
                 b = Mid(a, 1, k).Replace(" ", "")
                 a = Mid(a, k + 2, a.Length - k - 1)
@@ -715,7 +715,7 @@ Partial Public Class FormNumber
             s = Reg_plural.Match(str).Value
             Reg_Arry = New Regex("[a-z][\da-z_]* *\=.+")
             For Each m In Reg_Arry.Matches(s)
-                a = CStr(m.Value)
+                a = m.Value
                 k = a.IndexOf("=")
                 b = Mid(a, 1, k).Replace(" ", "")
                 ' i, pi and e are never redefined.
