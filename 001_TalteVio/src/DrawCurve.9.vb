@@ -248,23 +248,23 @@ Loop0:
         AddHandler CType(c.DropDownItems.Add("线色"), ToolStripMenuItem).Click, AddressOf SelectLineColorClick
     End Sub
     ''' <summary>
-    ''' Key codes 37/39 are Left/Right and move along x; 38/40 are Up/Down and move along y. The
-    ''' IsRun flag drops keys that arrive while a move is still running.
+    ''' Left/Right move along x; Up/Down move along y. The IsRun flag drops keys that arrive while
+    ''' a move is still running.
     ''' </summary>
     Private Sub DrawCurve_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles P_Main.PreviewKeyDown
         If Lines(0) Is Nothing Then Return
         If IsMoveXY = False Or IsRun Then Return
         IsRun = True : Application.DoEvents()
         If IsMoveX Then
-            If e.KeyValue = 37 Then
+            If e.KeyValue = Keys.Left Then
                 MoveLine_X_Call(-1, False)
-            ElseIf e.KeyValue = 39 Then
+            ElseIf e.KeyValue = Keys.Right Then
                 MoveLine_X_Call(1, False)
             End If
         Else
-            If e.KeyValue = 38 Then
+            If e.KeyValue = Keys.Up Then
                 MoveLine_Y_Call(1, False)
-            ElseIf e.KeyValue = 40 Then
+            ElseIf e.KeyValue = Keys.Down Then
                 MoveLine_Y_Call(-1, False)
             End If
         End If
