@@ -123,7 +123,7 @@ Partial Public Class FormNumber
         ElseIf e.KeyCode = Keys.Escape Then
             FormNumber_FormClosing(Nothing, Nothing)
             ''关闭窗口
-        ElseIf e.KeyValue = 187 Then
+        ElseIf e.KeyValue = Keys.Oemplus Then
             '''把等号改为=
             Dim index As Integer = RichTextBox_express.SelectionStart
             If index > 0 AndAlso Mid(RichTextBox_express.Text, index, 1) <> " " Then
