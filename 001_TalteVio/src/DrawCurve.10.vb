@@ -44,13 +44,11 @@ Partial Public Class DrawCurve
     End Sub
     '光亮
     Private Sub 光亮ToolStripMenuItem_Click(t As ToolStripMenuItem, e As EventArgs) Handles 光亮ToolStripMenuItem.Click
-        Dim Menu = CType(t.OwnerItem, ToolStripMenuItem)
-        GridCall2(t, Menu) : SetStyleDraw(1)
+        GridCall2(t, CType(t.OwnerItem, ToolStripMenuItem)) : SetStyleDraw(1)
     End Sub
     '全白
     Private Sub 全白ToolStripMenuItem_Click(t As ToolStripMenuItem, e As EventArgs) Handles 全白ToolStripMenuItem.Click
-        Dim Menu = CType(t.OwnerItem, ToolStripMenuItem)
-        GridCall2(t, Menu) : SetStyleDraw(2)
+        GridCall2(t, CType(t.OwnerItem, ToolStripMenuItem)) : SetStyleDraw(2)
     End Sub
     '全黑
     Private Sub 全黑ToolStripMenuItem_Click(t As Object, e As EventArgs) Handles 全黑ToolStripMenuItem.Click

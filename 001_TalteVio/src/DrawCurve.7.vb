@@ -466,14 +466,12 @@ Partial Public Class DrawCurve
     ''' same, the mean of y0 and y1 is returned.
     ''' </summary>
     Private Function getInterV(x0 As Double, x1 As Double, y0 As Double, y1 As Double, x As Double) As Double
-        Dim d As Double
         Dim k As Double = x0 - x1
         If Math.Abs(k) < 1E-12 Then
             Return (y0 + y1) / 2.0
         End If
         k = (y0 - y1) / k
-        d = k * (x - x0) + y0
-        Return d
+        Return k * (x - x0) + y0
     End Function
     ''' <summary>
     ''' Handles x ascending or descending, decided by comparing the first and last points. Values
