@@ -17,8 +17,7 @@ Partial Public Class FormNumber
             Dim id As Integer = m.LParam.ToInt32
             If hostKey_.ContainsKey(id) Then
                 hostKeyIsRun_ = True
-                Dim kk As String = hostKey_(id).Value.Value
-                RunProgromCode(kk, Nothing)
+                RunProgromCode(hostKey_(id).Value.Value, Nothing)
                 RichTextBox_math1.AppendText(vbCrLf)
                 hostKeyIsRun_ = False
             End If
