@@ -314,7 +314,7 @@ Partial Public Class DrawCurve
     ''' </summary>
     ''' <param name="isRef"></param>
     Private Sub XNotSame(Optional isRef As Boolean = False)
-        Dim k As Integer, LeftYIsInit As Boolean, RigthYIsInit As Boolean
+        Dim k As Integer, LeftYIsInit As Boolean, RightYIsInit As Boolean
         ' When all six axis settings are below -1e100 the axes are fully automatic, and the ranges
         ' are left as they are unless isRef forces a recalculation.
         If Not isRef AndAlso (Me.Axis_X_Start < -1.0E+100 And Me.Axis_X_Step < -1.0E+100 And Me.Axis_Y_Left_Start < -1.0E+100 And Me.Axis_Y_Left_Step < -1.0E+100 And Me.Axis_Y_Right_Start < -1.0E+100 And Me.Axis_Y_Right_Step < -1.0E+100) Then Exit Sub
@@ -331,7 +331,7 @@ Partial Public Class DrawCurve
                 MaxYLeft = .Max_y
                 MinYLeft = .Min_y
             Else
-                RigthYIsInit = True
+                RightYIsInit = True
                 MaxYRight = .Max_y
                 MinYRight = .Min_y
             End If
@@ -361,7 +361,7 @@ Partial Public Class DrawCurve
                         MinYLeft = .Min_y
                     End If
                 Else
-                    If RigthYIsInit Then
+                    If RightYIsInit Then
                         If .Max_y > MaxYRight Then
                             MaxYRight = .Max_y
                         End If
@@ -369,7 +369,7 @@ Partial Public Class DrawCurve
                             MinYRight = .Min_y
                         End If
                     Else
-                        RigthYIsInit = True
+                        RightYIsInit = True
                         MaxYRight = .Max_y
                         MinYRight = .Min_y
                     End If
@@ -388,7 +388,7 @@ Partial Public Class DrawCurve
             Me.IsShowLeftYAxis = True
         End If
         '获取右边数据自动步长和标注的起点终点
-        If RigthYIsInit Then
+        If RightYIsInit Then
             GetStep(MaxYRight, MinYRight, Y_Right_Start, Y_Right_Step)
             ResetRange(MinYRight, MaxYRight, Me.Y_Right_Step, Me.Y_Right_Start, Me.Axis_Y_Right_Start, Me.Axis_Y_Right_Step)
             Me.IsShowRightYAxis = True
@@ -402,7 +402,7 @@ Partial Public Class DrawCurve
     ''' </summary>
     ''' <param name="isRef"></param>
     Public Sub GetMaxMinStep(Optional isRef As Boolean = False)
-        Dim k As Integer, LeftYIsInit As Boolean, RigthYIsInit As Boolean
+        Dim k As Integer, LeftYIsInit As Boolean, RightYIsInit As Boolean
         ' With a shared X, curve 0 supplies only the X values, and the Y ranges come from curves 1
         ' onward.
         If Me.X_IsSame Then
@@ -441,7 +441,7 @@ Partial Public Class DrawCurve
                             LeftYIsInit = True
                         End If
                     Else
-                        If RigthYIsInit Then
+                        If RightYIsInit Then
                             If .Max_y > MaxYRight Then
                                 MaxYRight = .Max_y
                             End If
@@ -451,7 +451,7 @@ Partial Public Class DrawCurve
                         Else
                             MaxYRight = .Max_y
                             MinYRight = .Min_y
-                            RigthYIsInit = True
+                            RightYIsInit = True
                         End If
                     End If
                 End With
@@ -523,19 +523,19 @@ Partial Public Class DrawCurve
     ''' <returns></returns>
     Private Function FormatTime(x As Double, ByRef Type As Byte) As String
 
-        Dim Y As Integer, M As Integer, D As Integer, H As Integer, S As Integer, miS As Integer
+        Dim Y As Integer, M As Integer, D As Integer, H As Integer, Mi As Integer, Sec As Integer
         ' Values below 1 or above 2958465 print as ***. The bound also keeps the day count inside
         ' Integer range.
         If x < 1 Or x > 2958465 Then Return "***"
         Select Case Type
             Case 1  '时分秒
-                FormatTime_Hour(x, H, S, miS)
-                ' FormatTime_Hour returns hours, minutes and seconds into H, S and miS, so this
+                FormatTime_Hour(x, H, Mi, Sec)
+                ' FormatTime_Hour returns hours, minutes and seconds into H, Mi and Sec, so this
                 ' prints hour:minute:second without zero padding, such as 9:5:3.
-                Return H.ToString & ":" & S.ToString & ":" & miS.ToString
+                Return H.ToString & ":" & Mi.ToString & ":" & Sec.ToString
             Case 2  '分秒
-                FormatTime_Hour(x, H, S, miS)
-                Return S.ToString & ":" & miS.ToString
+                FormatTime_Hour(x, H, Mi, Sec)
+                Return Mi.ToString & ":" & Sec.ToString
             Case 3  '年月日
                 FormatTime_Year(x, Y, M, D)
                 Return Y.ToString & "/" & M.ToString & "/" & D.ToString
@@ -544,16 +544,16 @@ Partial Public Class DrawCurve
                 Return M.ToString & "/" & D.ToString
             Case 5  '日时分
                 FormatTime_Year(x, Y, M, D)
-                FormatTime_Hour(x, H, S, miS)
-                Return D.ToString & " " & H.ToString & ":" & S.ToString
+                FormatTime_Hour(x, H, Mi, Sec)
+                Return D.ToString & " " & H.ToString & ":" & Mi.ToString
             Case 6  '月日时分
                 FormatTime_Year(x, Y, M, D)
-                FormatTime_Hour(x, H, S, miS)
-                Return M.ToString & "/" & D.ToString & " " & H.ToString & ":" & S.ToString
+                FormatTime_Hour(x, H, Mi, Sec)
+                Return M.ToString & "/" & D.ToString & " " & H.ToString & ":" & Mi.ToString
             Case 7  '年月日时分秒
                 FormatTime_Year(x, Y, M, D)
-                FormatTime_Hour(x, H, S, miS)
-                Return Y.ToString & "/" & M.ToString & "/" & D.ToString & " " & H.ToString & ":" & S.ToString
+                FormatTime_Hour(x, H, Mi, Sec)
+                Return Y.ToString & "/" & M.ToString & "/" & D.ToString & " " & H.ToString & ":" & Mi.ToString
             Case 8 '年月
                 FormatTime_Year(x, Y, M, D)
                 Return Y.ToString & "/" & M.ToString

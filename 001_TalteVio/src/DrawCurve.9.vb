@@ -102,8 +102,8 @@ Partial Public Class DrawCurve
                 IsRun = True : GetBitSize() : DrawAxis()
                 ' The bitmap is copied so that P_Main does not hold Bit_Axis itself. The old image
                 ' is disposed before it is replaced.
-                Dim bbb As New Bitmap(Bit_Axis)
-                P_Main.Image.Dispose() : P_Main.Image = bbb
+                Dim axisCopy As New Bitmap(Bit_Axis)
+                P_Main.Image.Dispose() : P_Main.Image = axisCopy
                 GC.Collect() : IsRun = False
             End If
             Return
@@ -368,7 +368,7 @@ Loop0:
     ''' every curve to share that x. Passing results are cached in X_IsMonotone and X_IsSame, so the
     ''' scans run only once.
     ''' </summary>
-    Private Function CheckMonter() As Boolean
+    Private Function CheckMonotone() As Boolean
         If Lines Is Nothing Then Return False
         If Lines(0).X_IsMonotone = False Then
             If Lines(0).X_Is_Incremental Then
@@ -398,7 +398,7 @@ Loop0:
     Private Sub 开启ToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles 开启ToolStripMenuItem2.Click
         ' The checks run only when the readout is being switched on.
         If valueIsShow = False Then
-            If CheckMonter() = False Then Return
+            If CheckMonotone() = False Then Return
         End If
         valueIsShow = Not valueIsShow
         If valueIsShow Then
