@@ -111,7 +111,7 @@ Partial Public Class FormNumber
             My.Computer.FileSystem.WriteAllText(str, IniInformation, False, Encoding.Default)
 
         Else
-            Dim HC As String
+            Dim fontName As String
 
             '默认值
             Dim style As GraphicsUnit = GraphicsUnit.World
@@ -175,9 +175,9 @@ Partial Public Class FormNumber
                         ' Replace. "font:" also occurs inside "notefont:", but in a file written
                         ' by the closing branch the Font line comes first, so the first match is
                         ' the main font.
-                        HC = reg.Match(IniInformation).Value.Replace(vbCr, "")
+                        fontName = reg.Match(IniInformation).Value.Replace(vbCr, "")
                         ' The font returned here is not used.
-                        FindFont(HC, 12.25, FontStyle.Regular)
+                        FindFont(fontName, 12.25, FontStyle.Regular)
                     End If
 
                     reg = New Regex("(?<=height:)\d+")
@@ -274,15 +274,15 @@ Partial Public Class FormNumber
                     '字体名
                     reg = New Regex("(?<=notefont:).+")
                     If reg.IsMatch(IniInformation) Then
-                        HC = reg.Match(IniInformation).Value.Replace(vbCr, "")
+                        fontName = reg.Match(IniInformation).Value.Replace(vbCr, "")
                         fontStyle1 = style
-                        font1 = FindFont(HC, fontsize, fontStyle1)
+                        font1 = FindFont(fontName, fontsize, fontStyle1)
                         style = fontStyle1
                         RichTextBox_Note.Font = font1
                     ElseIf style <> GraphicsUnit.World Then
-                        HC = RichTextBox_math1.Font.FontFamily.Name
+                        fontName = RichTextBox_math1.Font.FontFamily.Name
                         fontStyle1 = style
-                        font1 = FindFont(HC, fontsize, fontStyle1)
+                        font1 = FindFont(fontName, fontsize, fontStyle1)
                         style = fontStyle1
                         RichTextBox_Note.Font = font1
                     End If
@@ -373,9 +373,9 @@ Partial Public Class FormNumber
                     '字体名
                     reg = New Regex("(?<=fontfamily:).+")
                     If reg.IsMatch(IniInformation) Then
-                        HC = reg.Match(IniInformation).Value.Replace(vbCr, "")
+                        fontName = reg.Match(IniInformation).Value.Replace(vbCr, "")
                         fontStyle1 = style
-                        font1 = FindFont(HC, fontsize, fontStyle1)
+                        font1 = FindFont(fontName, fontsize, fontStyle1)
                         style = fontStyle1
                         ' Falls back to Arial 12.5 when the font found is more than one point
                         ' smaller than requested, e.g. 20 requested and 18.5 returned.
@@ -384,9 +384,9 @@ Partial Public Class FormNumber
                         End If
                         SetFont(font1)
                     ElseIf style <> GraphicsUnit.World Then
-                        HC = RichTextBox_math1.Font.FontFamily.Name
+                        fontName = RichTextBox_math1.Font.FontFamily.Name
                         fontStyle1 = style
-                        font1 = FindFont(HC, fontsize, fontStyle1)
+                        font1 = FindFont(fontName, fontsize, fontStyle1)
                         style = fontStyle1
                         SetFont(font1)
                     End If
@@ -439,45 +439,45 @@ Partial Public Class FormNumber
         Button3.Font = New Font(Me.Font.FontFamily, 14)
         Button2.Font = Button3.Font
 
-        Dim lo() As String
-        Dim button5 As Button
-        lo = displayString.Split("|")
+        Dim keyRows() As String
+        Dim keyButton As Button
+        keyRows = displayString.Split("|")
         For i = 0 To 3
             ' Characters are added right to left; j is decremented before use, so the 1-based
             ' character p lands at Left (p-1)*30. Buttons are 31 by 33 on a 30-pixel grid, so
             ' neighbours overlap.
-            j = lo(i).Length
+            j = keyRows(i).Length
             Do While j > 0
-                displayString = Mid(lo(i), j, 1)
+                displayString = Mid(keyRows(i), j, 1)
                 j -= 1
-                button5 = New Button
-                button5.Text = displayString
-                Panel_Key.Controls.Add(button5)
-                button5.Width = 31
-                button5.Height = 33
-                button5.Left = j * 30
-                button5.Top = i * 30
-                button5.Font = Button3.Font
-                button5.FlatStyle = FlatStyle.Standard
-                button5.UseVisualStyleBackColor = True
-                button5.ForeColor = Color.Black
-                AddHandler button5.Click, AddressOf ButtonClick
+                keyButton = New Button
+                keyButton.Text = displayString
+                Panel_Key.Controls.Add(keyButton)
+                keyButton.Width = 31
+                keyButton.Height = 33
+                keyButton.Left = j * 30
+                keyButton.Top = i * 30
+                keyButton.Font = Button3.Font
+                keyButton.FlatStyle = FlatStyle.Standard
+                keyButton.UseVisualStyleBackColor = True
+                keyButton.ForeColor = Color.Black
+                AddHandler keyButton.Click, AddressOf ButtonClick
             Loop
         Next
         ' The extra "0" sits at column 13 of the last row, under "3", completing the 7-8-9 / 4-5-6
         ' / 1-2-3 column.
-        button5 = New Button
-        button5.Text = "0"
-        Panel_Key.Controls.Add(button5)
-        button5.Width = 31
-        button5.Height = 33
-        button5.Left = 13 * 30
-        button5.Top = 3 * 30
-        button5.Font = Button3.Font
-        button5.FlatStyle = FlatStyle.Standard
-        button5.UseVisualStyleBackColor = True
-        button5.ForeColor = Color.Black
-        AddHandler button5.Click, AddressOf ButtonClick
+        keyButton = New Button
+        keyButton.Text = "0"
+        Panel_Key.Controls.Add(keyButton)
+        keyButton.Width = 31
+        keyButton.Height = 33
+        keyButton.Left = 13 * 30
+        keyButton.Top = 3 * 30
+        keyButton.Font = Button3.Font
+        keyButton.FlatStyle = FlatStyle.Standard
+        keyButton.UseVisualStyleBackColor = True
+        keyButton.ForeColor = Color.Black
+        AddHandler keyButton.Click, AddressOf ButtonClick
         Panel_Key.BackColor = BackColor
 
         reg = New Regex("\bpanel_key:1\b")

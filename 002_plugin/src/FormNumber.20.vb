@@ -410,16 +410,16 @@ Partial Public Class FormNumber
             Case "geoplspace"
 
                 If n = 3 Then
-                    GeomertyPoint(arry(0), arry(1), arry(2), Names(0))
+                    GeometryPoint(arry(0), arry(1), arry(2), Names(0))
                 Else
                     DispContant("geoplspace只接受3个参数", False)
                 End If
             Case "geoppspace"
                 If n = 2 Then
 
-                    ' This shares GeomertyPoint with geoplspace. Nothing in the third slot is what
+                    ' This shares GeometryPoint with geoplspace. Nothing in the third slot is what
                     ' separates this two-argument form from the three-argument one.
-                    GeomertyPoint(arry(0), arry(1), Nothing, Names(0))
+                    GeometryPoint(arry(0), arry(1), Nothing, Names(0))
                 Else
                     DispContant("Geoppspace只接受2个参数", False)
 

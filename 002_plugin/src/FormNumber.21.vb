@@ -66,7 +66,7 @@ Partial Public Class FormNumber
                 End If
             Case "help"
                 If n = 1 Then
-                    Helpommant(arry(0), e)
+                    HelpCommand(arry(0), e)
                 Else
                     DispContant("help命令只接受1个参数", False)
                 End If

@@ -548,7 +548,7 @@ Partial Public Class FormNumber
     End Sub
     Private Sub PolyRoots_1(ByVal A(,) As Double, ByVal name_ As String)
         '求多项式的根,只能是有理数根
-        Dim i As Integer = A.Length, ss As String = "", ddxx As Double
+        Dim i As Integer = A.Length, ss As String = "", leadCoef As Double
         Dim addret(,) As Double, addret1(,) As Double
         Dim K As Short
         ' A constant or linear polynomial is written directly and jumps to L2, skipping the root
@@ -564,10 +564,10 @@ Partial Public Class FormNumber
         End If
 L1:
         ' This loop runs i from the last index down to 1 and divides each coefficient by A(0,0).
-        ' The leading coefficient is kept in ddxx and put in front of the result unless it is 1.
+        ' The leading coefficient is kept in leadCoef and put in front of the result unless it is 1.
         i -= 1 : A(0, i) /= A(0, 0)
         If i > 1 Then GoTo L1
-        ddxx = A(0, 0) : A(0, 0) = 1
+        leadCoef = A(0, 0) : A(0, 0) = 1
         ReDim addret(0, 0), addret1(0, 0)
         K = Run_Function.Math_Matrix_PolyRoots(A, addret, addret1)
         ' K of 1 or 0 means linear factors are present, and -1 or 0 means quadratic ones. Any
@@ -594,7 +594,7 @@ L1:
         ss = ss.Replace("-1*", "-") : ss = ss.Replace("-0)", ")") : ss = ss.Replace("+0)", ")")
         ' Each factor was prepended with a trailing '*', so Mid drops the last character.
         ss = ss.Replace("-0*x", "") : ss = ss.Replace("+0*x", "") : ss = Mid(ss, 1, ss.Length - 1)
-        If ddxx <> 1 Then ss = ddxx.ToString & "*" & ss
+        If leadCoef <> 1 Then ss = leadCoef.ToString & "*" & ss
         i = addret.Length - 1
 L2:
         i = SymIndex(name_)

@@ -94,7 +94,7 @@ Err1:
                 End While
                 m -= 1
             Else
-                Dim miner As Integer
+                Dim partner As Integer
                 Dim kk As Double
                 Dim value As Double
                 '寻找与a(o,1)绝对值最接近的数
@@ -105,23 +105,23 @@ Err1:
                 value = value * value
                 kk = a(0, 1) + a(1, 1)
                 value += kk * kk
-                miner = 1
+                partner = 1
                 For index0 = 2 To m - 1
                     kk = a(0, 0) - a(index0, 0)
                     kk = kk * kk
                     kk += (a(0, 1) + a(index0, 1)) * (a(0, 1) + a(index0, 1))
                     If kk < value Then
                         value = kk
-                        miner = index0
+                        partner = index0
                     End If
                 Next
-                kk = a(0, 0) * a(miner, 0) - a(0, 1) * a(miner, 1)
+                kk = a(0, 0) * a(partner, 0) - a(0, 1) * a(partner, 1)
                 ' The middle coefficient of the quadratic is the sum of the two real parts.
-                value = a(0, 0) + a(miner, 0)
+                value = a(0, 0) + a(partner, 0)
                 showstr = "(x^2+" & value.ToString & "*x+" & kk.ToString & ")*" & showstr
                 ' Removes the partner row first, then row 0. The partner index is at least 1,
                 ' so dropping row 0 first would shift the partner to a different slot.
-                index0 = miner + 1
+                index0 = partner + 1
                 While index0 < m
                     a(index0 - 1, 0) = a(index0, 0)
                     a(index0 - 1, 1) = a(index0, 1)
@@ -453,7 +453,7 @@ Err1:
         Polyeigs2 = Xm
     End Function
 
-    Private Function Bulid(ByRef A(,) As Double, ByVal m1 As Integer, ByVal newm As Integer, ByVal newn As Integer, ByRef Ret(,) As Double) As Integer
+    Private Function Build(ByRef A(,) As Double, ByVal m1 As Integer, ByVal newm As Integer, ByVal newn As Integer, ByRef Ret(,) As Double) As Integer
         Dim i As Integer
         Dim j As Integer
         Dim i1 As Integer

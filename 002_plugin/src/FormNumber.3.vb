@@ -79,11 +79,11 @@ Partial Public Class FormNumber
             If GetValueFromStr(ss, ret) = False Then
                 Return False
             End If
-            Dim vvr As Integer
-            vvr = ret
+            Dim elementNo As Integer
+            elementNo = ret
             ' The index is 1-based and runs row by row over the whole matrix. ret is rounded to an
             ' Integer first.
-            If vvr < 1 Or vvr > Math1(vr).K1.Length Then
+            If elementNo < 1 Or elementNo > Math1(vr).K1.Length Then
                 Return False
             End If
 
@@ -95,18 +95,18 @@ Partial Public Class FormNumber
             ' out one row too high. The three branches below correct for that. With 3 columns:
             ' element 4 gives k1=1, so (1,0). Element 5 rounds to 2, temp=6, so (1,1). Element 6
             ' gives temp=6, so (1,2).
-            k1 = vvr / cc
+            k1 = elementNo / cc
             Dim temp As Integer
             Dim dd As Integer
             temp = k1 * cc
-            If temp = vvr Then
+            If temp = elementNo Then
                 k1 -= 1
                 dd = cc - 1
-            ElseIf temp < vvr Then
-                dd = vvr - temp - 1
+            ElseIf temp < elementNo Then
+                dd = elementNo - temp - 1
             Else
                 k1 -= 1
-                dd = vvr + cc - temp - 1
+                dd = elementNo + cc - temp - 1
             End If
             ret = Math1(vr).K1(k1, dd)
             Return True
@@ -561,7 +561,7 @@ Partial Public Class FormNumber
     End Sub
 
     Public Sub SetButtonBack(ByRef bit As Bitmap, ByRef obj As Button)
-        Dim asd As Integer, k As Integer
+        Dim srcY As Integer, k As Integer
         Dim a1 As Integer = obj.Width
         Dim b1 As Integer = obj.Height
         Dim bitmap1 As Bitmap
@@ -570,11 +570,11 @@ Partial Public Class FormNumber
         a1 = a1 - 1
         b1 = b1 - 1
 
-        asd = obj.Top + 4
+        srcY = obj.Top + 4
         For s = 0 To b1
-            If asd >= bit.Height Then asd -= 1
-            c = bit.GetPixel(1, asd)
-            asd += 1
+            If srcY >= bit.Height Then srcY -= 1
+            c = bit.GetPixel(1, srcY)
+            srcY += 1
             For k = 0 To a1
                 bitmap1.SetPixel(k, s, c)
             Next

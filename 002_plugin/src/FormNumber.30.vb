@@ -124,7 +124,7 @@ Partial Public Class FormNumber
             End If
         End If
     End Sub
-    Private Function sun(ByRef K(,) As Double, ByVal m1 As Integer, ByVal number As Double) As Double
+    Private Function PowerSum(ByRef K(,) As Double, ByVal m1 As Integer, ByVal number As Double) As Double
         Dim ai, i As Integer
         ' ai is the column count, K.Length divided by the row count m1.
         ai = K.Length / m1

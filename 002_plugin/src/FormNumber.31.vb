@@ -429,14 +429,14 @@ Partial Public Class FormNumber
             RichTextBox_HighlightFunction.SelectionLength = RichObj.SelectionLength
             RichTextBox_HighlightFunction.SelectedText = s
 
-            Dim a, b, i5 As Integer
+            Dim a, b, caretPos As Integer
             a = RichTextBox_HighlightFunction.GetLineFromCharIndex(RichObj.SelectionStart)
             b = RichTextBox_HighlightFunction.GetLineFromCharIndex(RichTextBox_HighlightFunction.SelectionStart)
-            i5 = RichTextBox_HighlightFunction.SelectionStart
+            caretPos = RichTextBox_HighlightFunction.SelectionStart
             '''RichTextBox_HighlightFunction.SelectionStart 当然为最后一个位置
             If a >= 0 And b >= 0 And b < RichTextBox_HighlightFunction.Lines.Count And a <= b Then
                 HighlitRichTextBox(RichTextBox_HighlightFunction, RichObj, a, b)
-                RichObj.SelectionStart = i5
+                RichObj.SelectionStart = caretPos
             Else
                 PopIsTrue = True
                 '2012年2月18日里面进行值改动时,将触发事件应该禁止
@@ -567,7 +567,7 @@ Partial Public Class FormNumber
     ''' Each argument may be a stored matrix name or a numeric literal. A scalar x requires a scalar
     ''' y. A matrix y must match x in element count and row count.
     ''' </summary>
-    Private Sub Spline3(ByVal x As String, ByVal y As String, ByVal valves As String)
+    Private Sub Spline3(ByVal x As String, ByVal y As String, ByVal values As String)
         Dim tx(,) As Double = {{0}}, ty(,) As Double = {{0}}, n(,) As Double = {{0}}, re As Double(,) = {{0}}
         Dim index As Integer
         index = GetMathIndex(x)
@@ -600,10 +600,10 @@ Partial Public Class FormNumber
             End If
             ty = Math1(index).K1
         End If
-        index = GetMathIndex(valves)
+        index = GetMathIndex(values)
         If index = -1 Then
             Try
-                n(0, 0) = CDbl(valves)
+                n(0, 0) = CDbl(values)
             Catch ex As Exception
                 DispContant("第3个参数有误", False)
                 Exit Sub

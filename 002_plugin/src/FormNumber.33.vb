@@ -195,7 +195,7 @@ L1:
 L2:
         DispContant(par1, False)
     End Sub
-    Private Sub GeometryLineInterFace(point1 As String, point2 As String, f As String, IsTyep As Integer, name_ As String)
+    Private Sub GeometryLineInterFace(point1 As String, point2 As String, f As String, IsType As Integer, name_ As String)
         Dim p0(0, 0) As Double
         Dim p1(0, 0) As Double
         Dim x(0, 0) As Double
@@ -230,7 +230,7 @@ L2:
         p0(0, 2) -= p1(0, 2)
 
 
-        If IsTyep = 3 Then
+        If IsType = 3 Then
             Dim d0(), d1() As Double
             Dim t As String
             Dim s() As String
@@ -309,7 +309,7 @@ L2:
                 point1 = f + ":里面的参数数据无法构成一个平面."
                 GoTo L1
             End If
-            If IsTyep = 1 Then
+            If IsType = 1 Then
                 For i = 0 To 2
                     p1(0, i) = x(0, i) * p0(0, i)
                     x(0, i) *= x(0, i)
@@ -402,7 +402,7 @@ L1:
 L2:
         DispContant("第3个参数必须为列数为2的矩阵变量", False)
     End Sub
-    Private Sub GeomertyPoint(point_ As String, line1 As String, line2 As String, name_ As String)
+    Private Sub GeometryPoint(point_ As String, line1 As String, line2 As String, name_ As String)
         Dim p0(0, 0) As Double
         Dim d0(0, 0) As Double
         Dim d1(0, 0) As Double

@@ -503,14 +503,14 @@ tag10:
                 re2 = New Regex("(?i)(?<=name\=).+") '匹配结果为name=右侧的内容,不包括=，下同
                 re3 = New Regex("(?i)(?<=tip\=)[^=]*(?=\nlink\=)") '匹配tip右侧 需要不为空格
                 re4 = New Regex("(?i)(?<=link\=).+") '匹配link右侧 需要不为空格
-                Dim text21 As String = My.Computer.FileSystem.ReadAllText(fName, System.Text.Encoding.Default)
+                Dim fileText As String = My.Computer.FileSystem.ReadAllText(fName, System.Text.Encoding.Default)
                 ' Every space is removed, including those inside names, tips and links, not only
                 ' those at the ends.
-                text21 = text21.Replace(" ", "")    '掐头去尾
-                text21 = RegReplace(text21, "\n{2,}", vbCrLf) '去掉连续的空行
+                fileText = fileText.Replace(" ", "")    '掐头去尾
+                fileText = RegReplace(fileText, "\n{2,}", vbCrLf) '去掉连续的空行
                 ' Each entry must be three consecutive lines: name=, tip=, link=. The first entry
                 ' whose name and tip match the menu item is opened.
-                For Each mc As Match In re1.Matches(text21)
+                For Each mc As Match In re1.Matches(fileText)
                     Dim str1 As String = mc.Value
                     Dim sel As String = re2.Match(str1).Value
                     ' With CRLF line endings the name match ends with the carriage return, so its

@@ -327,12 +327,12 @@ getRet:
         End If
         ' Elements reachable from start with step ta, e.g. 10 elements, start 3, step 2 gives
         ' (10-3)\2+1 = 4: elements 3, 5, 7, 9.
-        Dim totoal As Integer = (m1.K1.Length - start) \ ta + 1I
+        Dim total As Integer = (m1.K1.Length - start) \ ta + 1I
         ' A zero, negative or too large count takes every reachable element.
         If loopi <= 0 Then
-            loopi = totoal
-        ElseIf loopi > totoal Then
-            loopi = totoal
+            loopi = total
+        ElseIf loopi > total Then
+            loopi = total
         End If
         start -= 1I
 
@@ -354,11 +354,11 @@ getRet:
         ' Without IsDispConstant a missing file ends silently; with it the user picks one.
         If My.Computer.FileSystem.FileExists(FilePath) = False Then
             If IsDispConstant Then
-                Dim ckse As New System.Windows.Forms.OpenFileDialog
-                ckse.Filter = "*.txt|*.txt|*.*|*.*"
-                If ckse.ShowDialog = Windows.Forms.DialogResult.OK Then
+                Dim openDlg As New System.Windows.Forms.OpenFileDialog
+                openDlg.Filter = "*.txt|*.txt|*.*|*.*"
+                If openDlg.ShowDialog = Windows.Forms.DialogResult.OK Then
 
-                    FilePath = ckse.FileName
+                    FilePath = openDlg.FileName
                 Else
                     Exit Sub
                 End If

@@ -93,13 +93,13 @@ nn0:
 
         ' The step angles run from st up to the full angle, not from 0. For example, Rota = 2π
         ' with 8 steps gives π/4, π/2, … 2π.
-        Dim Tt(nCircle - 1), st2(nCircle - 1) As Double
+        Dim sinStep(nCircle - 1), cosStep(nCircle - 1) As Double
         st = t / nCircle
         t = 0.0
         For i = 0 To nCircle - 1
             t += st
-            Tt(i) = Run_Function.Sin(t)
-            st2(i) = Run_Function.Cos(t)
+            sinStep(i) = Run_Function.Sin(t)
+            cosStep(i) = Run_Function.Cos(t)
         Next i
         ' Each output matrix has nCircle + 1 rows. Row 0 holds the unrotated curve and rows 1..k
         ' hold the rotated copies.
@@ -152,8 +152,8 @@ nn0:
                         rota_x(ir, n) = ku(i, j)
                         ' These give y = r·sin(φ − t) and z = r·cos(φ − t), so the point turns by
                         ' t about x at a fixed radius.
-                        rota_y(ir, n) = st * (sf * st2(ir - 1) - cf * Tt(ir - 1))
-                        rota_z(ir, n) = st * (cf * st2(ir - 1) + sf * Tt(ir - 1))
+                        rota_y(ir, n) = st * (sf * cosStep(ir - 1) - cf * sinStep(ir - 1))
+                        rota_z(ir, n) = st * (cf * cosStep(ir - 1) + sf * sinStep(ir - 1))
                     Next ir
                 Else
                     ' A point on the axis only needs x copied. Its y and z stay at the zero left
@@ -525,7 +525,7 @@ nn0:
         Dim rr_error As Double
         Dim loopN1, NB1 As Integer
         Dim Rand1, r2 As Double
-        Dim SWE As Boolean
+        Dim symSumOK As Boolean
         Dim ffa() As String
         Dim ff0() As String
         Dim Ha, Hx As Integer
@@ -565,7 +565,7 @@ nn0:
         ff0 = a0.Split(","c)
         Dim ffx() As String = x.Split(","c)
 
-        SY = SymSum(ffa, ffx, f, SWE)
+        SY = SymSum(ffa, ffx, f, symSumOK)
         inum1 = ffa.Length + ffx.Length - 1 '参数变量个数
 
         ' Lists the parameters first, then the independent variables, as the symbolic step
@@ -583,7 +583,7 @@ nn0:
         Next i
 
 
-        If SWE Then
+        If symSumOK Then
             S_SY = ""
             SYx = SymFunction(f, x_temp, S_SY)
         End If

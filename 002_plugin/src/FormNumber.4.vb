@@ -15,7 +15,7 @@ Partial Public Class FormNumber
 #Region "获取文件"
     '获取目录下的指定扩展名文件
     '返回文件列表
-    Private Function GetFilesFromDirectory(DirectoryPath As String, Extion As String, ByRef Files() As String) As Integer
+    Private Function GetFilesFromDirectory(DirectoryPath As String, Extension As String, ByRef Files() As String) As Integer
         If My.Computer.FileSystem.DirectoryExists(DirectoryPath) = False Then Return 0
         If My.Computer.FileSystem.GetFiles(DirectoryPath).Count = 0 Then Return 0
 
@@ -23,9 +23,9 @@ Partial Public Class FormNumber
         Dim FileC As Integer = comList.Length - 1
         Dim re As Integer = 0
         Dim Con As String
-        Extion = Extion.ToLower()
+        Extension = Extension.ToLower()
         If FileC = 0 Then
-            If comList(0).ToLower.EndsWith(Extion) Then
+            If comList(0).ToLower.EndsWith(Extension) Then
                 ReDim Files(0)
                 Files(0) = comList(0)
                 Return 1
@@ -37,7 +37,7 @@ Partial Public Class FormNumber
             For i As Integer = 0 To FileC
                 Files(i) = comList(i)
                 comList(i) = comList(i).ToLower
-                If comList(i).EndsWith(Extion) = False Then
+                If comList(i).EndsWith(Extension) = False Then
                     comList(i) = ""
                     Files(i) = ""
                 End If
@@ -377,33 +377,33 @@ Partial Public Class FormNumber
         Dim LastAns As String = Ans
         Ans = ReplaceText
         ' A MatchEvaluator result is inserted literally, so a "$" in ReplaceText is not read as a
-        ' group reference. Ans carries the text to RegReplase_Call and is restored afterwards.
-        texts = regObj.Replace(texts, AddressOf RegReplase_Call)
+        ' group reference. Ans carries the text to RegReplace_Call and is restored afterwards.
+        texts = regObj.Replace(texts, AddressOf RegReplace_Call)
         Ans = LastAns
         Return texts
 
     End Function
 
     '对应的处理函数，返回需要替换的字符
-    Private Function RegReplase_Call(ByVal temp As Match) As String
+    Private Function RegReplace_Call(ByVal temp As Match) As String
         Return Ans
     End Function
 
     '把以" _"结尾的语句串成一行
     Private Function RunCall(f As String) As String
-        Dim delCot As Regex = New Regex("\d|\.")
+        Dim digitOrDot As Regex = New Regex("\d|\.")
         Dim sta As Integer = 1, i As Integer = 0
         While True
             i = InStr(sta, f, " _", CompareMethod.Binary)
             If i = 0 Then Return f
             Dim t As String = Mid(f, i - 1, 1)  '要删除的下标，不是下一个下标
             '前是数字
-            If delCot.IsMatch(t) = True Then
+            If digitOrDot.IsMatch(t) = True Then
                 ' Position i is the space, i+1 the underscore and i+2..i+3 the line break, so this
                 ' assumes a two-character CrLf. "1.5 _" + CrLf + "25" joins to "1.525".
                 t = Mid(f, i + 4, 1)
                 '后是数字
-                If delCot.IsMatch(t) = True Then
+                If digitOrDot.IsMatch(t) = True Then
                     ' The join happens only when a digit or dot stands on both sides, so a number
                     ' split across lines is rejoined. Other continuations are left in place.
                     t = Mid(f, 1, i - 1)  '前

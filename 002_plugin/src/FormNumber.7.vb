@@ -116,7 +116,7 @@ Partial Public Class FormNumber
 
         ShowMatrix(Ret, 0)
     End Sub
-    Private Sub Helpommant(ByVal name_ As String, ByRef e As KeyEventArgs)
+    Private Sub HelpCommand(ByVal name_ As String, ByRef e As KeyEventArgs)
         Dim filename_ As String
         Dim str_ As String = ApplicationDirectoryName
         ' The lookup order is: Matrix\name.txt (user-defined function, shown as text), then

@@ -115,7 +115,7 @@ Partial Public Class FormNumber
                 ret(0, 0) = Run_Function.Math_MulSum(arry1, Math1(i_Math).m, arry1.Length)
                 n = 1
             Case "sum"
-                ret(0, 0) = sun(arry1, Math1(i_Math).m, 1)
+                ret(0, 0) = PowerSum(arry1, Math1(i_Math).m, 1)
                 n = 1
             Case "colsum"
                 ret = ColSum(arry1, 1)
