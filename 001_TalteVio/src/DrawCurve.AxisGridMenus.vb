@@ -102,8 +102,8 @@ Partial Public Class DrawCurve
                 IsRun = True : GetBitSize() : DrawAxis()
                 ' The bitmap is copied so that P_Main does not hold Bit_Axis itself. The old image
                 ' is disposed before it is replaced.
-                Dim bbb As New Bitmap(Bit_Axis)
-                P_Main.Image.Dispose() : P_Main.Image = bbb
+                Dim axisCopy As New Bitmap(Bit_Axis)
+                P_Main.Image.Dispose() : P_Main.Image = axisCopy
                 GC.Collect() : IsRun = False
             End If
             Return
@@ -248,23 +248,23 @@ Loop0:
         AddHandler CType(c.DropDownItems.Add("线色"), ToolStripMenuItem).Click, AddressOf SelectLineColorClick
     End Sub
     ''' <summary>
-    ''' Key codes 37/39 are Left/Right and move along x; 38/40 are Up/Down and move along y. The
-    ''' IsRun flag drops keys that arrive while a move is still running.
+    ''' Left/Right move along x; Up/Down move along y. The IsRun flag drops keys that arrive while
+    ''' a move is still running.
     ''' </summary>
     Private Sub DrawCurve_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles P_Main.PreviewKeyDown
         If Lines(0) Is Nothing Then Return
         If IsMoveXY = False Or IsRun Then Return
         IsRun = True : Application.DoEvents()
         If IsMoveX Then
-            If e.KeyValue = 37 Then
+            If e.KeyValue = Keys.Left Then
                 MoveLine_X_Call(-1, False)
-            ElseIf e.KeyValue = 39 Then
+            ElseIf e.KeyValue = Keys.Right Then
                 MoveLine_X_Call(1, False)
             End If
         Else
-            If e.KeyValue = 38 Then
+            If e.KeyValue = Keys.Up Then
                 MoveLine_Y_Call(1, False)
-            ElseIf e.KeyValue = 40 Then
+            ElseIf e.KeyValue = Keys.Down Then
                 MoveLine_Y_Call(-1, False)
             End If
         End If
@@ -368,7 +368,7 @@ Loop0:
     ''' every curve to share that x. Passing results are cached in X_IsMonotone and X_IsSame, so the
     ''' scans run only once.
     ''' </summary>
-    Private Function CheckMonter() As Boolean
+    Private Function CheckMonotone() As Boolean
         If Lines Is Nothing Then Return False
         If Lines(0).X_IsMonotone = False Then
             If Lines(0).X_Is_Incremental Then
@@ -398,7 +398,7 @@ Loop0:
     Private Sub 开启ToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles 开启ToolStripMenuItem2.Click
         ' The checks run only when the readout is being switched on.
         If valueIsShow = False Then
-            If CheckMonter() = False Then Return
+            If CheckMonotone() = False Then Return
         End If
         valueIsShow = Not valueIsShow
         If valueIsShow Then

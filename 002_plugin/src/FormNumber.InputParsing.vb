@@ -17,8 +17,7 @@ Partial Public Class FormNumber
             Dim id As Integer = m.LParam.ToInt32
             If hostKey_.ContainsKey(id) Then
                 hostKeyIsRun_ = True
-                Dim kk As String = hostKey_(id).Value.Value
-                RunProgromCode(kk, Nothing)
+                RunProgromCode(hostKey_(id).Value.Value, Nothing)
                 RichTextBox_math1.AppendText(vbCrLf)
                 hostKeyIsRun_ = False
             End If
@@ -80,11 +79,11 @@ Partial Public Class FormNumber
             If GetValueFromStr(ss, ret) = False Then
                 Return False
             End If
-            Dim vvr As Integer
-            vvr = ret
+            Dim elementNo As Integer
+            elementNo = ret
             ' The index is 1-based and runs row by row over the whole matrix. ret is rounded to an
             ' Integer first.
-            If vvr < 1 Or vvr > Math1(vr).K1.Length Then
+            If elementNo < 1 Or elementNo > Math1(vr).K1.Length Then
                 Return False
             End If
 
@@ -96,18 +95,18 @@ Partial Public Class FormNumber
             ' out one row too high. The three branches below correct for that. With 3 columns:
             ' element 4 gives k1=1, so (1,0). Element 5 rounds to 2, temp=6, so (1,1). Element 6
             ' gives temp=6, so (1,2).
-            k1 = vvr / cc
+            k1 = elementNo / cc
             Dim temp As Integer
             Dim dd As Integer
             temp = k1 * cc
-            If temp = vvr Then
+            If temp = elementNo Then
                 k1 -= 1
                 dd = cc - 1
-            ElseIf temp < vvr Then
-                dd = vvr - temp - 1
+            ElseIf temp < elementNo Then
+                dd = elementNo - temp - 1
             Else
                 k1 -= 1
-                dd = vvr + cc - temp - 1
+                dd = elementNo + cc - temp - 1
             End If
             ret = Math1(vr).K1(k1, dd)
             Return True
@@ -562,7 +561,7 @@ Partial Public Class FormNumber
     End Sub
 
     Public Sub SetButtonBack(ByRef bit As Bitmap, ByRef obj As Button)
-        Dim asd As Integer, k As Integer
+        Dim srcY As Integer, k As Integer
         Dim a1 As Integer = obj.Width
         Dim b1 As Integer = obj.Height
         Dim bitmap1 As Bitmap
@@ -571,11 +570,11 @@ Partial Public Class FormNumber
         a1 = a1 - 1
         b1 = b1 - 1
 
-        asd = obj.Top + 4
+        srcY = obj.Top + 4
         For s = 0 To b1
-            If asd >= bit.Height Then asd -= 1
-            c = bit.GetPixel(1, asd)
-            asd += 1
+            If srcY >= bit.Height Then srcY -= 1
+            c = bit.GetPixel(1, srcY)
+            srcY += 1
             For k = 0 To a1
                 bitmap1.SetPixel(k, s, c)
             Next
@@ -661,7 +660,7 @@ Partial Public Class FormNumber
             s = Reg_Matrix.Match(str).Value
             Reg_Arry = New Regex("[a-z][\da-z_]* *\= *\[[^\]]+\]")
             For Each m In Reg_Arry.Matches(s)
-                a = CStr(m.Value)
+                a = m.Value
                 k = a.IndexOf("=")
                 b = Mid(a, 1, k).Replace(" ", "")
                 ' Starts just after "[" and drops the closing "]": "x=[1 2]" gives "1 2".
@@ -690,7 +689,7 @@ Partial Public Class FormNumber
             s = Reg_symbol.Match(str).Value
             Reg_Arry = New Regex("[a-z][\da-z_]* *\=.+")
             For Each m In Reg_Arry.Matches(s)
-                a = CStr(m.Value)
+                a = m.Value
                 k = a.IndexOf("=")
                 b = Mid(a, 1, k).Replace(" ", "")
                 a = Mid(a, k + 2, a.Length - k - 1)
@@ -715,7 +714,7 @@ Partial Public Class FormNumber
             s = Reg_plural.Match(str).Value
             Reg_Arry = New Regex("[a-z][\da-z_]* *\=.+")
             For Each m In Reg_Arry.Matches(s)
-                a = CStr(m.Value)
+                a = m.Value
                 k = a.IndexOf("=")
                 b = Mid(a, 1, k).Replace(" ", "")
                 ' i, pi and e are never redefined.
