@@ -488,9 +488,7 @@ Partial Public Class FormNumber
         If Type1 = 0 Then
             '返回值表达式
             If Clipboard.ContainsText() Then
-                Dim Text As String
-                Text = Clipboard.GetText
-                ShowSym(Text, 0)
+                ShowSym(Clipboard.GetText, 0)
                 Type1 = 1
             End If
         ElseIf Type1 = 1 Then
@@ -643,9 +641,8 @@ Partial Public Class FormNumber
 
         ' Returns the maximum total price, the 0-1 selection vector and the count.
         ShowMatrix(-clp.GetMinValue(), 0)
-        Dim XArry As Double() = clp.GetValue()
 
-        ShowMatrix(XArry, 1)
+        ShowMatrix(clp.GetValue(), 1)
         ShowMatrix(clp.GetCount(), 2)
 
     End Sub

@@ -186,8 +186,7 @@ Partial Public Class FormNumber
             Return
         End If
 
-        Dim t As Double(,) = m1.GetT()
-        ShowMatrix(t, 0)
+        ShowMatrix(m1.GetT(), 0)
     End Sub
 
     ''' <summary>
@@ -640,8 +639,7 @@ Partial Public Class FormNumber
             ' SLAM_RandMatrix.
             Integer.TryParse(v, v1)
         End If
-        Dim result As Double(,) = Run_Function.SLAM_RandMatrix(v1)
-        ShowMatrix(result, 0)
+        ShowMatrix(Run_Function.SLAM_RandMatrix(v1), 0)
     End Sub
 
     ''' <summary>

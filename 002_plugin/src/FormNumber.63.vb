@@ -126,10 +126,7 @@ Partial Public Class FormNumber
             r.Add(r1)
         Next
 
-        Dim out1 As Double
-        out1 = ModuleFun2.geo_calcDistLineSegmentToLineSegment(r(0).K1(0, 0), r(1).K1(0, 0), dimension_num)
-
-        ShowMatrix(out1, 0)
+        ShowMatrix(ModuleFun2.geo_calcDistLineSegmentToLineSegment(r(0).K1(0, 0), r(1).K1(0, 0), dimension_num), 0)
 
     End Sub
 
@@ -158,10 +155,7 @@ Partial Public Class FormNumber
             Exit Sub
         End If
 
-        Dim out1 As Double
-        out1 = ModuleFun2.geo_calcDistPointToLines(LineVar.K1(0, 0), LineVar.K1.GetLength(0), pVar.K1(0, 0), dimension_num)
-
-        ShowMatrix(out1, 0)
+        ShowMatrix(ModuleFun2.geo_calcDistPointToLines(LineVar.K1(0, 0), LineVar.K1.GetLength(0), pVar.K1(0, 0), dimension_num), 0)
 
     End Sub
 

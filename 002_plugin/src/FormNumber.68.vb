@@ -388,8 +388,7 @@ lop2:
     Private Sub GetTSPMatrix(ByRef a As String)
         Dim m1 As Matrix = Nothing
         If GetMatrixFromVar(a, 1, m1) Then
-            Dim b(,) As Double = ModuleFun.GetTSPMatrix(m1.K1)
-            ShowMatrix(b)
+            ShowMatrix(ModuleFun.GetTSPMatrix(m1.K1))
         End If
     End Sub
     Private Sub LinProg01ByExhaust(express As String, aless As String, bless As String, aequ As String, bequ As String)
@@ -477,8 +476,7 @@ lop2:
                 n4 = 32
             End If
             Dim m1(0, 0), m2(0, 0) As Double
-            Dim b As Double = ModuleFun.nlinFitPeakByGaussLorentz(m.K1, n1, n2, stpuerr, n4, n3, fiterr, m1, m2)
-            ShowMatrix(b)
+            ShowMatrix(ModuleFun.nlinFitPeakByGaussLorentz(m.K1, n1, n2, stpuerr, n4, n3, fiterr, m1, m2))
             ShowMatrix(fiterr, 1)
             ' A peak table is shown only for a peak type that was actually fitted.
             If n1 <> 0 Then ShowMatrix(m1, 2)

@@ -45,8 +45,7 @@ Partial Public Class FormNumber
                 DispContant("求解失败", False)
                 Return
         End Select
-        Dim far As Double = a1.minDist
-        ShowMatrix(far, 0)
+        ShowMatrix(a1.minDist, 0)
         ShowMatrix(a1.bestPath, 1)
     End Sub
     Private Sub LinProgSP2(ByRef sw As String, ByRef startIndex As String, ByRef endIndex As String)
@@ -77,8 +76,7 @@ Partial Public Class FormNumber
                 DispContant("求解失败", False)
                 Return
         End Select
-        Dim far As Double = a1.minDist
-        ShowMatrix(far, 0)
+        ShowMatrix(a1.minDist, 0)
         ShowMatrix(a1.bestPath, 1)
     End Sub
     Private Sub LineProgByOpt(ByRef minf As String, ByRef Aless As String, ByRef bLess As String, ByRef Aequ As String, ByRef bEqu As String, ByRef varMax As String, ByRef varMin As String, ByRef varType As String, ByRef initVar As String)
@@ -468,8 +466,7 @@ Partial Public Class FormNumber
 
             Case 6 '起始索引 向量拆分
                 If obj.funType = 7 Or obj.funType = 8 Or obj.funType = 9 Or obj.funType = 10 Then
-                    Dim n1 As Integer = obj.startIndex
-                    ShowMatrix(n1, 0)
+                    ShowMatrix(obj.startIndex, 0)
                 Else
                     DispContant("当前层没有起始索引信息", False)
                 End If

@@ -703,8 +703,7 @@ Partial Public Class FormNumber
             DispContant("第2个变量列数与第1个对象的输入x列数不一致", False)
             Exit Sub
         End If
-        Dim y() As Double = es.CalExpress(mx.K1)
-        ShowMatrix(y, 0)
+        ShowMatrix(es.CalExpress(mx.K1), 0)
 
 
     End Sub

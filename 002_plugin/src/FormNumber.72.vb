@@ -259,8 +259,7 @@ Partial Public Class FormNumber
         Dim n As Matrix = Nothing
         If GetMatrixFromVar(x, 1, ma) = False Then Return
         If GetMatrixFromVar(h, 2, n) = False Then Return
-        Dim re(,) As Double = ModuleFun2.DataFilterByFIR(ma.K1, n.K1)
-        ShowMatrix(re, 0)
+        ShowMatrix(ModuleFun2.DataFilterByFIR(ma.K1, n.K1), 0)
     End Sub
 
     Private Sub DataFilterByIIR(ByVal x As String, ByVal a As String, ByVal b As String)

@@ -548,14 +548,11 @@ Partial Public Class FormNumber
         If GetMatrixFromVar(x, 2, m) = False Then Return
         ' Orders other than 0, 1 and 2 show nothing. PiecewisePolyCalcDiffN takes any order.
         If diffN = 0 Then
-            Dim u As Double(,) = cls.CalcY(m.K1)
-            ShowMatrix(u)
+            ShowMatrix(cls.CalcY(m.K1))
         ElseIf diffN = 1 Then
-            Dim u As Double(,) = cls.CalcFirstDiff(m.K1)
-            ShowMatrix(u)
+            ShowMatrix(cls.CalcFirstDiff(m.K1))
         ElseIf diffN = 2 Then
-            Dim u As Double(,) = cls.CalcSecondDiff(m.K1)
-            ShowMatrix(u)
+            ShowMatrix(cls.CalcSecondDiff(m.K1))
         End If
     End Sub
     Private Sub PiecewisePolyFun(p As String, tp As Byte)
@@ -576,8 +573,7 @@ Partial Public Class FormNumber
             ShowMatrix(set1)
             ShowMatrix(set0, 1)
         ElseIf tp = 1 Then
-            Dim text As String = cls.GetResult()
-            ShowLatex(text)
+            ShowLatex(cls.GetResult())
         End If
     End Sub
 
@@ -600,8 +596,7 @@ Partial Public Class FormNumber
             DispContant("第3个参数不能小于0")
             Return
         End If
-        Dim u As Double(,) = cls.CalcNDiff(m.K1, df)
-        ShowMatrix(u)
+        ShowMatrix(cls.CalcNDiff(m.K1, df))
     End Sub
 
     Private Sub 分段多项式拟合ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 分段多项式拟合ToolStripMenuItem.Click
@@ -660,8 +655,7 @@ Partial Public Class FormNumber
             DispContant("第4个参数有误")
             Return
         End If
-        Dim kk(,) As Double = ModuleExportFun.LineSpace(a1, b1, n1, islg)
-        ShowMatrix(kk)
+        ShowMatrix(ModuleExportFun.LineSpace(a1, b1, n1, islg))
 
     End Sub
 

@@ -146,13 +146,11 @@ Partial Public Class FormNumber
       Dim v As Matrix = Nothing
       If tp = 1 Then
          If GetMatrixFromVar(param, 2, v) = False Then Return
-         Dim res_ As Double(,) = cdf_.CalcPDF(v.K1)
-         ShowMatrix(res_, 0)
+         ShowMatrix(cdf_.CalcPDF(v.K1), 0)
 
       ElseIf tp = 2 Then
          If GetMatrixFromVar(param, 2, v) = False Then Return
-         Dim res_ As Double(,) = cdf_.CalcCDF(v.K1)
-         ShowMatrix(res_, 0)
+         ShowMatrix(cdf_.CalcCDF(v.K1), 0)
       ElseIf tp = 3 Then
          '设置参数
          If cdf_.GetParamSize = 0 Then DispContant("当前概率分布函数没有额外参数需要设置", False) : ShowMatrix(0.0, 0) : Return
@@ -163,16 +161,13 @@ Partial Public Class FormNumber
       ElseIf tp = 4 Then
          '获取参数
          If cdf_.GetParamSize = 0 Then DispContant("当前概率分布函数没有额外参数", False) : Return
-         Dim res_() As Double = cdf_.GetParams()
-         ShowMatrix(res_, 0)
+         ShowMatrix(cdf_.GetParams(), 0)
       ElseIf tp = 5 Then
          '获取名称
-         Dim res_ As String = cdf_.GetName()
-         ShowSym(res_, 0)
+         ShowSym(cdf_.GetName(), 0)
       ElseIf tp = 6 Then
          '获取表示式
-         Dim r_ As String = cdf_.GetExpress
-         ShowLatex(r_, "")
+         ShowLatex(cdf_.GetExpress, "")
       End If
       If tp = 7 Then
          ShowMatrix(CDbl(cdf_.GetParamSize), 0)
@@ -331,8 +326,7 @@ Partial Public Class FormNumber
       If tp = 0 Then
          ShowMatrix(CDbl(v.GetParamSize), 0)
       ElseIf tp = 1 Then
-         Dim r_ As String = v.GetExpress
-         ShowLatex(r_, "")
+         ShowLatex(v.GetExpress, "")
       Else
          Dim vx_ As Matrix = Nothing
          Dim index_ As Integer = GetMathIndex(x)
@@ -357,11 +351,9 @@ Partial Public Class FormNumber
             If v.GetParamSize <> vx_.K1.Length Then DispContant("参数个数有误", False) : Return
             v.SetParam(vx_.K1)
          ElseIf tp = 12 Then
-            Dim res_(,) As Double = v.CaclCDF(vx_.K1)
-            ShowMatrix(res_, 0)
+            ShowMatrix(v.CaclCDF(vx_.K1), 0)
          ElseIf tp = 13 Then
-            Dim res_(,) As Double = v.CaclPDF(vx_.K1)
-            ShowMatrix(res_, 0)
+            ShowMatrix(v.CaclPDF(vx_.K1), 0)
          End If
       End If
    End Sub
@@ -441,27 +433,21 @@ Partial Public Class FormNumber
          If type = 1 Then
             ShowMatrix(CDbl(obj_.GetParamSize), 0)
          ElseIf type = 2 Then
-            Dim r_() As Double = obj_.GetAllParam
-            ShowMatrix(r_, 0)
+            ShowMatrix(obj_.GetAllParam, 0)
          ElseIf type = 3 Then
-            Dim r_() As Double = obj_.GetN
-            ShowMatrix(r_, 0)
+            ShowMatrix(obj_.GetN, 0)
          ElseIf type = 4 Then
-            Dim r_ As String = obj_.GetResult
-            ShowLatex(r_, "2D振动-多峰模型")
+            ShowLatex(obj_.GetResult, "2D振动-多峰模型")
          Else
             ' Types 5–7 evaluate at points given by the second argument.
             Dim x As Matrix = Nothing
             If GetMatrixFromVar(var(1), 2, x) = False Then Return
             If type = 5 Then
-               Dim r_(,) As Double = obj_.CalcExpress(x.K1)
-               ShowMatrix(r_, 0)
+               ShowMatrix(obj_.CalcExpress(x.K1), 0)
             ElseIf type = 6 Then
-               Dim r_(,) As Double = obj_.CalcFirstDiff(x.K1)
-               ShowMatrix(r_, 0)
+               ShowMatrix(obj_.CalcFirstDiff(x.K1), 0)
             ElseIf type = 7 Then
-               Dim r_(,) As Double = obj_.CalcSecondDiff(x.K1)
-               ShowMatrix(r_, 0)
+               ShowMatrix(obj_.CalcSecondDiff(x.K1), 0)
             End If
          End If
       End If
