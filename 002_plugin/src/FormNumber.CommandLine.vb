@@ -207,8 +207,7 @@ Partial Public Class FormNumber
         End If
 
         ' expression
-        Dim r(,) As Double = EvalMatrix(rhs)
-        ShowMatrix(r, 0)
+        ShowMatrix(EvalMatrix(rhs), 0)
     End Sub
 
     ''' <summary>

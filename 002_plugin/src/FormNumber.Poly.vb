@@ -10,8 +10,7 @@ Partial Public Class FormNumber
         Dim ma As Matrix = Nothing, mx As Matrix = Nothing
         If Not GetMatrixFromVar(a, 1, ma) OrElse Not GetMatrixFromVar(x, 2, mx) Then Exit Sub
         Dim c() As Double = CopyArry2DTo1D(ma.K1)
-        Dim r(,) As Double = ModuleExportFun.PolyValue(c, mx.K1)
-        ShowMatrix(r, 0)
+        ShowMatrix(ModuleExportFun.PolyValue(c, mx.K1), 0)
     End Sub
 
     Private Shared Function PolyTrim(ByVal p() As Double) As Double()
