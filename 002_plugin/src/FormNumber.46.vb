@@ -452,7 +452,7 @@ Partial Public Class FormNumber
 
 
     Public Sub SolveRootIteration(ByVal f As String, ByVal x As String, ByVal x0 As String, ByVal LoopN As String, ByVal Error_ As String)
-        Dim f2, ErroName, Expressions(), varNames() As String
+        Dim f2, script, Expressions(), varNames() As String
         Dim x1() As Double
         Dim index, N, N2, LoopN_ As Integer
         Dim ErrorValue As Double
@@ -586,16 +586,16 @@ Label:
 
         ' Placeholders are matched case-insensitively. @n receives N, which here is the last index
         ' (variable count minus one), not the count.
-        ErroName = My.Computer.FileSystem.ReadAllText(f2, System.Text.Encoding.Default)
-        ErroName = RegReplace(ErroName, "(?i)@n", N.ToString)
-        ErroName = RegReplace(ErroName, "(?i)@f", f)
-        ErroName = RegReplace(ErroName, "(?i)@x", x)
+        script = My.Computer.FileSystem.ReadAllText(f2, System.Text.Encoding.Default)
+        script = RegReplace(script, "(?i)@n", N.ToString)
+        script = RegReplace(script, "(?i)@f", f)
+        script = RegReplace(script, "(?i)@x", x)
 
 
-        ErroName = RegReplace(ErroName, "(?i)@L", LoopN_.ToString)
-        ErroName = RegReplace(ErroName, "(?i)@E", ErrorValue.ToString)
+        script = RegReplace(script, "(?i)@L", LoopN_.ToString)
+        script = RegReplace(script, "(?i)@E", ErrorValue.ToString)
 
-        ResultString = RunCode(ErroName, False)
+        ResultString = RunCode(script, False)
         If ResultString = "" Then DispContant("请仔细检查输入的表达式或变量是否有误", False) : Exit Sub
 
         ' The result is a comma list: N+1 root values followed by three scalars, shown in outputs

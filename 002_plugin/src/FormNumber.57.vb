@@ -552,7 +552,7 @@ Partial Public Class FormNumber
                             ByRef f As String, ByRef IsOK As Boolean) As String
         IsOK = True
         Dim index, sk, n_x, n_a, n As Integer
-        Dim funcname, substr, PubDefine, funcity, prefix, temp As String
+        Dim funcname, substr, PubDefine, funcCode, prefix, temp As String
         Dim sk_0() As String = New String(0) {}
         index = GetSymIndex(f)
         If index <> -1 Then
@@ -602,7 +602,7 @@ Partial Public Class FormNumber
         n = 0
         substr = ""
         PubDefine = ""
-        funcity = "Private Function SKFun("
+        funcCode = "Private Function SKFun("
         funcname = "SKFun("
 
         For sk = 0 To n_x
@@ -617,21 +617,21 @@ Partial Public Class FormNumber
                     x_Fun(n) = prefix & index.ToString
                     substr = substr & x(sk) & "(" & index.ToString & ")=" & x_Fun(n) & vbCrLf
                     funcname = funcname & x_Fun(n) & ","
-                    funcity = funcity & "ByRef " & x_Fun(n) & " As Double,"
+                    funcCode = funcCode & "ByRef " & x_Fun(n) & " As Double,"
                     n += 1
                 Next
             Else
                 x_Fun(n) = x(sk)
                 funcname = funcname & x_Fun(n) & ","
                 n += 1
-                funcity = funcity & "ByRef " & x(sk) & " As Double,"
+                funcCode = funcCode & "ByRef " & x(sk) & " As Double,"
 
             End If
         Next
         ' A single empty entry in a means there are no extra variables, so both lists are closed
         ' right after the x parameters.
         If n_a = 0 And a(0) = "" Then
-            funcity = Mid(funcity, 1, funcity.Length - 1) & ")As Double"
+            funcCode = Mid(funcCode, 1, funcCode.Length - 1) & ")As Double"
             funcname = Mid(funcname, 1, funcname.Length - 1) & ")"
 
         Else
@@ -682,14 +682,14 @@ Partial Public Class FormNumber
                             substr = substr & a(sk) & "(" & index.ToString & ")=" & sk_0(n) & vbCrLf
                             funcname = funcname & sk_0(n) & ","
 
-                            funcity = funcity & "ByRef " & sk_0(n) & " As Double,"
+                            funcCode = funcCode & "ByRef " & sk_0(n) & " As Double,"
                             n += 1
                         Next
                     Else
                         sk_0(n) = a(sk)
                         funcname = funcname & sk_0(n) & ","
                         n += 1
-                        funcity = funcity & "ByRef " & a(sk) & " As Double,"
+                        funcCode = funcCode & "ByRef " & a(sk) & " As Double,"
 
                     End If
                 Next
@@ -702,16 +702,16 @@ Partial Public Class FormNumber
                         sk_0(n) = prefix & index.ToString
                         substr = substr & a(sk) & "(" & index.ToString & ")=" & sk_0(n) & vbCrLf
                         funcname = funcname & sk_0(n) & ","
-                        funcity = funcity & "ByRef " & sk_0(n) & " As Double,"
+                        funcCode = funcCode & "ByRef " & sk_0(n) & " As Double,"
                         n += 1
                     Next
                     funcname = Mid(funcname, 1, funcname.Length - 1) & ")"
-                    funcity = Mid(funcity, 1, funcity.Length - 1) & ")As Double"
+                    funcCode = Mid(funcCode, 1, funcCode.Length - 1) & ")As Double"
 
                 Else
                     sk_0(n) = a(sk)
                     funcname = funcname & sk_0(n) & ")"
-                    funcity = funcity & "ByRef " & a(sk) & " As Double)As Double"
+                    funcCode = funcCode & "ByRef " & a(sk) & " As Double)As Double"
                 End If
 
             End If
@@ -727,11 +727,11 @@ Partial Public Class FormNumber
                 ' entry is unset.
                 x = x_Fun
                 a = sk_0
-                funcity = GetShortFunctionExpress(funcity) & vbCrLf & _
+                funcCode = GetShortFunctionExpress(funcCode) & vbCrLf & _
                    substr & "Return " & GetShortFunctionExpress(f) & vbCrLf & "End Function" & vbCrLf
                 f = funcname
                 IsOK = True
-                Return funcity
+                Return funcCode
 
             End If
         Else
@@ -753,13 +753,13 @@ Partial Public Class FormNumber
 
                 substr = SymSumCode & vbCrLf & PubDefine & vbCrLf & substr & vbCrLf & Ans & vbCrLf & _
                     "Return " & GetShortFunctionExpress(f)
-                funcity = GetShortFunctionExpress(funcity) & vbCrLf & substr & _
+                funcCode = GetShortFunctionExpress(funcCode) & vbCrLf & substr & _
                    vbCrLf & "End Function" & vbCrLf
                 Ans = Ans_
                 x = x_Fun
                 a = sk_0
                 f = GetShortFunctionExpress(funcname)
-                Return funcity
+                Return funcCode
             End If
         End If
 

@@ -6,18 +6,18 @@ Partial Public Class FormNumber
     Private Sub CountCodeLine(ByVal obj As String, ByVal tp As String)
         obj = getSymMatrix(obj)
         tp = getSymMatrix(tp)
-        Dim geter As ModuleFun2.CodeType_E = ModuleFun2.CodeType_E.C_E
+        Dim codeType As ModuleFun2.CodeType_E = ModuleFun2.CodeType_E.C_E
         Dim n(0) As Integer
         ' A type code from 0 to 5 selects that code type directly. Any other integer selects
         ' Max_E, and text that is not an integer keeps C_E.
         If Integer.TryParse(tp, n(0)) Then
             If n(0) >= 0 And n(0) < 6 Then
-                geter = n(0)
+                codeType = n(0)
             Else
-                geter = ModuleFun2.CodeType_E.Max_E
+                codeType = ModuleFun2.CodeType_E.Max_E
             End If
         End If
-        ShowMatrix(ModuleFun2.CountCodeLine(obj, geter), 0)
+        ShowMatrix(ModuleFun2.CountCodeLine(obj, codeType), 0)
     End Sub
 
     Private Sub CalFirstOrderDiff(ByRef t As String, ByRef y As String)

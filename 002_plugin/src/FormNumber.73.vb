@@ -511,9 +511,9 @@ Partial Public Class FormNumber
         ' Data is attached only after Init succeeds. The fit error is shown as the second output,
         ' next to the object.
         t.SetOptData(m0.K1, m1.K1)
-        Dim tof As Double = t.CalcError()
+        Dim fitError As Double = t.CalcError()
         ShowObject(t)
-        ShowMatrix(tof, 1)
+        ShowMatrix(fitError, 1)
     End Sub
 
     Private Sub 多峰拟合ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 多峰拟合ToolStripMenuItem.Click
