@@ -20,7 +20,7 @@ Partial Public Class FormNumber
         'x_max定义域
         Dim ArryXMax() As String
 
-        Dim PulsarVector() As String
+        Dim residualExprs() As String
         Dim ErrorT_Int As Double
         '随机生成的染色体的个数
         Dim Randn_Int As Integer
@@ -159,26 +159,26 @@ Partial Public Class FormNumber
         If pm_Int = 0 Then pm_Int = 0.2
         IntergalIndex = 0
         IntegralCodeReturn = ""
-        PulsarVector = IntergalArry(f)
-        N2 = PulsarVector.Length
+        residualExprs = IntergalArry(f)
+        N2 = residualExprs.Length
 
         While N2 > 0
             N2 -= 1
-            PulsarVector(N2) = Reg_Integral_0.Replace(PulsarVector(N2), AddressOf IntegralFunctionReplace)
+            residualExprs(N2) = Reg_Integral_0.Replace(residualExprs(N2), AddressOf IntegralFunctionReplace)
             For i = 0 To ArryX.Length - 1
                 ' The \b boundaries stop a name like "a" from matching inside "max".
-                PulsarVector(N2) = RegReplace(PulsarVector(N2), "\b" & ArryX(i) & "\b", "x(" & i.ToString() & ")")
+                residualExprs(N2) = RegReplace(residualExprs(N2), "\b" & ArryX(i) & "\b", "x(" & i.ToString() & ")")
             Next
         End While
-        N2 = PulsarVector.Length - 1
+        N2 = residualExprs.Length - 1
 
         For i = 0 To N2
-            PulsarVector(i) = GetShortFunctionExpress(PulsarVector(i))
+            residualExprs(i) = GetShortFunctionExpress(residualExprs(i))
         Next
 
         ' N2 now holds the last variable index. It sizes the initial-value block and fills @n.
         N2 = MinX0.Length - 1
-        Dim intYIndex As Integer = PulsarVector.Length - 1
+        Dim intYIndex As Integer = residualExprs.Length - 1
         Dim temp0, TempSA As String
         temp0 = ""
         For i = 0 To N2
@@ -190,7 +190,7 @@ Partial Public Class FormNumber
         TempSA = ""
         ' The objective is the sum of squared residuals. Residuals 1 and -2 give temp = 5.
         For i = 0 To intYIndex
-            TempSA += vbCrLf & "temp2=" + PulsarVector(i)
+            TempSA += vbCrLf & "temp2=" + residualExprs(i)
             TempSA += vbCrLf & "temp+=temp2^2"
         Next
         ' An infinite or NaN objective is forced to 1e200, so such points score as worst instead
