@@ -47,7 +47,7 @@ Partial Public Class FormNumber
             Exit Sub
         End Try
         Try
-            r = CDbl(y1)
+            r = y1
         Catch ex As Exception
             DispContant("第5个参数有误", False)
             Exit Sub
