@@ -31,7 +31,7 @@ Partial Public Class FormNumber
             e.SuppressKeyPress = True
             PopCommandLine()
         ElseIf e.KeyCode = Keys.V AndAlso e.Modifiers = Keys.Control Then
-            Paste_Rixh(RichTextBox_math1, Clipboard.GetText, False)
+            Paste_Rich(RichTextBox_math1, Clipboard.GetText, False)
             e.SuppressKeyPress = True
         ElseIf (e.KeyCode = Keys.Down OrElse e.KeyCode = Keys.Up) AndAlso ListBox1.Visible Then
             e.SuppressKeyPress = True

@@ -95,7 +95,7 @@ Partial Public Class FormNumber
                 End If
             End If
         ElseIf e.KeyCode = Keys.V And e.Modifiers = Keys.Control Then
-            Paste_Rixh(RichTextBox_express, Clipboard.GetText, True)
+            Paste_Rich(RichTextBox_express, Clipboard.GetText, True)
             e.SuppressKeyPress = True
         ElseIf e.KeyValue = Keys.Down Or e.KeyValue = Keys.Up Then
             ''Up=38,Down=40
@@ -414,9 +414,9 @@ Partial Public Class FormNumber
         Return "3.14159265358979"
     End Function
     Private Sub 粘贴ToolStripMenuItem12_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles 粘贴ToolStripMenuItem12.Click
-        Paste_Rixh(RichTextBox_express, Clipboard.GetText, True)
+        Paste_Rich(RichTextBox_express, Clipboard.GetText, True)
     End Sub
-    Private Sub Paste_Rixh(ByRef RichObj As RichTextBox, ByVal s As String, ByRef IsUp As Boolean)
+    Private Sub Paste_Rich(ByRef RichObj As RichTextBox, ByVal s As String, ByRef IsUp As Boolean)
         IsNoteOK = False
         ' Pastes of up to 10000 characters are inserted into the hidden
         ' RichTextBox_HighlightFunction copy. Only the lines from the old selection start to the
@@ -488,7 +488,7 @@ Partial Public Class FormNumber
             End While
             ListBox1.Focus()
             PopIsTrue = True
-            ' IsHighlightF is off while the RTF is copied back. A Paste_Rixh run during DoEvents
+            ' IsHighlightF is off while the RTF is copied back. A Paste_Rich run during DoEvents
             ' then inserts plain text instead of starting another highlight pass.
             IsHighlightF = False
 

@@ -432,7 +432,7 @@ Partial Public Class FormNumber
     End Sub
 
     Private Sub 粘贴ToolStripMenuItem10_Click(ByVal sender As Object, ByVal e As EventArgs) Handles 粘贴ToolStripMenuItem10.Click
-        Paste_Rixh(RichTextBox_math1, Clipboard.GetText, False)
+        Paste_Rich(RichTextBox_math1, Clipboard.GetText, False)
     End Sub
 
     ''' <summary>添加……: adds a command file (NAME.txt with the command's note) to the command tips.</summary>
