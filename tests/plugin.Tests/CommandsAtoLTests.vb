@@ -24,7 +24,7 @@ Public Class CommandsAtoLTests
         Return d
     End Function
 
-    ' ---- issue 9: a to e ----
+    ' ---- commands a to e ----
 
     <Fact>
     Public Sub MatrixAlgebra()
@@ -251,7 +251,7 @@ Public Class CommandsAtoLTests
         Assert.Contains("JacobianSn只接受2个参数", Cmd.Run("jacobiansn(0.5)"))
     End Sub
 
-    ' ---- issue 10: f to l ----
+    ' ---- commands f to l ----
 
     <Fact>
     Public Sub FileCommands()
@@ -492,7 +492,7 @@ Public Class CommandsAtoLTests
         Assert.Contains("该Kakuro无解", Cmd.Run("kakuro([-1,300,400;3,0,0;7,0,0])"))
     End Sub
 
-    ' ---- issue 25: special functions and matrix functions of the stand-in ----
+    ' ---- special functions and matrix functions of the MathLib stand-in ----
 
     <Fact>
     Public Sub BarnesGOfRealArguments()

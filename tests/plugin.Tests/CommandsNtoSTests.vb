@@ -2,7 +2,7 @@ Imports System.Net
 Imports System.Net.Sockets
 
 ''' <summary>
-''' The commands n to s (issues 11 and 12) typed into the command box, one test per job, each with
+''' The commands n to s typed into the command box, one test per job, each with
 ''' a harmless mistake that the command's code reports. Expected values are worked out by hand.
 ''' </summary>
 Public Class CommandsNtoSTests
