@@ -25,7 +25,7 @@ int ioctl(int fd, unsigned long request, ...)
     if (!real) real = (ioctl_t)dlsym(RTLD_NEXT, "ioctl");
     int r = real(fd, request, arg);
     if (r == 0 || errno != ENOTTY || fd < 0 || fd >= MAXFD || !arg) return r;
-    int *bits = (int *)arg;
+    int *bits = arg;
     switch (request) {
     case TIOCMGET: *bits = lines[fd]; break;
     case TIOCMSET: lines[fd] = *bits; break;
