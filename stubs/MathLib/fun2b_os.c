@@ -126,7 +126,7 @@ static void *os_run(void *arg)
             clampn(s, x); F[p] = eval(s, x);
         }
         for (int64_t g = 0; g < s->iterCount && !finished(s); g++) {
-            s->iterNum = (double)(g + 1);
+            s->iterNum = g + 1;
             for (int p = 0; p < P && !finished(s); p++) {
                 int a, b, c, jr = (int)(urand(s) * n);
                 do a = (int)(urand(s) * P); while (a == p);

@@ -107,7 +107,7 @@ static void mgr_set(mgr_t *m, xw_t *d, int n)
   free(m->x); free(m->cdf); free(m->pdf);
   m->x = malloc(sizeof(double) * n); m->cdf = malloc(sizeof(double) * n); m->pdf = malloc(sizeof(double) * n); m->n = n;
   for (int i = 0; i < n; i++) { m->x[i] = d[i].x; m->cdf[i] = sw > 0 ? (c + d[i].w / 2) / sw : 0; c += d[i].w; }
-  int k = (int)sqrt((double)n); if (k < 1) k = 1;          /* density: slope of the CDF over a window */
+  int k = (int)sqrt(n); if (k < 1) k = 1;          /* density: slope of the CDF over a window */
   for (int i = 0; i < n; i++) {
     int a = i - k < 0 ? 0 : i - k, b = i + k >= n ? n - 1 : i + k;
     double dx = m->x[b] - m->x[a];
