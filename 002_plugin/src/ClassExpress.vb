@@ -135,26 +135,26 @@ Public Class ClassExpress
         Dim arr_double(7) As Byte
 
         
-        arr_int = BitConverter.GetBytes(CInt(aNum))
+        arr_int = BitConverter.GetBytes(aNum)
         fw.Write(arr_int, 0, 4)
-        arr_int = BitConverter.GetBytes(CInt(bNum))
+        arr_int = BitConverter.GetBytes(bNum)
         fw.Write(arr_int, 0, 4)
 
         For i As Integer = 0 To aNum
-            arr_int = BitConverter.GetBytes(CInt(aIndex(i)))
+            arr_int = BitConverter.GetBytes(aIndex(i))
             fw.Write(arr_int, 0, 4)
-            arr_double = BitConverter.GetBytes(CDbl(a(i)))
+            arr_double = BitConverter.GetBytes(a(i))
             fw.Write(arr_double, 0, 8)
         Next
 
         For i As Integer = 0 To bNum
-            arr_int = BitConverter.GetBytes(CInt(bIndex(i)))
+            arr_int = BitConverter.GetBytes(bIndex(i))
             fw.Write(arr_int, 0, 4)
-            arr_double = BitConverter.GetBytes(CDbl(b(i)))
+            arr_double = BitConverter.GetBytes(b(i))
             fw.Write(arr_double, 0, 8)
         Next
 
-        arr_double = BitConverter.GetBytes(CDbl(c))
+        arr_double = BitConverter.GetBytes(c)
         fw.Write(arr_double, 0, 8)
     End Sub
 

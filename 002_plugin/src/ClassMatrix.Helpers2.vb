@@ -1516,7 +1516,7 @@ Partial Public Class ClassMatrix
         Dim l As New List(Of String)
         If TypeOf obj Is DataTable Then
             For Each r As DataRow In CType(obj, DataTable).Rows
-                l.Add(String.Join(",", r.ItemArray.Select(Function(v) CStr(If(v Is DBNull.Value, "", v.ToString)))))
+                l.Add(String.Join(",", r.ItemArray.Select(Function(v) If(v Is DBNull.Value, "", v.ToString))))
             Next
         ElseIf TypeOf obj Is Array AndAlso CType(obj, Array).Rank = 2 Then
             Dim a As Array = CType(obj, Array)

@@ -649,7 +649,7 @@ Partial Public Class ClassNonOptimizer
 
         ' Insertions go from the end of the text backwards, so the indexes of earlier matches stay
         ' valid.
-        Dim i = CInt(d1.Count)
+        Dim i = d1.Count
         Do While i > 0
             i -= 1
             Dim m As Match = d1.ElementAt(i).Value

@@ -235,7 +235,7 @@ Partial Public Module ModuleFun
                     While f2.MoveNext
                         a = DirectCast(f2.Current, Double())
                         For k As Integer = 0 To a.Length - 1
-                            y = BitConverter.GetBytes(CDbl(a(k)))
+                            y = BitConverter.GetBytes(a(k))
                             file.Write(y, 0, 8)
                         Next
                     End While
@@ -691,7 +691,7 @@ Partial Public Module ModuleFun
             y3 = CInt(tx)
             dt = (Arrow_Length - ds) * (Arrow_Length + ds)
             If dt < 0 Then
-                x3 = CInt(x2)
+                x3 = x2
                 g.DrawLine(pe, x3, y3, x2, y2)
             Else
                 dt = Math.Sqrt(dt)

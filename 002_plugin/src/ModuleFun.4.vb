@@ -439,9 +439,9 @@ lab:
         fw.Write(tInt, 0, 4)
         For Each i As Boolean In d
             If i Then
-                fw.WriteByte(CType(1, Byte))
+                fw.WriteByte(1)
             Else
-                fw.WriteByte(CType(0, Byte))
+                fw.WriteByte(0)
             End If
         Next
     End Sub
@@ -539,10 +539,10 @@ lab:
         fw.Write(tByte, 0, tByte.Length)
     End Sub
     Public Sub WriteColor(ByRef c As Color, ByRef fw As FileStream)
-        fw.WriteByte(CByte(c.R))
-        fw.WriteByte(CByte(c.G))
-        fw.WriteByte(CByte(c.B))
-        fw.WriteByte(CByte(c.A))
+        fw.WriteByte(c.R)
+        fw.WriteByte(c.G)
+        fw.WriteByte(c.B)
+        fw.WriteByte(c.A)
     End Sub
     Public Function ReadColor(ByRef fr As FileStream) As Color
         Dim r As Byte = CByte(fr.ReadByte)
@@ -669,7 +669,7 @@ lab:
         fr.Read(t, 0, 8)
         obj.Real = BitConverter.ToDouble(t, 0)
         fr.Read(t, 0, 8)
-        obj.Imag = CDbl(BitConverter.ToDouble(t, 0))
+        obj.Imag = BitConverter.ToDouble(t, 0)
         Return True
     End Function
     Public Sub WritePluralForStream(ByRef fw As FileStream, ByRef obj As Plural)

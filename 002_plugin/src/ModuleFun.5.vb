@@ -303,7 +303,7 @@ L2:
         GifGraphCtrlExt(7) = 0 '00
 
         For ii As Integer = 0 To imgs.Count - 1
-            CType(imgs(ii), Object).Save(ms, ImageFormat.Gif)
+            imgs(ii).Save(ms, ImageFormat.Gif)
 
             imgBuff = ms.ToArray
             If ii = 0 Then
