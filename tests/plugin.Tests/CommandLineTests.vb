@@ -175,7 +175,7 @@ Public Class CommandLineTests
     <Fact>
     Public Sub CommandFileRunsLineByLine()
         f_.RunProgromCode("p=[1,2]" & vbCrLf & "// a comment" & vbCrLf & "q=p*2;" & vbCrLf & "q", Nothing)
-        Assert.Equal(New Double() {2, 4}, CType(f_.Math1(f_.GetMathIndex("q")).K1, Double(,)).Cast(Of Double).ToArray)
+        Assert.Equal(New Double() {2, 4}, f_.Math1(f_.GetMathIndex("q")).K1.Cast(Of Double).ToArray)
     End Sub
 
     <Fact>

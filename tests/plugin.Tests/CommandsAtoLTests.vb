@@ -108,7 +108,7 @@ Public Class CommandsAtoLTests
     Public Sub DrawingOnABitmap()
         Cmd.Run("bm=drawcreatebit(40,20,""White"")")
         Dim f = Cmd.Main()
-        Dim bmp As Bitmap = CType(f.ObjVar_(f.GetObjIndex("bm")), Object).Value
+        Dim bmp As Bitmap = f.ObjVar_(f.GetObjIndex("bm")).Value
         Assert.Equal(40, bmp.Width) : Assert.Equal(20, bmp.Height)
         Assert.Equal(Color.White.ToArgb, bmp.GetPixel(5, 5).ToArgb)
         Cmd.Run("drawstring(bm,""HH"",0,0,14,""Black"")")

@@ -55,7 +55,7 @@ Public Class CommandsTtoXAndSymbolicTests
         Cmd.Run("wl=wavelet1d_getlowdata(ww,1)")
         Cmd.Run("wavelet1d_setlowdata(ww,wl,1)")
         Cmd.Run("wavelet1d_rebuild(ww)")
-        Assert.Equal({1.0, 2, 3, 4, 5, 6, 7, 8}, CType(Cmd.Matrix("ans"), Double(,)).Cast(Of Double).Select(Function(v) Math.Round(v, 9)))
+        Assert.Equal({1.0, 2, 3, 4, 5, 6, 7, 8}, Cmd.Matrix("ans").Cast(Of Double).Select(Function(v) Math.Round(v, 9)))
         ' Detail below the threshold 0.2 is cut: each pair becomes its mean.
         Cmd.Run("wn=wavelet1d_create([4,4.1,3.9,4,8,8.2,7.9,8],""db1"")")
         Cmd.Run("wavelet1d_decomposition(wn,1)")

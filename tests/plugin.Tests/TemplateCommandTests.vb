@@ -62,7 +62,7 @@ Public Class TemplateCommandTests
         Assert.Equal(5, m(5, 2)) : Assert.Equal(50, m(2, 2))
         ' four steps within radius 1: c = -1 and c = -0.5 stay, c = -2 and c = 0.5 leave
         Cmd.Run("fm2=fractalmandelbrot2(""x*x+c"",-2,0.5,0,0,6,1,4)")
-        Assert.Equal({0.0, 0, 1, 1, 1, 0}, CType(Cmd.Matrix("fm2"), Double(,)).Cast(Of Double).ToArray)
+        Assert.Equal({0.0, 0, 1, 1, 1, 0}, Cmd.Matrix("fm2").Cast(Of Double).ToArray)
         Assert.Contains("第10个参数必须为矩阵变量", Cmd.Run("fractalmandelbrot(""x*x+c"",-1,1,0,0,3,1,30,2,nomatrix)"))
     End Sub
 
@@ -122,7 +122,7 @@ Public Class TemplateCommandTests
         ' a second source at 6 sending 1 leftwards at speed 1 adds 1 from time 2; the first
         ' (signal x) reaches the point from 2 on
         Cmd.Run("dw=dynamicwave1d(4,wt,wm,""x,1"",[2,1],[0,1],[0,6],4,0,10)")
-        Assert.Equal({0.0, 0, 1, 2, 3, 4}, CType(Cmd.Matrix("dw"), Double(,)).Cast(Of Double).ToArray)
+        Assert.Equal({0.0, 0, 1, 2, 3, 4}, Cmd.Matrix("dw").Cast(Of Double).ToArray)
         Assert.Contains("第3个参数必须为1*5的矩阵变量", Cmd.Run("dynamicwave1d(4,wt,[1,2,3],""x"",2,0,0,4,0,3)"))
     End Sub
 
