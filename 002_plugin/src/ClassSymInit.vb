@@ -571,13 +571,13 @@ Public Class ClassSymInit
         If s = "e" Then
             Dim v As New ClassSymVar
             v.type = 0
-            v.d = 2.718281828459045
+            v.d = Math.E
             v.ToExpress()
             Return v
         ElseIf s = "pi" Then
             Dim v As New ClassSymVar
             v.type = 0
-            v.d = 3.141592653589793
+            v.d = Math.PI
             v.ToExpress()
             Return v
         End If

@@ -1071,7 +1071,7 @@ Public Class Plural
         If Value.isBad Then
             y.SetBad()
         Else
-            a.Real = 2.718281828459045
+            a.Real = Math.E
             b = PluralGammln(Value)
             y = a ^ b
         End If
@@ -1429,7 +1429,7 @@ Public Class Plural
             Return parma
         End If
         Dim ss As New Plural
-        ss.Real = 2.718281828459045
+        ss.Real = Math.E
         ss = ss ^ x
         Return ss
     End Function
