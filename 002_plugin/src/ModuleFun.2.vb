@@ -610,8 +610,7 @@ Partial Public Module ModuleFun
         CType(sender.Parent, Form).Close()
     End Sub
     Private Sub InputBox_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
-        ' 13 is the Enter key.
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             InputBox_But(sender, Nothing)
         End If
     End Sub
