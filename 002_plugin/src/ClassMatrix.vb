@@ -3688,8 +3688,7 @@ Partial Public Class ClassMatrix
                 a.Add(Simplify(t))
             Next
             If e.Kind = "f"c Then
-                Dim f As ExprNode = Fn(e.Name, a.ToArray)
-                Return f
+                Return Fn(e.Name, a.ToArray)
             End If
             Dim l As ExprNode = a(0)
             Dim r As ExprNode = If(a.Count > 1, a(1), Nothing)

@@ -759,10 +759,8 @@ Public Module ModuleExportClass
         End Function
 
         Public Function GetModel(row As Integer, col As Integer) As String
-            Dim s As String
             If ptr_ = IntPtr.Zero Then Return ""
-            s = Marshal.PtrToStringAnsi(piecePoly_getModel(ptr_, row, col))
-            Return s
+            Return Marshal.PtrToStringAnsi(piecePoly_getModel(ptr_, row, col))
         End Function
 
         Public Sub ClearAllConstraint()

@@ -60,12 +60,10 @@ Partial Public Module ModuleFun
         ' URL. "&#038;" is the HTML entity for "&" in the query string.
         Dim fp$ = My.Computer.FileSystem.GetFileInfo(Application.ExecutablePath).DirectoryName & "\Calculator\mathJax\MathJax.js"
         If My.Computer.FileSystem.FileExists(fp) Then
-            Dim linkNew$ = "<script src='" & fp.Replace("\", "/") & "?config=TeX-AMS-MML_HTMLorMML&#038;ver=1.3.8'></script>"
-            ConstLatexLink = linkNew
+            ConstLatexLink = "<script src='" & fp.Replace("\", "/") & "?config=TeX-AMS-MML_HTMLorMML&#038;ver=1.3.8'></script>"
             Return
         End If
-        Dim found = "<script src='http://www.formula-tools.example/wp-content/plugins/mathjax-latex/MathJax-master/MathJax.js?config=TeX-AMS-MML_HTMLorMML&#038;ver=1.3.8'></script>"
-        ConstLatexLink = found
+        ConstLatexLink = "<script src='http://www.formula-tools.example/wp-content/plugins/mathjax-latex/MathJax-master/MathJax.js?config=TeX-AMS-MML_HTMLorMML&#038;ver=1.3.8'></script>"
     End Sub
     ''' <summary>
     ''' Maps each lowercased name to its actual name, and the first entry wins. Overloads collapse

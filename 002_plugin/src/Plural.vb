@@ -833,7 +833,7 @@ Public Class Plural
     ''' acosh z = log(z ± √(z² − 1)); IsTrue selects +.
     ''' </summary>
     Public Function PluralAcosh(ByVal obj As Plural, IsTrue As Boolean) As Plural '输入Acosh
-        Dim a, b As New Plural
+        Dim b As New Plural
         If (obj.isBad) Then
             b.SetBad()
             Return b
@@ -850,8 +850,7 @@ Public Class Plural
             b.Real = obj.Real - b.Real
             b.Imag = obj.Imag - b.Imag
         End If
-        a = PluralLog(b)
-        Return a
+        Return PluralLog(b)
     End Function
     ''' <summary>
     ''' atanh z = ½·log((1 + z)/(1 − z)). The other branch uses log(−√ratio), which differs from the
@@ -1608,7 +1607,7 @@ Public Class Plural
     ''' Ai(z) = (√(−z)/3)·[J_(−1/3)(ζ) + J_(1/3)(ζ)], with ζ = (2/3)(−z)^(3/2).
     ''' </summary>
     Public Function PluralAiryAi(z As Plural) As Plural
-        Dim parma, parma0, b, zp, b1, ret3 As New Plural
+        Dim parma, parma0, b, zp, b1 As New Plural
         If z.isBad Then
             parma.SetBad()
             Return parma
@@ -1636,8 +1635,7 @@ Public Class Plural
         b1 = PluralSqrt(parma)
         b1.Real /= 3
         b1.Imag /= 3
-        ret3 = parma0 * b1
-        Return ret3
+        Return parma0 * b1
     End Function
     ''' <summary>
     ''' Bi(z) = √(−z)/√3·[J_(−1/3)(ζ) − J_(1/3)(ζ)], with ζ as in PluralAiryAi. There is no cut-off
@@ -2156,7 +2154,7 @@ Public Class Plural
             Return d
         End If
         If v.Imag = 0 AndAlso v.Real = Math.Round(v.Real) Then Return IntegerOrderLimit(Function(u) PluralBesselK(u, z, LoopN), v.Real)
-        Dim r0, r1, w, asd0 As New Plural
+        Dim r0, w, asd0 As New Plural
         r0 = PluralBesselI(v, z, LoopN)
         asd0.Real = -v.Real
         asd0.Imag = -v.Imag
@@ -2168,8 +2166,7 @@ Public Class Plural
         asd0.Real = v.Real * 3.14159265358979
         asd0.Imag = v.Imag * 3.14159265358979
         r0 = PluralSin(asd0)
-        r1 = w / r0
-        Return r1
+        Return w / r0
 
     End Function
     ''' <summary>
@@ -3281,7 +3278,7 @@ line3:
             bad.SetBad()
             Return bad
         End If
-        Dim a, b, d, w As New Plural
+        Dim a, b, d As New Plural
         a.Real = u.Real - k.Real + 0.5
         a.Imag = u.Imag - k.Imag
 
@@ -3299,8 +3296,7 @@ line3:
         a.Real = z.Real / 2
         a.Imag = z.Imag / 2
         d = PluralExp(a)
-        w = b / d
-        Return w
+        Return b / d
     End Function
 
     ''' <summary>
