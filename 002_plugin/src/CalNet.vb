@@ -50,18 +50,18 @@ Partial Public Class CalNet
         inputLayer_.dy_ = New Double(n - 1) {}
     End Sub
     Public Function TryToInit(ByRef tip As String) As Boolean
-        Dim num As Integer = 0
+        Dim resolved As Integer = 0
         ' Sizes flow from inputs to outputs, so one pass over mapNet_ may resolve only some
         ' layers. Passes repeat while each resolves more layers than the last. Example: 3 of 5
         ' resolved, then 3 again, stops with False.
         Do
-            Dim num2 As Integer = 0
+            Dim resolvedNow As Integer = 0
             For i As Integer = 0 To mapNet_.Count - 1
                 If Me.InitSize(mapNet_.ElementAt(i).Value) Then
-                    num2 = num2 + 1
+                    resolvedNow = resolvedNow + 1
                 End If
             Next
-            If num2 <= num Then
+            If resolvedNow <= resolved Then
                 ' No progress was made: this finds the first layer that still cannot be sized, to
                 ' name it in the message.
                 For i As Integer = 0 To mapNet_.Count - 1
@@ -72,8 +72,8 @@ Partial Public Class CalNet
                 Next
                 Return False
             End If
-            num = num2
-            If num = mapNet_.Count Then
+            resolved = resolvedNow
+            If resolved = mapNet_.Count Then
                 Return True
             End If
         Loop
@@ -358,10 +358,10 @@ Partial Public Class CalNet
         ' links.
         Me.isInit_ = (fr.ReadByte() <> 0)
         Dim num As Integer = ModuleFun.ReadInteger(fr)
-        For num2 As Integer = 1 To num
-            Dim num3 As Byte = CByte(fr.ReadByte())
+        For i As Integer = 1 To num
+            Dim netType As Byte = CByte(fr.ReadByte())
             Dim obj As Object = Nothing
-            Select Case num3
+            Select Case netType
                 Case 0
                     obj = New ClassLGNet
                     Exit Select
@@ -377,7 +377,7 @@ Partial Public Class CalNet
         Next
 
         num = ReadInteger(fr)
-        For num4 As Integer = 1 To num
+        For i As Integer = 1 To num
             Dim newVar As ClassLGNet_Var = New ClassLGNet_Var
             newVar.id_ = ReadInteger(fr)
             newVar.index_ = ReadInteger(fr)
@@ -396,33 +396,33 @@ Partial Public Class CalNet
         End If
 
         num = ReadInteger(fr)
-        For num5 As Integer = 1 To num
-            Dim num6 As Integer = ReadInteger(fr)
-            If tempNet.ContainsKey(num6) Then
-                Me.vecRunNet_.Add(tempNet(num6))
+        For i As Integer = 1 To num
+            Dim id As Integer = ReadInteger(fr)
+            If tempNet.ContainsKey(id) Then
+                Me.vecRunNet_.Add(tempNet(id))
             End If
         Next
 
         ' The link section has one record per layer, so this count is right only when mapNet_ held
         ' nothing before the read.
-        For num7 As Integer = 1 To Me.mapNet_.Count
-            Dim num8 As Integer = ReadInteger(fr)
-            Dim obj2 As Object = tempNet(num8)
-            If obj2.netType_ = 0 Then
-                num8 = ReadInteger(fr)
-                If num8 <> -1 Then
-                    obj2.input_ = tempNet(num8)
+        For i As Integer = 1 To Me.mapNet_.Count
+            Dim id As Integer = ReadInteger(fr)
+            Dim layer As Object = tempNet(id)
+            If layer.netType_ = 0 Then
+                id = ReadInteger(fr)
+                If id <> -1 Then
+                    layer.input_ = tempNet(id)
                 End If
-                num8 = ReadInteger(fr)
-                If num8 <> -1 Then
-                    obj2.var_ = tempVar(num8)
+                id = ReadInteger(fr)
+                If id <> -1 Then
+                    layer.var_ = tempVar(id)
                 End If
-            ElseIf obj2.netType_ = 1 Then
+            ElseIf layer.netType_ = 1 Then
                 num = ReadInteger(fr)
-                For num9 As Integer = 1 To num
-                    num8 = ReadInteger(fr)
-                    If num8 <> -1 Then
-                        obj2.input_.Add(tempNet(num8))
+                For j As Integer = 1 To num
+                    id = ReadInteger(fr)
+                    If id <> -1 Then
+                        layer.input_.Add(tempNet(id))
                     End If
                 Next
             End If
@@ -434,8 +434,8 @@ Partial Public Class CalNet
         End If
         ' Runs only after every layer's input_ and var_ links are restored.
         For i As Integer = 0 To Me.mapNet_.Count - 1
-            Dim obj3 As Object = Me.mapNet_.ElementAt(i).Value
-            Net_InitFun(obj3)
+            Dim layer As Object = Me.mapNet_.ElementAt(i).Value
+            Net_InitFun(layer)
         Next
     End Sub
     ''' <summary>
@@ -775,17 +775,17 @@ Partial Public Class CalNet
     ''' per output node.
     ''' </summary>
     Public Sub CalFun(ByRef x As Double(,), ByRef y As Double(,))
-        Dim num As Integer = x.GetLength(0) - 1
-        Dim num2 As Integer = Me.inputLayer_.y_.Length - 1
-        Dim num3 As Integer = Me.outputLayer_.y_.Length - 1
-        For i As Integer = 0 To num
-            For j As Integer = 0 To num2
+        Dim lastRow As Integer = x.GetLength(0) - 1
+        Dim lastIn As Integer = Me.inputLayer_.y_.Length - 1
+        Dim lastOut As Integer = Me.outputLayer_.y_.Length - 1
+        For i As Integer = 0 To lastRow
+            For j As Integer = 0 To lastIn
                 Me.inputLayer_.y_(j) = x(i, j)
             Next
             For Each obj As Object In Me.vecRunNet_
                 obj.Fun()
             Next
-            For k As Integer = 0 To num3
+            For k As Integer = 0 To lastOut
                 y(i, k) = Me.outputLayer_.y_(k)
             Next
         Next

@@ -394,18 +394,18 @@ Public Class ClassMindMap
     End Sub
 
     Private Sub DrawCorner(ByRef g As Graphics, ByRef p As Pen, x1 As Integer, y1 As Integer, x2 As Integer, y2 As Integer)
-        ' X follows num1 and Y follows num2, so the curve starts near vertical at (x1,y1) and ends
+        ' X follows xFrac and Y follows yFrac, so the curve starts near vertical at (x1,y1) and ends
         ' near horizontal at (x2,y2).
-        Dim num1() As Double = {0, 0.0103092783505155, 0.0309278350515464, 0.0652920962199313,
+        Dim xFrac() As Double = {0, 0.0103092783505155, 0.0309278350515464, 0.0652920962199313,
             0.161512027491409, 0.343642611683849, 0.54639175257732, 0.769759450171821, 1}
-        Dim num2() As Double = {1, 0.705314009661836, 0.439613526570048, 0.231884057971014,
+        Dim yFrac() As Double = {1, 0.705314009661836, 0.439613526570048, 0.231884057971014,
             0.0724637681159421, 0.0099538901238647, -0.00194365577004036, 0, 0}
         Dim xun As Double = (x2 - x1)
         Dim yun As Double = (y1 - y2)
         Dim i As Integer
         For i = 0 To 8
-            linkPoint_(i).X = x1 + xun * num1(i)
-            linkPoint_(i).Y = y2 + yun * num2(i)
+            linkPoint_(i).X = x1 + xun * xFrac(i)
+            linkPoint_(i).Y = y2 + yun * yFrac(i)
         Next
         g.DrawCurve(p, linkPoint_)
     End Sub

@@ -81,12 +81,12 @@ Public Class ClassRandSolver
         Dim stb As New Text.StringBuilder
         Dim tryNum As Integer
         Dim iterNum As Integer
-        Dim flag As Integer
-        Dim flag2 As Integer
+        Dim lastTry As Integer
+        Dim lastIter As Integer
         Dim tmp As String
 
-        flag = 0
-        flag2 = 0
+        lastTry = 0
+        lastIter = 0
         '-------------------------
         Do While IsRun() And vStop_ = False
             Threading.Thread.Sleep(666)
@@ -97,11 +97,11 @@ Public Class ClassRandSolver
             tryNum = CInt(tm(0))
             iterNum = CInt(CLng(tm(1)))
 
-            If flag <> tryNum Or flag2 <> iterNum Then
-                flag = tryNum
-                flag2 = iterNum
-                stb.Append("TryNum: " + flag.ToString + ", ")
-                stb.Append("IterNum: " + flag2.ToString + ", ")
+            If lastTry <> tryNum Or lastIter <> iterNum Then
+                lastTry = tryNum
+                lastIter = iterNum
+                stb.Append("TryNum: " + lastTry.ToString + ", ")
+                stb.Append("IterNum: " + lastIter.ToString + ", ")
                 stb.Append("MinError: " + tm(2).ToString + ", ")
                 stb.Append("CurrentError: " + tm(3).ToString + vbCrLf)
 
@@ -250,10 +250,10 @@ Public Class ClassRandSolver
         Dim tmatch As Text.RegularExpressions.Match
 
         For Each tmatch In reg.Matches(tstr)
-            Dim iii As Integer = CType(tmatch.Value, Int32)
+            Dim index As Integer = CType(tmatch.Value, Int32)
 
-            If iii >= vVarDim Then
-                MessageBox.Show("TargetFun函数中的传参变量" + tmp(0) + "的索引" + iii.ToString + "超出了设置的【变量个数】" + vVarDim.ToString, "警告", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            If index >= vVarDim Then
+                MessageBox.Show("TargetFun函数中的传参变量" + tmp(0) + "的索引" + index.ToString + "超出了设置的【变量个数】" + vVarDim.ToString, "警告", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return False
             End If
         Next

@@ -41,8 +41,8 @@ Public Class ClassSolveEquation_c
         Dim z As Integer
         Dim count As Integer
         Dim num As Double
-        Dim num2 As Double
-        Dim num3 As Double
+        Dim diagSum As Double
+        Dim lzk As Double
         Dim pA As ClassElement_c
         Dim pB As ClassElement_c
         Dim i As Integer
@@ -60,7 +60,7 @@ LB1:    i = i + 1
         For x = 0 To count
             pA = L.row_(x)
             y = pA.colIndex
-            num2 = 0
+            diagSum = 0
 
             While pA.colIndex < x
                 z = pA.colIndex
@@ -93,7 +93,7 @@ LB3:
                         Continue For
                     End If
 
-                    num3 = pB.value
+                    lzk = pB.value
 
                     While pB.rowIndex < x
                         pB = pB.colNextElement
@@ -107,17 +107,17 @@ LB3:
                         Continue For
                     End If
 
-                    num += num3 * pB.value * L.col_(k).value
+                    num += lzk * pB.value * L.col_(k).value
                 Next
 
                 ' L(x,z) is A(x,z) minus the sum of L(z,k)·L(x,k)·d_k, divided by pivot d_z.
                 pA.value = (A.value(x, z) - num) * invd_.x(z)
-                num2 += pA.value * pA.value * L.col_(z).value
+                diagSum += pA.value * pA.value * L.col_(z).value
                 pA = pA.rowNextElement
             End While
             ' The row walk stops on the diagonal element, so every row must store one; it receives
             ' the pivot.
-            num = A.col_(x).value + dump - num2
+            num = A.col_(x).value + dump - diagSum
             ' A pivot below 0.01 in magnitude is replaced when damping is constant. Otherwise the
             ' factorization restarts with damping raised to 0.1 or doubled, e.g. 0.1, 0.2, 0.4.
             If Math.Abs(num) < 0.01 Then

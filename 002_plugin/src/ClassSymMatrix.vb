@@ -612,7 +612,7 @@ Public Class ClassSymMatrix
                 Return IntPtr.Zero
             End If
         Next
-        Dim num1, num2 As New List(Of IntPtr)
+        Dim numer, denom As New List(Of IntPtr)
         For Each s In s1
             If s.StartsWith("/") Then
                 If s.Length = 1 Then
@@ -620,31 +620,31 @@ Public Class ClassSymMatrix
                 End If
                 resPtr_ = GetSymParam(Mid(s, 2, s.Length - 1))
                 If state_ = False Then Return IntPtr.Zero
-                num2.Add(resPtr_)
+                denom.Add(resPtr_)
             Else
                 resPtr_ = GetSymParam(s)
                 If state_ = False Then Return IntPtr.Zero
-                num1.Add(resPtr_)
+                numer.Add(resPtr_)
             End If
         Next
-        If num1.Count > 1 Then
-            Dim v = num1.ToArray
+        If numer.Count > 1 Then
+            Dim v = numer.ToArray
             resPtr_ = sym_funMulParam(v(0), v.Length, SymExpressType_E.SumMul_E)
-            num1.Clear() : num1.Add(resPtr_)
+            numer.Clear() : numer.Add(resPtr_)
         End If
-        If num2.Count > 1 Then
-            Dim v = num2.ToArray
+        If denom.Count > 1 Then
+            Dim v = denom.ToArray
             resPtr_ = sym_funMulParam(v(0), v.Length, SymExpressType_E.SumMul_E)
-            num2.Clear() : num2.Add(resPtr_)
+            denom.Clear() : denom.Add(resPtr_)
         End If
-        If num2.Count = 1 Then
-            If num1.Count = 1 Then
-                resPtr_ = sym_funTwoParam(num1(0), num2(0), SymExpressType_E.Div_E)
+        If denom.Count = 1 Then
+            If numer.Count = 1 Then
+                resPtr_ = sym_funTwoParam(numer(0), denom(0), SymExpressType_E.Div_E)
             Else
-                resPtr_ = sym_funTwoParam(num2(0), sym_createDouble(-1), SymExpressType_E.Pow_E)
+                resPtr_ = sym_funTwoParam(denom(0), sym_createDouble(-1), SymExpressType_E.Pow_E)
             End If
         Else
-            resPtr_ = num1(0)
+            resPtr_ = numer(0)
         End If
         ' The sign is applied last, to the whole quotient, as a multiplication by -1.
         If isFush Then

@@ -681,12 +681,12 @@ Public Module ModuleLineProg
         Dim p As Double
         Const N_iters As Integer = 16
         For i = 0 To imax
-            Dim ssv As New Int01_UDP_Var_t()
-            ssv.index = i
-            ssv.zero = False
-            ssv.best = False
-            i_vars.Add(ssv)
-            map.Add(ssv, New ArrayList)
+            Dim newVar As New Int01_UDP_Var_t()
+            newVar.index = i
+            newVar.zero = False
+            newVar.best = False
+            i_vars.Add(newVar)
+            map.Add(newVar, New ArrayList)
         Next
         For i = 0 To imax
             d = Q(i, i) + c(i)
@@ -884,13 +884,13 @@ Public Module ModuleLineProg
         Dim used As New Dictionary(Of Int01_UDP_Var_t, ArrayList)
         '初始化变量
         For k = 0 To idx_max
-            Dim ssv As New Int01_UDP_Var_t
-            ssv.index = k
-            ssv.best = False
-            ssv.zero = False
-            i_vars.Add(ssv)
-            dsp.map.Add(ssv, New ArrayList)
-            used.Add(ssv, New ArrayList)
+            Dim newVar As New Int01_UDP_Var_t
+            newVar.index = k
+            newVar.best = False
+            newVar.zero = False
+            i_vars.Add(newVar)
+            dsp.map.Add(newVar, New ArrayList)
+            used.Add(newVar, New ArrayList)
         Next
         '初始化目标函数
         For k = 0 To idx_max

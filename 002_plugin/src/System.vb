@@ -372,22 +372,22 @@ Public Class ClassHPCmd
             Dim fun As String = Mid(cmd, idx, 1)
             Dim left As String = Mid(cmd, 1, idx - 2)
             Dim right As String = Mid(cmd, idx + 2, cmd.Length - idx - 1)
-            Dim tmp1 As String = ""
-            Dim tmp2 As String = ""
+            Dim before As String = ""
+            Dim after As String = ""
 
             idx = left.LastIndexOf("&")
             If idx = -1 Then
-                tmp1 = ""
+                before = ""
             Else
-                tmp1 = Mid(left, 1, idx + 1)
+                before = Mid(left, 1, idx + 1)
                 left = Mid(left, idx + 2, left.Length - idx - 1)
             End If
 
             idx = right.IndexOf("&")
             If idx = -1 Then
-                tmp2 = ""
+                after = ""
             Else
-                tmp2 = Mid(right, idx + 1, right.Length - idx)
+                after = Mid(right, idx + 1, right.Length - idx)
                 right = Mid(right, 1, idx)
             End If
 
@@ -412,7 +412,7 @@ Public Class ClassHPCmd
                 v.SetExpressFun(APIFunType_E.Div_E)
             End If
 
-            cmd = tmp1 + v.name + tmp2
+            cmd = before + v.name + after
             idx = cmd.IndexOf("$")
         End While
 
