@@ -92,23 +92,23 @@ Partial Public Class CalNet
             obj.isInit_ = True
             Return True
         End If
-        Dim num As Integer = 0
-        Dim func0 As Func(Of Boolean) = Function()
+        Dim size As Integer = 0
+        Dim sizeFromVar As Func(Of Boolean) = Function()
                                             If obj.var_ Is Nothing Then
                                                 Return False
                                             End If
-                                            num = obj.var_.a_.GetLength(0)
+                                            size = obj.var_.a_.GetLength(0)
                                             Return True
                                         End Function
-        Dim func As Func(Of Boolean) = Function()
+        Dim sizeLikeInput As Func(Of Boolean) = Function()
                                            If obj.input_ IsNot Nothing AndAlso obj.input_.isInit_ Then
                                                ' A one-node input acts as a scalar, so the size
                                                ' comes from var_ instead; with no usable input a
                                                ' one-element var_ cannot decide the size.
                                                If obj.input_.y_.Length <> 1 Then
-                                                   num = obj.input_.y_.Length
+                                                   size = obj.input_.y_.Length
                                                ElseIf obj.var_ IsNot Nothing Then
-                                                   num = obj.var_.a_.Length
+                                                   size = obj.var_.a_.Length
                                                Else
                                                    Return False
                                                End If
@@ -119,11 +119,11 @@ Partial Public Class CalNet
                                                If obj.var_.a_.Length = 1 Then
                                                    Return False
                                                End If
-                                               num = obj.var_.a_.Length
+                                               size = obj.var_.a_.Length
                                            End If
                                            Return True
                                        End Function
-        Dim func2 As Func(Of Boolean) = Function()
+        Dim sizeFromTwoInputs As Func(Of Boolean) = Function()
                                             If obj.input_.Count = 0 Then
                                                 Return False
                                             End If
@@ -132,7 +132,7 @@ Partial Public Class CalNet
                                             ' scalar; otherwise the second input decides, and only
                                             ' two ready scalars give size 1.
                                             If x1.isInit_ And x1.y_.Length <> 1 Then
-                                                num = x1.y_.Length
+                                                size = x1.y_.Length
                                             Else
                                                 If obj.input_.Count = 1 Then
                                                     Return False
@@ -143,9 +143,9 @@ Partial Public Class CalNet
                                                         If x1.isInit_ = False Then
                                                             Return False
                                                         End If
-                                                        num = 1
+                                                        size = 1
                                                     Else
-                                                        num = x2.y_.Length
+                                                        size = x2.y_.Length
                                                     End If
                                                 Else
                                                     Return False
@@ -153,18 +153,18 @@ Partial Public Class CalNet
                                             End If
                                             Return True
                                         End Function
-        Dim func3 As Func(Of Boolean) = Function()
+        Dim sizeSameAsInput As Func(Of Boolean) = Function()
                                             If obj.input_ Is Nothing Then
                                                 Return False
                                             End If
                                             If obj.input_.isInit_ Then
-                                                num = obj.input_.y_.length
+                                                size = obj.input_.y_.length
                                                 Return True
                                             Else
                                                 Return False
                                             End If
                                         End Function
-        Dim func4 As Func(Of Boolean) = Function()
+        Dim sizeJoinInputs As Func(Of Boolean) = Function()
                                             If obj.input_.Count = 0 Then
                                                 Return False
                                             End If
@@ -177,9 +177,9 @@ Partial Public Class CalNet
                                             ' sizes: inputs of 3 and 4 nodes give 7. Any other
                                             ' type of 200 or more stays unresolved.
                                             If obj.funType_ = 200 Then
-                                                num = 0
+                                                size = 0
                                                 For Each x As Object In obj.input_
-                                                    num = num + x.y_.length
+                                                    size = size + x.y_.length
                                                 Next
                                                 Return True
                                             Else
@@ -190,27 +190,27 @@ Partial Public Class CalNet
         ' to 79 from two inputs; 80 to 159 same as the input; 160 to 199 always one node; 200 and
         ' up joins all inputs.
         If obj.funType_ < 20 Then
-            If Not func0() Then
+            If Not sizeFromVar() Then
                 Return False
             End If
         ElseIf obj.funType_ < 50 Then
-            If Not func() Then
+            If Not sizeLikeInput() Then
                 Return False
             End If
         ElseIf obj.funType_ < 80 Then
-            If Not func2() Then
+            If Not sizeFromTwoInputs() Then
                 Return False
             End If
         ElseIf obj.funType_ < 160 Then
-            If Not func3() Then
+            If Not sizeSameAsInput() Then
                 Return False
             End If
         ElseIf obj.funType_ < 200 Then
-            num = 1
-        ElseIf Not func4() Then
+            size = 1
+        ElseIf Not sizeJoinInputs() Then
             Return False
         End If
-        obj.ResetSize(num)
+        obj.ResetSize(size)
         obj.isInit_ = True
         Return True
     End Function
