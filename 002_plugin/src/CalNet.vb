@@ -247,8 +247,8 @@ Partial Public Class CalNet
                         End If
                     ElseIf obj.netType_ = 1 Then
                         Dim flag As Boolean = True
-                        For Each obj2 As Object In obj.input_
-                            If Not doneLayers.ContainsKey(obj2.id_) Then
+                        For Each inLayer As Object In obj.input_
+                            If Not doneLayers.ContainsKey(inLayer.id_) Then
                                 flag = False
                                 Exit For
                             End If
@@ -610,8 +610,8 @@ Partial Public Class CalNet
             If p.netType_ = 0 Then
                 Me.GetLayer(p.input_)
             ElseIf p.netType_ = 1 Then
-                For Each obj2 As Object In p.input_
-                    Me.GetLayer(obj2)
+                For Each inLayer As Object In p.input_
+                    Me.GetLayer(inLayer)
                 Next
             End If
         End If
