@@ -50,18 +50,18 @@ Partial Public Class CalNet
         inputLayer_.dy_ = New Double(n - 1) {}
     End Sub
     Public Function TryToInit(ByRef tip As String) As Boolean
-        Dim num As Integer = 0
+        Dim resolved As Integer = 0
         ' Sizes flow from inputs to outputs, so one pass over mapNet_ may resolve only some
         ' layers. Passes repeat while each resolves more layers than the last. Example: 3 of 5
         ' resolved, then 3 again, stops with False.
         Do
-            Dim num2 As Integer = 0
+            Dim resolvedNow As Integer = 0
             For i As Integer = 0 To mapNet_.Count - 1
                 If Me.InitSize(mapNet_.ElementAt(i).Value) Then
-                    num2 = num2 + 1
+                    resolvedNow = resolvedNow + 1
                 End If
             Next
-            If num2 <= num Then
+            If resolvedNow <= resolved Then
                 ' No progress was made: this finds the first layer that still cannot be sized, to
                 ' name it in the message.
                 For i As Integer = 0 To mapNet_.Count - 1
@@ -72,8 +72,8 @@ Partial Public Class CalNet
                 Next
                 Return False
             End If
-            num = num2
-            If num = mapNet_.Count Then
+            resolved = resolvedNow
+            If resolved = mapNet_.Count Then
                 Return True
             End If
         Loop
@@ -92,23 +92,23 @@ Partial Public Class CalNet
             obj.isInit_ = True
             Return True
         End If
-        Dim num As Integer = 0
-        Dim func0 As Func(Of Boolean) = Function()
+        Dim size As Integer = 0
+        Dim sizeFromVar As Func(Of Boolean) = Function()
                                             If obj.var_ Is Nothing Then
                                                 Return False
                                             End If
-                                            num = obj.var_.a_.GetLength(0)
+                                            size = obj.var_.a_.GetLength(0)
                                             Return True
                                         End Function
-        Dim func As Func(Of Boolean) = Function()
+        Dim sizeLikeInput As Func(Of Boolean) = Function()
                                            If obj.input_ IsNot Nothing AndAlso obj.input_.isInit_ Then
                                                ' A one-node input acts as a scalar, so the size
                                                ' comes from var_ instead; with no usable input a
                                                ' one-element var_ cannot decide the size.
                                                If obj.input_.y_.Length <> 1 Then
-                                                   num = obj.input_.y_.Length
+                                                   size = obj.input_.y_.Length
                                                ElseIf obj.var_ IsNot Nothing Then
-                                                   num = obj.var_.a_.Length
+                                                   size = obj.var_.a_.Length
                                                Else
                                                    Return False
                                                End If
@@ -119,11 +119,11 @@ Partial Public Class CalNet
                                                If obj.var_.a_.Length = 1 Then
                                                    Return False
                                                End If
-                                               num = obj.var_.a_.Length
+                                               size = obj.var_.a_.Length
                                            End If
                                            Return True
                                        End Function
-        Dim func2 As Func(Of Boolean) = Function()
+        Dim sizeFromTwoInputs As Func(Of Boolean) = Function()
                                             If obj.input_.Count = 0 Then
                                                 Return False
                                             End If
@@ -132,7 +132,7 @@ Partial Public Class CalNet
                                             ' scalar; otherwise the second input decides, and only
                                             ' two ready scalars give size 1.
                                             If x1.isInit_ And x1.y_.Length <> 1 Then
-                                                num = x1.y_.Length
+                                                size = x1.y_.Length
                                             Else
                                                 If obj.input_.Count = 1 Then
                                                     Return False
@@ -143,9 +143,9 @@ Partial Public Class CalNet
                                                         If x1.isInit_ = False Then
                                                             Return False
                                                         End If
-                                                        num = 1
+                                                        size = 1
                                                     Else
-                                                        num = x2.y_.Length
+                                                        size = x2.y_.Length
                                                     End If
                                                 Else
                                                     Return False
@@ -153,18 +153,18 @@ Partial Public Class CalNet
                                             End If
                                             Return True
                                         End Function
-        Dim func3 As Func(Of Boolean) = Function()
+        Dim sizeSameAsInput As Func(Of Boolean) = Function()
                                             If obj.input_ Is Nothing Then
                                                 Return False
                                             End If
                                             If obj.input_.isInit_ Then
-                                                num = obj.input_.y_.length
+                                                size = obj.input_.y_.length
                                                 Return True
                                             Else
                                                 Return False
                                             End If
                                         End Function
-        Dim func4 As Func(Of Boolean) = Function()
+        Dim sizeJoinInputs As Func(Of Boolean) = Function()
                                             If obj.input_.Count = 0 Then
                                                 Return False
                                             End If
@@ -177,9 +177,9 @@ Partial Public Class CalNet
                                             ' sizes: inputs of 3 and 4 nodes give 7. Any other
                                             ' type of 200 or more stays unresolved.
                                             If obj.funType_ = 200 Then
-                                                num = 0
+                                                size = 0
                                                 For Each x As Object In obj.input_
-                                                    num = num + x.y_.length
+                                                    size = size + x.y_.length
                                                 Next
                                                 Return True
                                             Else
@@ -190,27 +190,27 @@ Partial Public Class CalNet
         ' to 79 from two inputs; 80 to 159 same as the input; 160 to 199 always one node; 200 and
         ' up joins all inputs.
         If obj.funType_ < 20 Then
-            If Not func0() Then
+            If Not sizeFromVar() Then
                 Return False
             End If
         ElseIf obj.funType_ < 50 Then
-            If Not func() Then
+            If Not sizeLikeInput() Then
                 Return False
             End If
         ElseIf obj.funType_ < 80 Then
-            If Not func2() Then
+            If Not sizeFromTwoInputs() Then
                 Return False
             End If
         ElseIf obj.funType_ < 160 Then
-            If Not func3() Then
+            If Not sizeSameAsInput() Then
                 Return False
             End If
         ElseIf obj.funType_ < 200 Then
-            num = 1
-        ElseIf Not func4() Then
+            size = 1
+        ElseIf Not sizeJoinInputs() Then
             Return False
         End If
-        obj.ResetSize(num)
+        obj.ResetSize(size)
         obj.isInit_ = True
         Return True
     End Function
@@ -247,8 +247,8 @@ Partial Public Class CalNet
                         End If
                     ElseIf obj.netType_ = 1 Then
                         Dim flag As Boolean = True
-                        For Each obj2 As Object In obj.input_
-                            If Not doneLayers.ContainsKey(obj2.id_) Then
+                        For Each inLayer As Object In obj.input_
+                            If Not doneLayers.ContainsKey(inLayer.id_) Then
                                 flag = False
                                 Exit For
                             End If
@@ -358,10 +358,10 @@ Partial Public Class CalNet
         ' links.
         Me.isInit_ = (fr.ReadByte() <> 0)
         Dim num As Integer = ModuleFun.ReadInteger(fr)
-        For num2 As Integer = 1 To num
-            Dim num3 As Byte = CByte(fr.ReadByte())
+        For i As Integer = 1 To num
+            Dim netType As Byte = CByte(fr.ReadByte())
             Dim obj As Object = Nothing
-            Select Case num3
+            Select Case netType
                 Case 0
                     obj = New ClassLGNet
                     Exit Select
@@ -377,7 +377,7 @@ Partial Public Class CalNet
         Next
 
         num = ReadInteger(fr)
-        For num4 As Integer = 1 To num
+        For i As Integer = 1 To num
             Dim newVar As ClassLGNet_Var = New ClassLGNet_Var
             newVar.id_ = ReadInteger(fr)
             newVar.index_ = ReadInteger(fr)
@@ -396,33 +396,33 @@ Partial Public Class CalNet
         End If
 
         num = ReadInteger(fr)
-        For num5 As Integer = 1 To num
-            Dim num6 As Integer = ReadInteger(fr)
-            If tempNet.ContainsKey(num6) Then
-                Me.vecRunNet_.Add(tempNet(num6))
+        For i As Integer = 1 To num
+            Dim id As Integer = ReadInteger(fr)
+            If tempNet.ContainsKey(id) Then
+                Me.vecRunNet_.Add(tempNet(id))
             End If
         Next
 
         ' The link section has one record per layer, so this count is right only when mapNet_ held
         ' nothing before the read.
-        For num7 As Integer = 1 To Me.mapNet_.Count
-            Dim num8 As Integer = ReadInteger(fr)
-            Dim obj2 As Object = tempNet(num8)
-            If obj2.netType_ = 0 Then
-                num8 = ReadInteger(fr)
-                If num8 <> -1 Then
-                    obj2.input_ = tempNet(num8)
+        For i As Integer = 1 To Me.mapNet_.Count
+            Dim id As Integer = ReadInteger(fr)
+            Dim layer As Object = tempNet(id)
+            If layer.netType_ = 0 Then
+                id = ReadInteger(fr)
+                If id <> -1 Then
+                    layer.input_ = tempNet(id)
                 End If
-                num8 = ReadInteger(fr)
-                If num8 <> -1 Then
-                    obj2.var_ = tempVar(num8)
+                id = ReadInteger(fr)
+                If id <> -1 Then
+                    layer.var_ = tempVar(id)
                 End If
-            ElseIf obj2.netType_ = 1 Then
+            ElseIf layer.netType_ = 1 Then
                 num = ReadInteger(fr)
-                For num9 As Integer = 1 To num
-                    num8 = ReadInteger(fr)
-                    If num8 <> -1 Then
-                        obj2.input_.Add(tempNet(num8))
+                For j As Integer = 1 To num
+                    id = ReadInteger(fr)
+                    If id <> -1 Then
+                        layer.input_.Add(tempNet(id))
                     End If
                 Next
             End If
@@ -434,8 +434,8 @@ Partial Public Class CalNet
         End If
         ' Runs only after every layer's input_ and var_ links are restored.
         For i As Integer = 0 To Me.mapNet_.Count - 1
-            Dim obj3 As Object = Me.mapNet_.ElementAt(i).Value
-            Net_InitFun(obj3)
+            Dim layer As Object = Me.mapNet_.ElementAt(i).Value
+            Net_InitFun(layer)
         Next
     End Sub
     ''' <summary>
@@ -610,8 +610,8 @@ Partial Public Class CalNet
             If p.netType_ = 0 Then
                 Me.GetLayer(p.input_)
             ElseIf p.netType_ = 1 Then
-                For Each obj2 As Object In p.input_
-                    Me.GetLayer(obj2)
+                For Each inLayer As Object In p.input_
+                    Me.GetLayer(inLayer)
                 Next
             End If
         End If
@@ -775,17 +775,17 @@ Partial Public Class CalNet
     ''' per output node.
     ''' </summary>
     Public Sub CalFun(ByRef x As Double(,), ByRef y As Double(,))
-        Dim num As Integer = x.GetLength(0) - 1
-        Dim num2 As Integer = Me.inputLayer_.y_.Length - 1
-        Dim num3 As Integer = Me.outputLayer_.y_.Length - 1
-        For i As Integer = 0 To num
-            For j As Integer = 0 To num2
+        Dim lastRow As Integer = x.GetLength(0) - 1
+        Dim lastIn As Integer = Me.inputLayer_.y_.Length - 1
+        Dim lastOut As Integer = Me.outputLayer_.y_.Length - 1
+        For i As Integer = 0 To lastRow
+            For j As Integer = 0 To lastIn
                 Me.inputLayer_.y_(j) = x(i, j)
             Next
             For Each obj As Object In Me.vecRunNet_
                 obj.Fun()
             Next
-            For k As Integer = 0 To num3
+            For k As Integer = 0 To lastOut
                 y(i, k) = Me.outputLayer_.y_(k)
             Next
         Next
