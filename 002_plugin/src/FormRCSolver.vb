@@ -775,7 +775,7 @@ L2:
                 CodeIsDown(e)
             Case Keys.Oemplus
                 Dim n = RichTextBox_code.SelectionStart
-                If n <= 0 OrElse Mid(RichTextBox_code.Text, CInt(n), 1) = " " Then
+                If n <= 0 OrElse Mid(RichTextBox_code.Text, n, 1) = " " Then
                 Else
                     RichTextBox_code.SelectedText = " "
                     RichTextBox_code.SelectionLength = 0

@@ -80,7 +80,7 @@ Public Class FormSpecimen3D
         vCheck.Left = Me.Panel1.Width - vCheck.Width - 43
         ' The rows use the same vertical spacing as the two designer checkboxes: 266 - 235 = 31.
         ' The third cloud's checkbox sits at 2 * 31 = 62.
-        vCheck.Top = CInt(mapCheck_.Count) * (CheckBox_DispColorBar.Top - CheckBox_dispZ.Top)
+        vCheck.Top = mapCheck_.Count * (CheckBox_DispColorBar.Top - CheckBox_dispZ.Top)
         mapCheck_.Add(vCheck, vPoints)
         AddHandler vCheck.CheckedChanged, AddressOf CheckBox_CheckedChanged
         vCheck.Visible = True
