@@ -1223,9 +1223,9 @@ Partial Public Class FormHelp
     Private Sub WebBrowser_Obj_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles WebBrowser_Obj.PreviewKeyDown
         Dim n As Integer
         Dim node As TreeNode
-        ' 37/38 are Left/Up and step back; 39/40 are Right/Down and step forward, in whichever tab
-        ' is showing. The lists wrap at both ends.
-        If e.KeyValue = 37 Or e.KeyValue = 38 Then
+        ' Left/Up step back and Right/Down step forward, in whichever tab is showing. The lists
+        ' wrap at both ends.
+        If e.KeyValue = Keys.Left Or e.KeyValue = Keys.Up Then
             If TabControl1.SelectedIndex = 0 Then
                 If TreeView_Contents.Nodes.Count <> 0 Then
                     Application.DoEvents()
@@ -1288,7 +1288,7 @@ Partial Public Class FormHelp
                     ListView_Index.Items(n).EnsureVisible()
                 End If
             End If
-        ElseIf e.KeyValue = 39 Or e.KeyValue = 40 Then
+        ElseIf e.KeyValue = Keys.Right Or e.KeyValue = Keys.Down Then
             If TabControl1.SelectedIndex = 0 Then
                 If TreeView_Contents.Nodes.Count <> 0 Then
                     Application.DoEvents()
@@ -1398,9 +1398,8 @@ Partial Public Class FormHelp
     End Sub
 
     Private Sub Form1_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown, TreeView_Contents.KeyDown, ListView_Index.KeyDown, ListView_Search.KeyDown
-        ' 17 is the Ctrl key code. The cursor and window positions are kept as the start of a
-        ' Ctrl-drag move.
-        If e.KeyValue = 17 Then
+        ' The cursor and window positions are kept as the start of a Ctrl-drag move.
+        If e.KeyValue = Keys.ControlKey Then
             If MouseLeftDown Then
                 Me.Cursor = Cursors.SizeAll
             End If
@@ -1448,7 +1447,7 @@ Partial Public Class FormHelp
     End Sub
 
     Private Sub ComboBox_Search_KeyDown(sender As Object, e As KeyEventArgs) Handles ComboBox_Search.KeyDown
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Button_Search_Click(Nothing, Nothing)
         End If
     End Sub
