@@ -2198,9 +2198,9 @@ Public Class FormPlot
     End Sub
 
     Private Sub FormPlot_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        ' 17 is the Ctrl key code, and any other key clears the Ctrl state. The form sees keys
-        ' first because KeyPreview is set.
-        If e.KeyValue = 17 Then
+        ' Ctrl sets the Ctrl state, and any other key clears it. The form sees keys first
+        ' because KeyPreview is set.
+        If e.KeyValue = Keys.ControlKey Then
             CtrlDown = True
             MouseLocation = Cursor.Position
             Melocation.X = Me.Left
