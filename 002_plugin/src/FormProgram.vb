@@ -696,18 +696,18 @@ NowIs:
     End Sub
 
     Private Sub ListBox_Code_KeyDown(sender As Object, e As KeyEventArgs) Handles ListBox_Code.KeyDown
-        ' 13 (Enter), 39 (Right) and 32 (Space) accept the item. 40 (Down) on the last item and 38
-        ' (Up) on the first wrap around. Any other key closes the list.
-        If e.KeyValue = 13 Or e.KeyValue = 39 Or e.KeyValue = 32 Then
+        ' Enter, Right and Space accept the item. Down on the last item and Up on the first wrap
+        ' around. Any other key closes the list.
+        If e.KeyValue = Keys.Enter Or e.KeyValue = Keys.Right Or e.KeyValue = Keys.Space Then
 
             ListBox_Code_DoubleClick(Nothing, Nothing)
-        ElseIf e.KeyValue = 40 Then
+        ElseIf e.KeyValue = Keys.Down Then
             '向下键
             If sender.SelectedIndex = sender.Items.Count - 1 Then
                 sender.SelectedIndex = 0
                 e.SuppressKeyPress = True
             End If
-        ElseIf e.KeyValue = 38 Then
+        ElseIf e.KeyValue = Keys.Up Then
             '向上键
             If sender.SelectedIndex = 0 Then
                 sender.SelectedIndex = sender.Items.Count - 1
@@ -852,21 +852,21 @@ isEnd2:
 
     Private Sub RichTextBox_Code_KeyDown(sender As Object, e As KeyEventArgs) Handles RichTextBox_Code.KeyDown
         Select Case e.KeyValue
-            Case 40
+            Case Keys.Down
                 '向下键
                 If ListBox_Code.Visible Then
                     ListBox_Code.SelectedIndex = 0 '选中第一项
                     ListBox_Code.Focus()
                 End If
-            Case 38
+            Case Keys.Up
                 '向上键
                 If ListBox_Code.Visible Then
                     ListBox_Code.SelectedIndex = ListBox_Code.Items.Count - 1
                     ListBox_Code.Focus()
                 End If
-            ' 17 is Ctrl. With the left button held, Ctrl plus dragging moves the window, measured
-            ' from the positions saved here.
-            Case 17
+            ' With the left button held, Ctrl plus dragging moves the window, measured from the
+            ' positions saved here.
+            Case Keys.ControlKey
                 '控制
                 CtrlDown = True
                 MouseLocation = Cursor.Position
@@ -877,19 +877,17 @@ isEnd2:
                     Me.Cursor = Cursors.SizeAll
                 End If
                 Exit Sub
-            ' 120 is F9.
-            Case 120
+            Case Keys.F9
                 If IsVbNET Then
                     测试ToolStripMenuItem_Click(Nothing, Nothing)
                 Else
                     ToolStripMenuItem_Run_Click(Nothing, Nothing)
                 End If
-            Case 13
+            Case Keys.Enter
                 CodeIsDown(e)
                 Exit Sub
-            ' 187 is the =/+ key. " = " is inserted unless the character before the caret is a
-            ' space.
-            Case 187
+            ' The =/+ key. " = " is inserted unless the character before the caret is a space.
+            Case Keys.Oemplus
                 '输入=
                 Dim index As Integer = RichTextBox_Code.SelectionStart
                 If index > 0 Then
@@ -1186,7 +1184,7 @@ isEnd2:
     End Sub
 
     Private Sub RichTextBox_Result_KeyDown(sender As Object, e As KeyEventArgs) Handles RichTextBox_Result.KeyDown
-        If e.KeyValue = 17 Then
+        If e.KeyValue = Keys.ControlKey Then
             CtrlDown = True
             MouseLocation = Cursor.Position
             MeLocation.X = Me.Left
