@@ -454,7 +454,7 @@ Indent:
     End Sub
 
     Private Sub FormSpecialFit_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        If e.KeyValue = 187 Then
+        If e.KeyValue = Keys.Oemplus Then
             Dim i As Integer = RichTextBox_Code.SelectionStart
             If i > 0 AndAlso Mid(RichTextBox_Code.Text, i, 1) <> " " Then
                 RichTextBox_Code.SelectedText = " "
