@@ -397,9 +397,9 @@ Partial Public Class FormPlotData
     End Sub
 
     Private Sub FormPlotData_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
-        ' &H11 is the Ctrl key. It records the cursor and form position at that moment. Any other
-        ' key clears CtrlDown and restores the default cursor.
-        If e.KeyValue = &H11 Then
+        ' Ctrl records the cursor and form position at that moment. Any other key clears
+        ' CtrlDown and restores the default cursor.
+        If e.KeyValue = Keys.ControlKey Then
             CtrlDown = True
             MouseLocation = Cursor.Position
             Melocation.X = Me.Left
@@ -414,32 +414,32 @@ Partial Public Class FormPlotData
 
         If IsInPicture Then
             Select Case e.KeyValue
-                ' &H25 to &H28 are Left, Up, Right, Down. Each moves the crosshair by one pixel,
-                ' and DrawPointS clamps it to the spin-box ranges.
-                Case Is = &H25
+                ' Left, Up, Right and Down each move the crosshair by one pixel, and DrawPointS
+                ' clamps it to the spin-box ranges.
+                Case Is = Keys.Left
                     Dim x0 As Integer = Convert.ToInt32(NumericUpDown_x3.Value - 1)
                     Dim y0 As Integer = Convert.ToInt32(NumericUpDown_y3.Value)
                     DrawPointS(x0, y0)
-                Case Is = &H26
+                Case Is = Keys.Up
                     Dim x0 As Int32 = Convert.ToInt32(NumericUpDown_x3.Value)
                     Dim y0 As Int32 = Convert.ToInt32(NumericUpDown_y3.Value - 1)
                     DrawPointS(x0, y0)
-                Case Is = &H27
+                Case Is = Keys.Right
                     Dim x0 As Integer = Convert.ToInt32(NumericUpDown_x3.Value + 1)
                     Dim y0 As Integer = Convert.ToInt32(NumericUpDown_y3.Value)
                     DrawPointS(x0, y0)
-                Case Is = &H28
+                Case Is = Keys.Down
                     Dim x0 As Int32 = Convert.ToInt32(NumericUpDown_x3.Value)
                     Dim y0 As Int32 = Convert.ToInt32(NumericUpDown_y3.Value + 1)
                     DrawPointS(x0, y0)
                 ' F1 and F2 act only in mode 1.
-                Case Is = &H70 'f1
+                Case Is = Keys.F1
                     If MouseShow <> 1 Then Exit Select
                     ToolStripMenuItem23_Click(Nothing, Nothing)
 ' F2 jumps here too. The system cursor is shifted one pixel right after either action.
 LL0:
                     Cursor.Position = New Point(Cursor.Position.X + 1, Cursor.Position.Y)
-                Case Is = &H71 'f2
+                Case Is = Keys.F2
                     If MouseShow <> 1 Then Exit Select
                     取点ToolStripMenuItem_Click(Nothing, Nothing)
                     GoTo LL0
@@ -455,13 +455,13 @@ LL0:
         Dim index As Integer = ListView_data.SelectedItems(0).Index
         ' Outside the picture, Left and Right step the list selection by one and stop at either
         ' end. Up and Down keep the list's own behaviour.
-        If e.KeyValue = &H25 Then
+        If e.KeyValue = Keys.Left Then
             If index > 0 Then
                 ListView_data.Items(index).Selected = False
                 index = index - 1
                 ListView_data.Items(index).Selected = True
             End If
-        ElseIf e.KeyValue = &H27 Then
+        ElseIf e.KeyValue = Keys.Right Then
             If index < ListView_data.Items.Count - 1 Then
                 ListView_data.Items(index).Selected = False
                 index = index + 1
