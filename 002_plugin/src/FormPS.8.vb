@@ -25,14 +25,14 @@ Partial Public Class FormPS
         ' same keys reach the matching cases further down.
         If DrawType = 0 Then '动画的换帧快捷键（上/下一帧）
             Select Case keyValue
-                Case 112 : 上一帧ToolStripMenuItem_Click(Nothing, Nothing) : Exit Sub
-                Case 114 : 下一帧ToolStripMenuItem_Click(Nothing, Nothing) : Exit Sub
+                Case Keys.F1 : 上一帧ToolStripMenuItem_Click(Nothing, Nothing) : Exit Sub
+                Case Keys.F3 : 下一帧ToolStripMenuItem_Click(Nothing, Nothing) : Exit Sub
                 Case Else
             End Select
         End If
         '工具的快捷键
         Select Case keyValue
-            Case 27 '执行ESC（退出工具或选择中）
+            Case Keys.Escape '执行ESC（退出工具或选择中）
                 Select Case DrawType
                     '选区工具
                     Case 3 '折线
@@ -83,7 +83,7 @@ Partial Public Class FormPS
                     Case 21 '笔刷
                         开启ToolStripMenuItem9_Click(Nothing, Nothing)
                 End Select
-            Case 90 '撤销（Ctrl + Z）
+            Case Keys.Z '撤销（Ctrl + Z）
                 If isControl Then
                     Select Case DrawType
                         Case 4 ' 铅笔
@@ -151,7 +151,7 @@ Partial Public Class FormPS
                             LinePoint(2).X = -1
                     End Select
                 End If
-            Case 37 '←：向左移动一像素
+            Case Keys.Left '←：向左移动一像素
                 If DrawType = 0 Then ' 动画播放
                     ' Select_x2 = -1 means there is no selection. Moving stops once a left edge
                     ' reaches 0, so coordinates stay non-negative.
@@ -175,7 +175,7 @@ Partial Public Class FormPS
                     Cursor.Position = New Point(Cursor.Position.X - 1, Cursor.Position.Y)
                 End If
 
-            Case 38 '↑：向上移动一像素
+            Case Keys.Up '↑：向上移动一像素
                 If DrawType = 0 Then ' 动画播放
                     If Select_x2 = -1 OrElse Select_y1 = 0 Or Select_y2 = 0 Then Exit Select
                     Select_y1 -= 1
@@ -192,7 +192,7 @@ Partial Public Class FormPS
                     Cursor.Position = New Point(Cursor.Position.X, Cursor.Position.Y - 1)
                 End If
 
-            Case 39 '→：向右移动一像素
+            Case Keys.Right '→：向右移动一像素
                 If DrawType = 0 Then ' 动画播放
                     If Select_x2 = -1 Then Exit Select
                     Select_x1 += 1
@@ -209,7 +209,7 @@ Partial Public Class FormPS
                     Cursor.Position = New Point(Cursor.Position.X + 1, Cursor.Position.Y)
                 End If
 
-            Case 40 '↓：向下移动一像素
+            Case Keys.Down '↓：向下移动一像素
                 If DrawType = 0 Then ' 动画播放
                     If Select_x2 = -1 Then Exit Select
                     Select_y1 += 1
@@ -227,20 +227,20 @@ Partial Public Class FormPS
                 End If
 
             ' Reached only when a tool is active, because the idle case already returned.
-            Case 112 : 上一帧ToolStripMenuItem_Click(Nothing, Nothing)
-            Case 114 : 下一帧ToolStripMenuItem_Click(Nothing, Nothing)
+            Case Keys.F1 : 上一帧ToolStripMenuItem_Click(Nothing, Nothing)
+            Case Keys.F3 : 下一帧ToolStripMenuItem_Click(Nothing, Nothing)
 
                 ' 移动画面
-            Case 104
+            Case Keys.NumPad8
                 Cursor.Position = New Point(Cursor.Position.X, Cursor.Position.Y - 1)
-            Case 98
+            Case Keys.NumPad2
                 Cursor.Position = New Point(Cursor.Position.X, Cursor.Position.Y + 1)
-            Case 100
+            Case Keys.NumPad4
                 Cursor.Position = New Point(Cursor.Position.X - 1, Cursor.Position.Y)
-            Case 102
+            Case Keys.NumPad6
                 Cursor.Position = New Point(Cursor.Position.X + 1, Cursor.Position.Y)
             ' Numpad 3, 5 and 7 are caught here and do nothing.
-            Case 99, 101, 103
+            Case Keys.NumPad3, Keys.NumPad5, Keys.NumPad7
         End Select
     End Sub
     Private Sub 矩形ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 矩形ToolStripMenuItem.Click
