@@ -956,9 +956,9 @@ ab:     For i = 1 To KF.Length - 1
     ''' </summary>
     Private Sub SLAM_TouYing(ByVal t As ToolStripMenuItem, ByVal e As EventArgs)
         Dim n As String = "投影范围[MinX , MaxX , MinY , MaxY , MinZ , MaxZ]"
-        Dim ssd_2 As Font = Me.Font
-        Dim ta As String = ModuleFun.InputBoxStr(n, "投影范围", SLAM_Min_x.ToString + " , " + SLAM_Max_x.ToString + " , " + SLAM_Min_y.ToString + " , " + SLAM_Max_y.ToString + " , " + SLAM_Min_z.ToString + " , " + SLAM_Max_z.ToString, ssd_2)
-        Me.Font = ssd_2
+        Dim savedFont As Font = Me.Font
+        Dim ta As String = ModuleFun.InputBoxStr(n, "投影范围", SLAM_Min_x.ToString + " , " + SLAM_Max_x.ToString + " , " + SLAM_Min_y.ToString + " , " + SLAM_Max_y.ToString + " , " + SLAM_Min_z.ToString + " , " + SLAM_Max_z.ToString, savedFont)
+        Me.Font = savedFont
         Dim tb As String() = ta.Replace(" ", "").Split(",")
         Dim x1, x2, x3, x4, x5, x6 As Double
         Dim tv As Double
@@ -980,9 +980,9 @@ ab:     For i = 1 To KF.Length - 1
     Private Sub SLAM_Angle1(ByVal t As ToolStripMenuItem, ByVal e As EventArgs)
         Dim l As Double
         Dim n As String = "方位角(角度)"
-        Dim ssd_2 As Font = Me.Font
-        Dim ta As String = ModuleFun.InputBoxStr(n, "方位角", Look3D_k1.ToString(), ssd_2)
-        Me.Font = ssd_2
+        Dim savedFont As Font = Me.Font
+        Dim ta As String = ModuleFun.InputBoxStr(n, "方位角", Look3D_k1.ToString(), savedFont)
+        Me.Font = savedFont
         ' Redraws only when the value parses and differs from the current one.
         If Double.TryParse(ta, l) = True AndAlso Look3D_k1 <> l Then Look3D_k1 = l : SLAMChangeAngle()
     End Sub
@@ -1016,9 +1016,9 @@ ab:     For i = 1 To KF.Length - 1
         Dim i As Integer = CInt(t.OwnerItem.ToolTipText)
         Dim p As ClassDrawSLAM = KF(i)
         Dim n As String = "输入两个索引号,其范围为[0," + (p.xd.Length - 1).ToString + "]"
-        Dim ssd_2 As Font = Me.Font
-        Dim ta As String = ModuleFun.InputBoxStr(n, t.Text, "0," + (p.xd.Length - 1).ToString, ssd_2)
-        Me.Font = ssd_2
+        Dim savedFont As Font = Me.Font
+        Dim ta As String = ModuleFun.InputBoxStr(n, t.Text, "0," + (p.xd.Length - 1).ToString, savedFont)
+        Me.Font = savedFont
         Dim tb As String() = ta.Split(",")
         Dim i2 As Integer
         If tb.Length <> 2 Then Exit Sub
@@ -1053,9 +1053,9 @@ ab:     For i = 1 To KF.Length - 1
     Private Sub SLAM_Angle2(ByVal t As ToolStripMenuItem, ByVal e As EventArgs)
         Dim l As Double
         Dim n As String = "仰视角(角度)"
-        Dim ssd_2 As Font = Me.Font
-        Dim ta As String = ModuleFun.InputBoxStr(n, "仰视角", Look3D_k2.ToString(), ssd_2)
-        Me.Font = ssd_2
+        Dim savedFont As Font = Me.Font
+        Dim ta As String = ModuleFun.InputBoxStr(n, "仰视角", Look3D_k2.ToString(), savedFont)
+        Me.Font = savedFont
         If Double.TryParse(ta, l) = True AndAlso Look3D_k2 <> l Then Look3D_k2 = l : SLAMChangeAngle()
     End Sub
     Private Sub SLAM_XZ(ByVal t As ToolStripMenuItem, ByVal e As EventArgs)
@@ -1105,9 +1105,9 @@ ab:     For i = 1 To KF.Length - 1
         Dim i As Integer = CInt(t.OwnerItem.ToolTipText)
         Dim p As ClassDrawSLAM = KF(i)
         Dim n As String = "更改显示大小[1,10]"
-        Dim ssd_2 As Font = Me.Font
-        Dim ta As String = ModuleFun.InputBoxStr(n, "线宽", p.LinePen.Width.ToString, ssd_2)
-        Me.Font = ssd_2
+        Dim savedFont As Font = Me.Font
+        Dim ta As String = ModuleFun.InputBoxStr(n, "线宽", p.LinePen.Width.ToString, savedFont)
+        Me.Font = savedFont
         If Integer.TryParse(ta, i) = True Then
             ' Accepts whole widths from 1 to 10; i, the KF index, is not needed once p is taken.
             If i > 0 And i <= 10 And i <> p.LinePen.Width Then
@@ -1148,9 +1148,9 @@ ab:     For i = 1 To KF.Length - 1
         Dim i As Integer = CInt(t.OwnerItem.ToolTipText)
         Dim p As ClassDrawSLAM = KF(i)
         Dim n As String = "更改名称"
-        Dim ssd_2 As Font = Me.Font
-        Dim ta As String = ModuleFun.InputBoxStr(n, "名称", p.Name, ssd_2)
-        Me.Font = ssd_2
+        Dim savedFont As Font = Me.Font
+        Dim ta As String = ModuleFun.InputBoxStr(n, "名称", p.Name, savedFont)
+        Me.Font = savedFont
         p.Name = ta
         t.OwnerItem.Text = ta
         SLAM_Getw()
@@ -1165,9 +1165,9 @@ ab:     For i = 1 To KF.Length - 1
         Dim i As Integer = CInt(t.OwnerItem.ToolTipText)
         Dim p As ClassDrawSLAM = KF(i)
         Dim n As String = "输入定位索引[0," + (p.Point.Length - 1).ToString + "]"
-        Dim ssd_2 As Font = Me.Font
-        Dim ta As String = ModuleFun.InputBoxStr(n, "定位", "0", ssd_2)
-        Me.Font = ssd_2
+        Dim savedFont As Font = Me.Font
+        Dim ta As String = ModuleFun.InputBoxStr(n, "定位", "0", savedFont)
+        Me.Font = savedFont
         If Integer.TryParse(ta, i) = True Then
             If i >= 0 And i < p.Point.Length Then
                 If p.PointIsShow(i) = False Then MessageBox.Show("指定索引不在显示范围内") : Exit Sub
@@ -1186,9 +1186,9 @@ ab:     For i = 1 To KF.Length - 1
         Dim i As Integer = CInt(t.OwnerItem.ToolTipText)
         Dim p As ClassDrawSLAM = KF(i)
         Dim n As String = "更改显示大小[2,40]"
-        Dim ssd_2 As Font = Me.Font
-        Dim ta As String = ModuleFun.InputBoxStr(n, "大小", p.CenterSize.ToString, ssd_2)
-        Me.Font = ssd_2
+        Dim savedFont As Font = Me.Font
+        Dim ta As String = ModuleFun.InputBoxStr(n, "大小", p.CenterSize.ToString, savedFont)
+        Me.Font = savedFont
         If Integer.TryParse(ta, i) = True Then
             ' Sizes 2 to 40; redraws only when the centre is actually drawn.
             If i > 1 And i <= 40 And i <> p.CenterSize Then
@@ -1207,9 +1207,9 @@ ab:     For i = 1 To KF.Length - 1
         Dim i As Integer = CInt(t.OwnerItem.ToolTipText)
         Dim p As ClassDrawSLAM = KF(i)
         Dim n As String = "更改显示大小[1,10]"
-        Dim ssd_2 As Font = Me.Font
-        Dim ta As String = ModuleFun.InputBoxStr(n, "线宽", p.PoseColorPen.Width.ToString, ssd_2)
-        Me.Font = ssd_2
+        Dim savedFont As Font = Me.Font
+        Dim ta As String = ModuleFun.InputBoxStr(n, "线宽", p.PoseColorPen.Width.ToString, savedFont)
+        Me.Font = savedFont
         If Integer.TryParse(ta, i) = True Then
             If i > 0 And i <= 10 And i <> p.PoseColorPen.Width Then
                 p.PoseColorPen.Width = i
@@ -1226,9 +1226,9 @@ ab:     For i = 1 To KF.Length - 1
         Dim p As ClassDrawSLAM = KF(i)
         Dim n As String = "更改面框大小> 0.0"
         Dim v As Double
-        Dim ssd_2 As Font = Me.Font
-        Dim ta As String = ModuleFun.InputBoxStr(n, "大小", p.PoseSize.ToString, ssd_2)
-        Me.Font = ssd_2
+        Dim savedFont As Font = Me.Font
+        Dim ta As String = ModuleFun.InputBoxStr(n, "大小", p.PoseSize.ToString, savedFont)
+        Me.Font = savedFont
         If Double.TryParse(ta, v) = True Then
             If v > 0.0 And v <> p.PoseSize Then
                 p.PoseSize = v
