@@ -220,8 +220,8 @@ Partial Public Class FormFIR
     ''' shown only when isTip is True.
     ''' </summary>
     Private Function IIRFun(ByRef isTip As Boolean) As Boolean
-        Dim angel_ As Double
-        If Not Double.TryParse(Me.TextBox_IIR_Gain.Text, angel_) Then
+        Dim gain_ As Double
+        If Not Double.TryParse(Me.TextBox_IIR_Gain.Text, gain_) Then
             If isTip Then MessageBox.Show("增益参数有误", "出错", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End If
@@ -235,10 +235,10 @@ Partial Public Class FormFIR
             ' Ap = 1 gives 10^0.1 = 1.2589, so R is about 0.509. Abs keeps a negative Ap from
             ' producing NaN: -1 gives about 0.454.
             Dim R_ As Double = Math.Sqrt(Math.Abs(10 ^ (ap_ * 0.1) - 1))
-            Me.vFIR_.solveByIIR(Me.ComboBox_IIRFun.SelectedIndex, angel_, R_, 0)
+            Me.vFIR_.solveByIIR(Me.ComboBox_IIRFun.SelectedIndex, gain_, R_, 0)
         Else
             ' When the Ap box is disabled, its factor is passed as 0.
-            Me.vFIR_.solveByIIR(Me.ComboBox_IIRFun.SelectedIndex, angel_, 0, 0)
+            Me.vFIR_.solveByIIR(Me.ComboBox_IIRFun.SelectedIndex, gain_, 0, 0)
         End If
 
         Me.Draw(True)
