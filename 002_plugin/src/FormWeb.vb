@@ -85,8 +85,8 @@ Public Class FormWeb
             vdata = Encoding.UTF8.GetBytes(temp)
             Return True
         End If
-        Dim remove_claw = New System.Text.RegularExpressions.Regex("[ ,]+")
-        temp = Trim(remove_claw.Replace(temp, " ")).ToUpper
+        Dim reg = New System.Text.RegularExpressions.Regex("[ ,]+")
+        temp = Trim(reg.Replace(temp, " ")).ToUpper
         If temp = "" Then
             MessageBox.Show("输入数据有误", "出错", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
@@ -110,9 +110,9 @@ Public Class FormWeb
         End If
         ' The first match must be as long as the whole token, so each token is one or two hex
         ' digits. "1FF" and "G1" are rejected.
-        remove_claw = New System.Text.RegularExpressions.Regex("[A-F\d]{1,2}")
+        reg = New System.Text.RegularExpressions.Regex("[A-F\d]{1,2}")
         For i = 0 To pos
-            temp = remove_claw.Match(temps(i)).Value
+            temp = reg.Match(temps(i)).Value
             If temp = "" Or temp.Length <> temps(i).Length Then
                 MessageBox.Show("输入数据有误", "出错", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
