@@ -212,9 +212,9 @@ Public Class FormDescription
 
             Dim isX64 As Boolean = (IntPtr.Size = 8)
 
-            Dim vkv3 As SoftData = data.ElementAt(0).Value
-            downLink = vkv3.link
-            NewMathName = vkv3.name
+            Dim first As SoftData = data.ElementAt(0).Value
+            downLink = first.link
+            NewMathName = first.name
 
             IsNewM = True
             If (isX64) Then
