@@ -336,8 +336,8 @@ Public Class FormCertificate
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, keyData As Keys) As Boolean
         ' True while the pointer is below the top of the picture box, so arrow keys over the tool
         ' strip keep their usual meaning.
-        Dim fouse As Boolean = PictureBox_Img.PointToClient(MousePosition).Y > 0
-        If fouse AndAlso (Not (Me.width_ = -1) And Not (Me.topX_ = -1) And Me.bit_ IsNot Nothing) Then
+        Dim belowPictureTop As Boolean = PictureBox_Img.PointToClient(MousePosition).Y > 0
+        If belowPictureTop AndAlso (Not (Me.width_ = -1) And Not (Me.topX_ = -1) And Me.bit_ IsNot Nothing) Then
             If keyData = Keys.Left Then
                 ' Left and Up stop at 1; Right and Down have no limit.
                 If Me.topX_ > 1 Then
