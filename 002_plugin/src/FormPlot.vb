@@ -525,7 +525,7 @@ Public Class FormPlot
         Dim m As ToolStripMenuItem = sender.OwnerItem.OwnerItem
         ' TopMost is dropped while the input box is open so the box is not hidden behind this
         ' window, then restored.
-        Dim htp As Boolean = Me.TopMost
+        Dim wasTopMost As Boolean = Me.TopMost
         Me.TopMost = False
         Dim i As Int32 = GetIndex(m)
         If sender.text = "无" Then
@@ -541,14 +541,14 @@ Public Class FormPlot
                 Try
                     s = s.Replace(" ", "")
                     If s = "" Then
-                        Me.TopMost = htp
+                        Me.TopMost = wasTopMost
                         Exit Sub
                     End If
                     Dim st() As String = s.Split(",")
                     Dim ji As Integer
                     If st.Length Mod 2 <> 0 Then
                         MessageBox.Show("数据个数不是偶数个")
-                        Me.TopMost = htp
+                        Me.TopMost = wasTopMost
                         Exit Sub
                     End If
 
@@ -560,7 +560,7 @@ Public Class FormPlot
                         a(ji) = CInt(st(ji))
                         If a(ji) < 1.0F Or a(ji) > 30.0F Then
                             MessageBox.Show("数据范围有误")
-                            Me.TopMost = htp
+                            Me.TopMost = wasTopMost
                             Exit Sub
                         End If
                         ji -= 1
@@ -570,7 +570,7 @@ Public Class FormPlot
 
                 Catch ex As Exception
                     MessageBox.Show("数据有误")
-                    Me.TopMost = htp
+                    Me.TopMost = wasTopMost
                     Exit Sub
                 End Try
 
@@ -594,7 +594,7 @@ Public Class FormPlot
             sender.Enabled = False
         End If
         Plot()
-        Me.TopMost = htp
+        Me.TopMost = wasTopMost
     End Sub
     ''' <summary>
     ''' Redraws the whole chart into a new bitmap and shows it. Below 100 pixels in either direction
@@ -1355,7 +1355,7 @@ Public Class FormPlot
         ' The menu text and PlotName change together because GetIndex finds a series by its menu
         ' text. Empty or unchanged input is ignored.
         Dim m As ToolStripMenuItem = sender.OwnerItem
-        Dim htp As Boolean = Me.TopMost
+        Dim wasTopMost As Boolean = Me.TopMost
         Me.TopMost = False
         Dim s As String = InputBoxStr("", "", m.Text, Me.Font)
         If s <> m.Text And s <> "" Then
@@ -1376,7 +1376,7 @@ Public Class FormPlot
             g.Dispose()
             Plot()
         End If
-        Me.TopMost = htp
+        Me.TopMost = wasTopMost
     End Sub
 
     Private Sub LineType_Click(sender As Object, e As EventArgs)
@@ -1394,7 +1394,7 @@ Public Class FormPlot
 
     Private Sub LineWidth_Click(sender As Object, e As EventArgs)
         Dim m As ToolStripMenuItem = sender.OwnerItem
-        Dim htp As Boolean = Me.TopMost
+        Dim wasTopMost As Boolean = Me.TopMost
         Me.TopMost = False
 
         Dim i As Int32 = GetIndex(m)
@@ -1406,17 +1406,17 @@ Public Class FormPlot
                 j = CInt(s)
                 ' Values outside 1 to 72, or equal to the current width, change nothing.
                 If j < 1 Or j > 72 Or j = pens(i).Width Then
-                    Me.TopMost = htp
+                    Me.TopMost = wasTopMost
                     Exit Sub
                 End If
             Catch ex As Exception
-                Me.TopMost = htp
+                Me.TopMost = wasTopMost
                 Exit Sub
             End Try
             pens(i).Width = j
             Plot()
         End If
-        Me.TopMost = htp
+        Me.TopMost = wasTopMost
     End Sub
     ''' <summary>
     ''' Returns the series index of a series menu item: its position among the context-menu items
@@ -1616,25 +1616,25 @@ Public Class FormPlot
     End Sub
 
     Private Sub 名称ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 名称ToolStripMenuItem.Click
-        Dim htp As Boolean = Me.TopMost
+        Dim wasTopMost As Boolean = Me.TopMost
         Me.TopMost = False
         Dim s As String = InputBoxStr("请在下面输入文本", "X轴名称", x_aisName, Me.Font)
         If s <> x_aisName Then
             x_aisName = s
             Plot()
         End If
-        Me.TopMost = htp
+        Me.TopMost = wasTopMost
     End Sub
 
     Private Sub 名称ToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles 名称ToolStripMenuItem1.Click
-        Dim htp As Boolean = Me.TopMost
+        Dim wasTopMost As Boolean = Me.TopMost
         Me.TopMost = False
         Dim s As String = InputBoxStr("请在下面输入文本", "Y轴名称", y_aiName, Me.Font)
         If s <> y_aiName Then
             y_aiName = s
             Plot()
         End If
-        Me.TopMost = htp
+        Me.TopMost = wasTopMost
     End Sub
 
     Private Sub 字体ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 字体ToolStripMenuItem.Click
@@ -1655,7 +1655,7 @@ Public Class FormPlot
     End Sub
 
     Private Sub 文本ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 文本ToolStripMenuItem.Click
-        Dim htp As Boolean = Me.TopMost
+        Dim wasTopMost As Boolean = Me.TopMost
         Me.TopMost = False
         Dim s As String = InputBoxStr("", "标题", TitleName, Me.Font)
         ' Blank or spaces-only input clears the title.
@@ -1664,7 +1664,7 @@ Public Class FormPlot
             TitleName = s
             Plot()
         End If
-        Me.TopMost = htp
+        Me.TopMost = wasTopMost
     End Sub
 
     Private Sub 字体ToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles 字体ToolStripMenuItem2.Click
@@ -1701,7 +1701,7 @@ Public Class FormPlot
     End Sub
 
     Private Sub 间距ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 间距ToolStripMenuItem.Click
-        Dim htp As Boolean = Me.TopMost
+        Dim wasTopMost As Boolean = Me.TopMost
         Me.TopMost = False
         ' The default text is the step between the first two tick values, or empty when there is
         ' only one tick.
@@ -1711,7 +1711,7 @@ Public Class FormPlot
             se = CDbl(s)
         Catch ex As Exception
             MessageBox.Show("输入数据有误:" + ex.Message)
-            Me.TopMost = htp
+            Me.TopMost = wasTopMost
             Exit Sub
         End Try
         ' On False (more than 30 steps) the ticks stay as they were.
@@ -1728,11 +1728,11 @@ Public Class FormPlot
             g.Dispose()
             Plot()
         End If
-        Me.TopMost = htp
+        Me.TopMost = wasTopMost
     End Sub
 
     Private Sub 起始ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 起始ToolStripMenuItem.Click
-        Dim htp As Boolean = Me.TopMost
+        Dim wasTopMost As Boolean = Me.TopMost
         Me.TopMost = False
         Dim s As String = InputBoxStr("输入起始值", "起始", yk(0), Me.Font)
         Dim se As Double = 0
@@ -1740,10 +1740,10 @@ Public Class FormPlot
             se = CDbl(s)
         Catch ex As Exception
             MessageBox.Show("输入数据有误:" + ex.Message)
-            Me.TopMost = htp
+            Me.TopMost = wasTopMost
             Exit Sub
         End Try
-        Me.TopMost = htp
+        Me.TopMost = wasTopMost
         ' Keeps the current step. A start of 0 means automatic placement, and a start above Min_y
         ' is refused.
         If SetCoordinateObj(Max_Y, Min_y, y_Value, yk, If(y_Value.Length > 1, y_Value(1) - y_Value(0), 0), se) Then
@@ -1766,19 +1766,19 @@ Public Class FormPlot
     ''' </summary>
     Private Sub 刻度值ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 刻度值ToolStripMenuItem.Click
         Dim s As String = ""
-        Dim htp As Boolean = Me.TopMost
+        Dim wasTopMost As Boolean = Me.TopMost
         Me.TopMost = False
         Dim s2 As String()
         While True
             s = InputBoxStr("输入" + yk.Length.ToString + "刻度,每个刻度以逗号分隔", "刻度值", s, Me.Font)
             If s = "" Then
-                Me.TopMost = htp
+                Me.TopMost = wasTopMost
                 Exit Sub
             Else
                 s2 = s.Split(",")
                 If s2.Length = yk.Length Then Exit While
                 If MessageBox.Show("必须输入" + yk.Length.ToString + "个刻度,是否重新输入", "输入有误", MessageBoxButtons.YesNo) <> DialogResult.Yes Then
-                    Me.TopMost = htp
+                    Me.TopMost = wasTopMost
                     Exit Sub
                 End If
             End If
@@ -1795,11 +1795,11 @@ Public Class FormPlot
         End While
         g.Dispose()
         Plot()
-        Me.TopMost = htp
+        Me.TopMost = wasTopMost
     End Sub
 
     Private Sub 间距ToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles 间距ToolStripMenuItem1.Click
-        Dim htp As Boolean = Me.TopMost
+        Dim wasTopMost As Boolean = Me.TopMost
         Me.TopMost = False
         Dim s As String = InputBoxStr("输入每个刻度的间隔值", "间隔", If(x_Value.Length > 1, CStr(x_Value(1) - x_Value(0)), ""), Me.Font)
         Dim se As Double = 0
@@ -1807,17 +1807,17 @@ Public Class FormPlot
             se = CDbl(s)
         Catch ex As Exception
             MessageBox.Show("输入数据有误:" + ex.Message)
-            Me.TopMost = htp
+            Me.TopMost = wasTopMost
             Exit Sub
         End Try
-        Me.TopMost = htp
+        Me.TopMost = wasTopMost
         If SetCoordinateObj(Max_X, Min_x, x_Value, xk, se) Then
             Plot()
         End If
     End Sub
 
     Private Sub 起始ToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles 起始ToolStripMenuItem1.Click
-        Dim htp As Boolean = Me.TopMost
+        Dim wasTopMost As Boolean = Me.TopMost
         Me.TopMost = False
         Dim s As String = InputBoxStr("输入起始值", "起始", xk(0), Me.Font)
         Dim se As Double = 0
@@ -1825,10 +1825,10 @@ Public Class FormPlot
             se = CDbl(s)
         Catch ex As Exception
             MessageBox.Show("输入数据有误:" + ex.Message)
-            Me.TopMost = htp
+            Me.TopMost = wasTopMost
             Exit Sub
         End Try
-        Me.TopMost = htp
+        Me.TopMost = wasTopMost
         If SetCoordinateObj(Max_X, Min_x, x_Value, xk, If(x_Value.Length > 1, x_Value(1) - x_Value(0), 0), se) Then
             Plot()
         End If
@@ -1853,19 +1853,19 @@ Public Class FormPlot
     ''' </summary>
     Private Sub 刻度值ToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles 刻度值ToolStripMenuItem1.Click
         Dim s As String = ""
-        Dim htp As Boolean = Me.TopMost
+        Dim wasTopMost As Boolean = Me.TopMost
         Me.TopMost = False
         Dim s2 As String()
         While True
             s = InputBoxStr("输入" + xk.Length.ToString + "刻度,每个刻度以逗号分隔", "刻度值", s, Me.Font)
             If s = "" Then
-                Me.TopMost = htp
+                Me.TopMost = wasTopMost
                 Exit Sub
             Else
                 s2 = s.Split(",")
                 If s2.Length = xk.Length Then Exit While
                 If MessageBox.Show("必须输入" + xk.Length.ToString + "个刻度,是否重新输入", "输入有误", MessageBoxButtons.YesNo) <> DialogResult.Yes Then
-                    Me.TopMost = htp
+                    Me.TopMost = wasTopMost
                     Exit Sub
                 End If
             End If
@@ -1877,7 +1877,7 @@ Public Class FormPlot
             xk(i) = s2(i)
         End While
         Plot()
-        Me.TopMost = htp
+        Me.TopMost = wasTopMost
     End Sub
 
     ''' <summary>
@@ -2110,7 +2110,7 @@ Public Class FormPlot
     ''' clears the default flag so Plot uses the value.
     ''' </summary>
     Private Sub SetPosition(dispcont As String, ByRef h As Object, ByRef a As Double, ByRef Ish As Boolean)
-        Dim htp As Boolean = Me.TopMost
+        Dim wasTopMost As Boolean = Me.TopMost
         Me.TopMost = False
         Dim s As String
         s = InputBoxStr(dispcont, "设置值", a.ToString, Me.Font)
@@ -2121,7 +2121,7 @@ Public Class FormPlot
                 ja = CDbl(s)
             Catch ex As Exception
                 MessageBox.Show("输入数据有误", "出错")
-                Me.TopMost = htp
+                Me.TopMost = wasTopMost
                 Exit Sub
             End Try
             a = ja
@@ -2129,7 +2129,7 @@ Public Class FormPlot
             Ish = False
             Plot()
         End If
-        Me.TopMost = htp
+        Me.TopMost = wasTopMost
     End Sub
 
     Private Sub 设置ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 设置ToolStripMenuItem.Click
