@@ -112,12 +112,12 @@ Public Class FormES
 
         ' AddValueForComboBox takes its box ByRef, so the field goes through a local and is
         ' written back.
-        Dim nnobj As ComboBox = ComboBox_r
-        AddValueForComboBox(nnobj, limitCorrelationR.ToString)
-        ComboBox_r = nnobj
-        nnobj = ComboBox_Error
-        AddValueForComboBox(nnobj, limitSquaredError.ToString)
-        ComboBox_Error = nnobj
+        Dim box As ComboBox = ComboBox_r
+        AddValueForComboBox(box, limitCorrelationR.ToString)
+        ComboBox_r = box
+        box = ComboBox_Error
+        AddValueForComboBox(box, limitSquaredError.ToString)
+        ComboBox_Error = box
 
         ' Must run before the mapFun_ lookups below. mapFun_.Add throws on a duplicate key, so
         ' LoadFun may be called only once per form.
