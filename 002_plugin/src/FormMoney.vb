@@ -21,8 +21,7 @@ Public Class FormMoney
     ''' ties to the even digit, so 0.125 gives 0.12.
     ''' </summary>
     Private Function getValue(ByVal v As Double) As String
-        Dim d As Double = System.Math.Round(v, 2)
-        Return d.ToString
+        Return System.Math.Round(v, 2).ToString
     End Function
     ''' <summary>
     ''' Commas and spaces are stripped first, so "100,0000" reads as 1000000. Zero and negative
