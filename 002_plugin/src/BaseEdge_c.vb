@@ -189,7 +189,7 @@ Public Class BaseEdge_c
         For index As Integer = 0 To vertexCount_ - 1
             v = vertex_(index)
             If Not v.isFixed Then
-                v.getValue(x0_)
+                v.getValue(x0_.x)
                 For j = 0 To v.vertexCount - 1
                     vTemp = x0_.x(j)
                     x0_.x(j) = vTemp + 0.000001

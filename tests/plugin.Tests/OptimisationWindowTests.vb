@@ -371,4 +371,36 @@ Public Class OptimisationWindowTests
             End Try
         End Using
     End Sub
+
+    ''' <summary>Two residuals, vertex 0's value plus twice the first value of vertex 1, and three times its second.</summary>
+    Private Class TwoVertexEdge
+        Inherits Global.plugin.BaseEdge_c
+        Sub New()
+            MyBase.New(2, 2)
+        End Sub
+        Public Overrides Sub calculateError()
+            error_(0) = vertex_(0).value_(0) + 2 * vertex_(1).value_(0)
+            error_(1) = 3 * vertex_(1).value_(1)
+        End Sub
+        Public Function Jacobian(i As Integer) As Double(,)
+            Return jacobian_(i)
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub NumericJacobianOfAVertexPastTheFirstColumn()
+        ' The second vertex's values stand at columns 1 and 2 of the whole problem.
+        Dim v0 As New Global.plugin.BaseVertex_c(1), v1 As New Global.plugin.BaseVertex_c(2)
+        v1.setIndexInJ(1)
+        v1.value_(0) = 5 : v1.value_(1) = 7
+        Dim e As New TwoVertexEdge
+        e.addVertex(0, v0) : e.addVertex(1, v1)
+        Assert.True(e.init())
+        e.calculateError()
+        e.calculateJacobian()
+        Assert.Equal(1.0, e.Jacobian(0)(0, 0), 6) : Assert.Equal(0.0, e.Jacobian(0)(1, 0), 6)
+        Assert.Equal(2.0, e.Jacobian(1)(0, 0), 6) : Assert.Equal(0.0, e.Jacobian(1)(0, 1), 6)
+        Assert.Equal(0.0, e.Jacobian(1)(1, 0), 6) : Assert.Equal(3.0, e.Jacobian(1)(1, 1), 6)
+        Assert.Equal(5.0, v1.value_(0)) : Assert.Equal(7.0, v1.value_(1))
+    End Sub
 End Class
