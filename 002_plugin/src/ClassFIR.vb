@@ -257,11 +257,13 @@ Public Class ClassFitPeak_c ' C语言对应的结构体
     Private Sub Solve(gn As Integer, ln As Integer)
         Dim vS As New FitPeak_s
         vS.er = nlinFitPeakByGaussLorentz(data, gn, ln, limitError, threadNum, seedCount, vS.y0, vS.varGauss, vS.varLorentz)
+        var_.Add(vS)
     End Sub
     Public Sub Run()
         ' Only counts of the form 3n + 1 from 4 up pass, giving n = (i - 1) / 3 peaks; the
         ' defaults 2..10 give n = 1, 2 and 3. Each n is tried with every split of j Gaussian and n
         ' - j Lorentzian peaks.
+        var_ = New List(Of FitPeak_s)
         For i As Integer = minVarNum To maxVarNum
             If i < 4 Or i Mod 3 <> 1 Then Continue For
             ' Here i - 1 is a multiple of 3, so the floating division converts to Integer exactly.

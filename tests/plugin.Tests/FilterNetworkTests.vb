@@ -347,4 +347,24 @@ Public Class FilterNetworkTests
         Assert.Contains("-0.50000000", Cmd.Run("netfunbyantisym([1,2;3,4])"))
         Assert.Contains("仅接收1个参数", Cmd.Run("netfunbylline([1,2],3)"))
     End Sub
+
+    <Fact>
+    Public Sub PeakFitKeepsTheResultOfEachSplit()
+        ' One peak 3·exp(-(x-10)²/4) on a baseline of 0.5, fitted as one Lorentzian and as one Gaussian peak.
+        Dim p As New Global.plugin.ClassFitPeak_c
+        ReDim p.data(20, 1)
+        For x = 0 To 20
+            p.data(x, 0) = x : p.data(x, 1) = 3 * Math.Exp(-(x - 10) ^ 2 / 4) + 0.5
+        Next
+        p.minVarNum = 4 : p.maxVarNum = 4
+        ' The fit runs as the program runs it, with its main window open.
+        Cmd.Main()
+        p.Run()
+        Dim fits = CType(GetType(Global.plugin.ClassFitPeak_c).GetField("var_", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(p), List(Of Global.plugin.FitPeak_s))
+        Assert.Equal(2, fits.Count)
+        Assert.Null(fits(0).varGauss) : Assert.Equal(1, fits(0).varLorentz.GetLength(0))
+        Assert.True(fits(1).er < 0.000001, fits(1).er.ToString)
+        Assert.Equal(3.0, fits(1).varGauss(0, 0), 3) : Assert.Equal(10.0, fits(1).varGauss(0, 1), 3)
+        Assert.Equal(0.5, fits(1).y0, 3)
+    End Sub
 End Class
