@@ -236,7 +236,7 @@ Partial Public Class FormNumber
                     End If
                 Case "data1dsmoothbywinmedian"
                     If n = 2 Then
-                        Call DataSmoothWin(arry(0), arry(1), 0)
+                        Call DataSmoothWin(arry(0), arry(1), 1)
                     Else
                         DispContant("Data1DSmoothByWinMedian只接受2个参数", False)
                         Exit Sub

@@ -87,6 +87,8 @@ Public Class CommandsAtoLTests
         Cmd.Run("s4=dataaddnoise(dp,0)") : NearAll({1, 2, 3, 4}, Cmd.Matrix("s4"))
         ' Whittaker with second differences: (I + D'D) z = y
         Cmd.Run("s5=datasmoothwhittaker1d([1,5,2,6,3],1)") : NearAll({1.875, 3.25, 3.75, 4.25, 3.875}, Cmd.Matrix("s5"))
+        ' window 3, cut at the ends: the median of each window, two values at an end give their mean
+        Cmd.Run("s8=data1dsmoothbywinmedian([1,9,2,8,3],3)") : NearAll({5, 2, 8, 3, 5.5}, Cmd.Matrix("s8"))
         ' Haar: level 1 [(1+3)/r2, (5+7)/r2, (1-3)/r2, (5-7)/r2], level 2 [8, -4, ...]
         Dim r2 = Math.Sqrt(2)
         Cmd.Run("s6=dwthaar([1,3,5,7])") : NearAll({4 / r2, 12 / r2, -2 / r2, -2 / r2}, Cmd.Matrix("s6"))
