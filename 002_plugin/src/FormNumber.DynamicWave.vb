@@ -65,7 +65,7 @@ Partial Public Class FormNumber
         DispContant("第3个参数必须为1*5的矩阵变量", False)
         Exit Sub
 l1:
-        Model1 = tempMath.K1
+        Model1 = tempMath.K1.Clone
 
 
         ' A symbol name is replaced by its first stored value. Functions are separated by commas,

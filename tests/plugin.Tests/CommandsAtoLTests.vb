@@ -253,6 +253,14 @@ Public Class CommandsAtoLTests
         Assert.Contains("JacobianSn只接受2个参数", Cmd.Run("jacobiansn(0.5)"))
     End Sub
 
+    <Fact>
+    Public Sub DynamicWaveLeavesItsModelVariable()
+        ' the run rounds and swaps the model's values for itself; the variable keeps what was typed
+        Cmd.Run("wm2=[10,0,20.4,50,-2]") : Cmd.Run("wt2=[0,1,2]")
+        Cmd.Run("dw2=dynamicwave1d(4,wt2,wm2,""x"",2,0,0,4,0,3)")
+        NearAll({10, 0, 20.4, 50, -2}, Cmd.Matrix("wm2"))
+    End Sub
+
     ' ---- commands f to l ----
 
     <Fact>
