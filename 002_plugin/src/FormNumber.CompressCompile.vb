@@ -114,7 +114,7 @@ Partial Public Class FormNumber
             '解压方式
             If T_Num <> -1 AndAlso SymValue_(T_Num).ArryValue.Count <> 1 Then
                 '第1个参数是向量，与第2个参数一一对应
-                If SymValue_(T_Num).ArryValue.Count <> SymValue_(Tr_Num).ArryValue.Count Then
+                If Tr_Num = -1 OrElse SymValue_(T_Num).ArryValue.Count <> SymValue_(Tr_Num).ArryValue.Count Then
                     DispContant("第1,2个参数向量大小不一致", False)
                     Exit Sub
                 End If

@@ -284,6 +284,15 @@ Public Class CommandsTtoXAndSymbolicTests
     End Sub
 
     <Fact>
+    Public Sub ArchiveUnpackedIntoAVectorOfFolders()
+        Dim src = Temp("pack2.txt"), zip = Temp("pack2.zip")
+        File.WriteAllText(src, "packed")
+        Assert.Contains("[ 1.00000000000000 ]", Cmd.Run("winrarcompress(""" & src & """,""" & zip & """)"))
+        Cmd.Run("wd=symvectorcreate(""" & Temp("o1") & """,""" & Temp("o2") & """)")
+        Assert.Contains("第1,2个参数向量大小不一致", Cmd.Run("winrardecompress(""" & zip & """,wd)"))
+    End Sub
+
+    <Fact>
     Public Sub BigNumbers()
         Assert.Contains("= 121932631112635269", Cmd.Run("bgmul(123456789,987654321)"))
         Assert.Contains("= 15511210043330985984000000", Cmd.Run("bgfactorial(25)"))
