@@ -241,11 +241,12 @@ Partial Public Class FormNumber
             Limit = Mid(Limit, 2, Limit.Length - 1)
         End If
         NB = rx.Length - 1
+        ' # marks a name already replaced, so a later variable named x skips the x of x(0).
         For k = 0 To NB
-            Limit = RegReplace(Limit, "\b" & rx(k) & "\b", "#x(" & k.ToString & ")")
-            Minf = RegReplace(Minf, "\b" & rx(k) & "\b", "x(" & k.ToString & ")")
+            Limit = RegReplace(Limit, "(?<!#)\b" & rx(k) & "\b", "#x(" & k.ToString & ")")
+            Minf = RegReplace(Minf, "(?<!#)\b" & rx(k) & "\b", "#x(" & k.ToString & ")")
         Next
-        Minf = GetShortFunctionExpress(Minf)
+        Minf = GetShortFunctionExpress(Minf.Replace("#", ""))
         Limit = Limit.Replace("#", "")
         temp1 = Limit.Split(",")
         x_temp = ""

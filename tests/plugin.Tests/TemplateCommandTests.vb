@@ -84,6 +84,14 @@ Public Class TemplateCommandTests
     End Sub
 
     <Fact>
+    Public Sub ConstrainedGAWithXListedLast()
+        ' the search above with the names given as y, x: the same point, y first
+        Cmd.Run("[hv,hx]=nlinprogga(""(x-1)^2+(y-2)^2"",""x+y<1,x>0.5"",""y,x"",0,60,200)")
+        Assert.Equal(2.4935, Cmd.Matrix("hv")(0, 0), 2)
+        Assert.Equal(0.5025, Cmd.Matrix("hx")(0, 0), 2) : Assert.Equal(0.499, Cmd.Matrix("hx")(0, 1), 2)
+    End Sub
+
+    <Fact>
     Public Sub MixedIntegerGAAndPSO()
         ' (x-2.3)^2+(n-3.6)^2 with x+n<6, n an integer: n = 4, x = 2 (f = 0.25) beats n = 3,
         ' x = 2.3 (f = 0.36)
