@@ -208,10 +208,10 @@ Partial Public Class FormNumber
                         IsShowNote = CInt(reg.Match(IniInformation).Value) = 1
                     End If
 
-                    '注释前景色
-                    reg = New Regex("(?<=noteforecolor:).+")
+                    '注释背景色
+                    reg = New Regex("(?<=noteback:).+")
                     If reg.IsMatch(IniInformation) Then
-                        RichTextBox_Note.ForeColor = Color.FromArgb(reg.Match(IniInformation).Value)
+                        RichTextBox_Note.BackColor = Color.FromArgb(reg.Match(IniInformation).Value)
                     End If
 
                     '注释宽度

@@ -183,4 +183,18 @@ Public Class CommandTests
         f.TempFileNumber = 128
         f.Close()
     End Sub
+
+    <Fact>
+    Public Sub NoteBackgroundReadBackAfterARestart()
+        Dim f As New Global.plugin.FormNumber
+        f.Show()
+        Dim given = f.RichTextBox_Note.BackColor
+        f.RichTextBox_Note.BackColor = Color.Yellow
+        f.Close()
+        f = New Global.plugin.FormNumber
+        f.Show()
+        Assert.Equal(Color.Yellow.ToArgb, f.RichTextBox_Note.BackColor.ToArgb)
+        f.RichTextBox_Note.BackColor = given
+        f.Close()
+    End Sub
 End Class
