@@ -208,7 +208,7 @@ Partial Public Class FormFun
                     DataX(I, k) = -Data(I, k2) * DataY(I)
                 Next
                 Index(k) = k2
-                Solve2(f, Index, Index2, x_n, RetM, RetN, LL, B2)
+                Solve2(f, Index, Index2, x_n, RetM, RetN, LL, B2, Data)
                 If IsStop Then Exit For
             Next
         Else
@@ -264,7 +264,7 @@ Partial Public Class FormFun
     ''' Like Solve, but for the rational form. Columns 1..retM-1 are numerator terms and retM..n are
     ''' denominator terms, so it is scored with GetR22.
     ''' </summary>
-    Private Sub Solve2(ByRef f() As String, ByRef Index() As Integer, ByRef IndexX() As Integer, ByRef n As Integer, ByRef retM As Integer, ByRef RetN As Integer, ByRef LL(,) As Double, ByRef B2() As Double)
+    Private Sub Solve2(ByRef f() As String, ByRef Index() As Integer, ByRef IndexX() As Integer, ByRef n As Integer, ByRef retM As Integer, ByRef RetN As Integer, ByRef LL(,) As Double, ByRef B2() As Double, ByRef Data(,) As Double)
         Dim i, j, k As Integer
         Dim R2 As Double
         Dim EError As Double
@@ -299,7 +299,7 @@ Partial Public Class FormFun
         If IsStop Then Exit Sub
 
         ShowNN += 1
-        R2 = GetR22(DataS, n, retM, RetN, EError)
+        R2 = GetR22(DataS, n, retM, RetN, EError, Data, Index)
 
 
         If Double.IsNaN(R2) Or Double.IsInfinity(R2) Then Exit Sub
@@ -588,7 +588,7 @@ Partial Public Class FormFun
     ''' Evaluates y = (x0 + Σ numerator terms)/TmpD. Dividing a denominator column (−h·y) by y
     ''' recovers −h, so TmpD = 1 + Σ b·h.
     ''' </summary>
-    Private Function GetR22(ByRef x() As Double, ByRef n As Integer, ByRef ret_m As Integer, ByRef RetN As Integer, ByRef Error2 As Double) As Double
+    Private Function GetR22(ByRef x() As Double, ByRef n As Integer, ByRef ret_m As Integer, ByRef RetN As Integer, ByRef Error2 As Double, ByRef Data(,) As Double, ByRef Index() As Integer) As Double
         Dim tRet, tf, tg, Tmp, TmpD, Tmp2, TmpM, TmoY, TmoY2 As Double
         Dim i, j, M As Integer
 
@@ -603,10 +603,10 @@ Partial Public Class FormFun
             Next
             TmpD = 1
             For j = ret_m To n    '多项式方程的情况
-                ' When y is zero the term cannot be recovered by dividing by y.
+                ' With y zero the term cannot be recovered by dividing by y, so h is read from Data.
                 If DataY(i) = 0 Then
                     If DataX(i, j) = 0 Then
-                        TmpD -= x(j)
+                        TmpD += Data(i, Index(j)) * x(j)
                     Else
                         ' NaN makes the caller reject this candidate.
                         Return Double.NaN
