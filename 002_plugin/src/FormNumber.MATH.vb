@@ -460,22 +460,21 @@ Partial Public Class FormNumber
         ' The running integral starts at 0 in the first slot. With a single sample, both results
         ' are 0.
         If isSum Then
-            Dim x(0) As Double
-            ReDim x(num2)
+            Dim x(num2, 0) As Double
             For i = 1 To num2
                 ' Trapezoid rule, with the halving applied once at the end. For example, x = 0,1,2
                 ' and y = 0,2,2 give (1*2 + 1*4) / 2 = 3. Samples are taken in row-major order,
                 ' and a decreasing x gives a negative area.
                 sum += (x_arry(i) - x_arry(i - 1)) * (y_Arry(i) + y_Arry(i - 1))
-                x(i) = sum / 2
+                x(i, 0) = sum / 2
             Next
-            ShowMatrix(x, 0)
+            ShowMatrix(x, name_)
         Else
             For i = 1 To num2
                 sum += (x_arry(i) - x_arry(i - 1)) * (y_Arry(i) + y_Arry(i - 1))
             Next
             sum = sum / 2
-            ShowMatrix(sum, 0)
+            ShowMatrix(sum, name_)
         End If
     End Sub
 

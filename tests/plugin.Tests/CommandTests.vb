@@ -197,4 +197,18 @@ Public Class CommandTests
         f.RichTextBox_Note.BackColor = given
         f.Close()
     End Sub
+
+    <Fact>
+    Public Sub IntegralShownUnderTheGivenName()
+        Dim f = Cmd.Main()
+        Cmd.Run("ix=[0,1,2]") : Cmd.Run("iy=[0,2,2]")
+        Dim integral = GetType(Global.plugin.FormNumber).GetMethod("IntegralData", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        ' trapezoids (0+2)/2 and (2+2)/2: 1, then 3 in all
+        integral.Invoke(f, New Object() {"ix", "iy", "", "ia", False})
+        Assert.Equal(3, Cmd.Matrix("ia")(0, 0))
+        integral.Invoke(f, New Object() {"ix", "iy", "", "ib", True})
+        Assert.Equal({0.0, 1, 3}, Cmd.Matrix("ib").Cast(Of Double).ToArray)
+        Assert.Equal({0.0, 2, 2}, Cmd.Matrix("iy").Cast(Of Double).ToArray)
+        f.RichTextBox_math1.Clear()
+    End Sub
 End Class
