@@ -167,13 +167,14 @@ Partial Public Class FormNumber
             residualExprs(N2) = Reg_Integral_0.Replace(residualExprs(N2), AddressOf IntegralFunctionReplace)
             For i = 0 To ArryX.Length - 1
                 ' The \b boundaries stop a name like "a" from matching inside "max".
-                residualExprs(N2) = RegReplace(residualExprs(N2), "\b" & ArryX(i) & "\b", "x(" & i.ToString() & ")")
+                ' # marks a name already replaced, so a later variable named x skips the x of x(0).
+                residualExprs(N2) = RegReplace(residualExprs(N2), "(?<!#)\b" & ArryX(i) & "\b", "#x(" & i.ToString() & ")")
             Next
         End While
         N2 = residualExprs.Length - 1
 
         For i = 0 To N2
-            residualExprs(i) = GetShortFunctionExpress(residualExprs(i))
+            residualExprs(i) = GetShortFunctionExpress(residualExprs(i).Replace("#", ""))
         Next
 
         ' N2 now holds the last variable index. It sizes the initial-value block and fills @n.
@@ -474,11 +475,11 @@ Partial Public Class FormNumber
             f = (RegReplace(f, "\b" & Arrya(i) & "\b", ("Datak(i," + (i).ToString + ")")))
         Next
         For i = 0 To ArryX.Length - 1
-            f = (RegReplace(f, ("\b" + (ArryX(i) + "\b")), ("x(" + (i).ToString + ")")))
+            f = (RegReplace(f, ("(?<!#)\b" + (ArryX(i) + "\b")), ("#x(" + (i).ToString + ")")))
         Next
         ' The residual is f minus the observed value, which sits in the column after the a values.
         f = (f + ("-Datak(i," + (Arrya.Length).ToString + ")"))
-        f = GetShortFunctionExpress(f)
+        f = GetShortFunctionExpress(f.Replace("#", ""))
 
         N2 = MinX0.Length - 1
         ' The Datak literal is shortened before the initial-value lines are appended to it.

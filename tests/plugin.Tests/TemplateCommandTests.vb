@@ -149,6 +149,11 @@ Public Class TemplateCommandTests
         ' one unknown and no start value: a random start, and the lower bound -10000 still holds
         Cmd.Run("ns=nlinsolvega(""u+3"",""u"")")
         Assert.Equal(-3, Cmd.Matrix("ns")(0, 0), 3)
+        ' unknowns given as y, x: the x of the x(0) put in for y stays as it is
+        Cmd.Run("nt=nlinsolvega(""x-2,y+x-5"",""y,x"")")
+        Assert.InRange(Cmd.Matrix("nt")(0, 0), 2.9, 3.1) : Assert.InRange(Cmd.Matrix("nt")(0, 1), 1.9, 2.1)
+        Cmd.Run("nu=nlinfitga(""x*t+y"",""y,x"",""t"",y,x)")
+        Assert.InRange(Cmd.Matrix("nu")(0, 0), 0.75, 1.35) : Assert.InRange(Cmd.Matrix("nu")(0, 1), 1.89, 2.09)
         Assert.Contains("nlinFitPSO函数只接受5-16个参数", Cmd.Run("nlinfitpso(""a*x+b"",""a,b"",""x"",y)"))
     End Sub
 
