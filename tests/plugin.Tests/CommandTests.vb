@@ -183,4 +183,32 @@ Public Class CommandTests
         f.TempFileNumber = 128
         f.Close()
     End Sub
+
+    <Fact>
+    Public Sub NoteBackgroundReadBackAfterARestart()
+        Dim f As New Global.plugin.FormNumber
+        f.Show()
+        Dim given = f.RichTextBox_Note.BackColor
+        f.RichTextBox_Note.BackColor = Color.Yellow
+        f.Close()
+        f = New Global.plugin.FormNumber
+        f.Show()
+        Assert.Equal(Color.Yellow.ToArgb, f.RichTextBox_Note.BackColor.ToArgb)
+        f.RichTextBox_Note.BackColor = given
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub IntegralShownUnderTheGivenName()
+        Dim f = Cmd.Main()
+        Cmd.Run("ix=[0,1,2]") : Cmd.Run("iy=[0,2,2]")
+        Dim integral = GetType(Global.plugin.FormNumber).GetMethod("IntegralData", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        ' trapezoids (0+2)/2 and (2+2)/2: 1, then 3 in all
+        integral.Invoke(f, New Object() {"ix", "iy", "", "ia", False})
+        Assert.Equal(3, Cmd.Matrix("ia")(0, 0))
+        integral.Invoke(f, New Object() {"ix", "iy", "", "ib", True})
+        Assert.Equal({0.0, 1, 3}, Cmd.Matrix("ib").Cast(Of Double).ToArray)
+        Assert.Equal({0.0, 2, 2}, Cmd.Matrix("iy").Cast(Of Double).ToArray)
+        f.RichTextBox_math1.Clear()
+    End Sub
 End Class

@@ -84,6 +84,14 @@ Public Class TemplateCommandTests
     End Sub
 
     <Fact>
+    Public Sub ConstrainedGAWithXListedLast()
+        ' the search above with the names given as y, x: the same point, y first
+        Cmd.Run("[hv,hx]=nlinprogga(""(x-1)^2+(y-2)^2"",""x+y<1,x>0.5"",""y,x"",0,60,200)")
+        Assert.Equal(2.4935, Cmd.Matrix("hv")(0, 0), 2)
+        Assert.Equal(0.5025, Cmd.Matrix("hx")(0, 0), 2) : Assert.Equal(0.499, Cmd.Matrix("hx")(0, 1), 2)
+    End Sub
+
+    <Fact>
     Public Sub MixedIntegerGAAndPSO()
         ' (x-2.3)^2+(n-3.6)^2 with x+n<6, n an integer: n = 4, x = 2 (f = 0.25) beats n = 3,
         ' x = 2.3 (f = 0.36)
@@ -141,6 +149,11 @@ Public Class TemplateCommandTests
         ' one unknown and no start value: a random start, and the lower bound -10000 still holds
         Cmd.Run("ns=nlinsolvega(""u+3"",""u"")")
         Assert.Equal(-3, Cmd.Matrix("ns")(0, 0), 3)
+        ' unknowns given as y, x: the x of the x(0) put in for y stays as it is
+        Cmd.Run("nt=nlinsolvega(""x-2,y+x-5"",""y,x"")")
+        Assert.InRange(Cmd.Matrix("nt")(0, 0), 2.9, 3.1) : Assert.InRange(Cmd.Matrix("nt")(0, 1), 1.9, 2.1)
+        Cmd.Run("nu=nlinfitga(""x*t+y"",""y,x"",""t"",y,x)")
+        Assert.InRange(Cmd.Matrix("nu")(0, 0), 0.75, 1.35) : Assert.InRange(Cmd.Matrix("nu")(0, 1), 1.89, 2.09)
         Assert.Contains("nlinFitPSO函数只接受5-16个参数", Cmd.Run("nlinfitpso(""a*x+b"",""a,b"",""x"",y)"))
     End Sub
 
