@@ -257,8 +257,7 @@ Public Class FormDescription
                 For Each m As Object In reg.Matches(str)
                     Dim s As String = m.Value
                     s = s.Replace(" ", "")
-                    Dim i As Integer = s.IndexOf(":")
-                    pro = New WebProxy(Mid(s, 1, i), CInt(Mid(s, i + 2, s.Length - i - 1)))
+                    pro = New WebProxy(s)
                     isOK = IsNew(pro)
                 Next
             End If
@@ -271,8 +270,7 @@ Public Class FormDescription
                 If (reg.IsMatch(strProxy)) Then
                     strProxy = reg.Match(strProxy).Value
                     strProxy = strProxy.Replace(" ", "")
-                    Dim i As Integer = strProxy.IndexOf(":")
-                    pro = New WebProxy(Mid(strProxy, 1, i), CInt(Mid(strProxy, i + 2, strProxy.Length - i - 1)))
+                    pro = New WebProxy(strProxy)
                     isOK = IsNew(pro)
                     If (isOK) Then
                         My.Computer.FileSystem.WriteAllText(strPath, strProxy, False, Encoding.UTF8)

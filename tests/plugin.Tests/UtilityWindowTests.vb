@@ -491,6 +491,66 @@ Public Class UtilityWindowTests
         End Try
     End Sub
 
+    ' ---------- 关于程序: the update check through a proxy typed with its scheme ----------
+    <Fact>
+    Public Sub UpdateCheckTakesProxyWithScheme()
+        ' The proxy is a peer on loopback that answers every request with a page that lists no
+        ' newer version.
+        Dim proxy As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        proxy.Start()
+        Dim port = CType(proxy.LocalEndpoint, Net.IPEndPoint).Port
+        Dim peer = Threading.Tasks.Task.Run(Sub()
+                                                Try
+                                                    While True
+                                                        Using c = proxy.AcceptTcpClient()
+                                                            Dim s = c.GetStream
+                                                            Dim req As New Text.StringBuilder
+                                                            Dim b(4095) As Byte
+                                                            Do
+                                                                Dim k = s.Read(b, 0, b.Length)
+                                                                If k <= 0 Then Exit Do
+                                                                req.Append(Text.Encoding.ASCII.GetString(b, 0, k))
+                                                            Loop Until req.ToString.Contains(vbCrLf & vbCrLf)
+                                                            Dim body = "<html>no download</html>"
+                                                            Dim r = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Length: " & body.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf & body)
+                                                            s.Write(r, 0, r.Length)
+                                                        End Using
+                                                    End While
+                                                Catch ex As Exception
+                                                End Try
+                                            End Sub)
+        Dim ini = Cmd.Main().ApplicationDirectoryName & "proxy.ini"
+        Dim kept = If(File.Exists(ini), File.ReadAllText(ini), Nothing)
+        File.Delete(ini)
+        Dim f = Cmd.Open(Of Global.plugin.FormDescription)(Cmd.Main().关于程序ToolStripMenuItem)
+        Try
+            ' Set a proxy: yes; then the proxy, typed with its scheme.
+            Dim typed = Answer("http://127.0.0.1:" & port)
+            Dim answers = Function(w As Form) As Boolean
+                              Dim yes = w.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
+                              If yes Is Nothing Then Return typed(w)
+                              yes.PerformClick()
+                              Return True
+                          End Function
+            Using dl As New Dialogs(answers)
+                Raise(f.LinkLabel3, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(f.LinkLabel3.Links(0)))
+                Assert.Contains("当前已经是最新版本", dl.Texts.Last)
+            End Using
+            Assert.Equal("http://127.0.0.1:" & port, File.ReadAllText(ini))
+            ' Once saved, the proxy is read back from proxy.ini.
+            Using dl As New Dialogs()
+                Raise(f.LinkLabel3, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(f.LinkLabel3.Links(0)))
+                Assert.Contains("当前已经是最新版本", dl.Texts.Last)
+            End Using
+        Finally
+            f.Close()
+            proxy.Stop()
+            peer.Wait(2000)
+            File.Delete(ini)
+            If kept IsNot Nothing Then File.WriteAllText(ini, kept)
+        End Try
+    End Sub
+
     ' ---------- 文本查找替换: find and replace in the text box ----------
     <Fact>
     Public Sub FindAndReplaceInText()
