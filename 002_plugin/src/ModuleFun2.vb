@@ -1365,12 +1365,14 @@ Public Module ModuleFun2
             resp = v.GetResponse
             st = resp.GetResponseStream
             If st.CanRead = False Then
+                resp.Close()
                 Return New KeyValuePair(Of String, Byte())("无返回数据", Nothing)
             End If
 
             m = New MemoryStream
             ' CopyTo reads until the server ends the stream, so the body has no size limit here.
             st.CopyTo(m)
+            resp.Close()
 
             Return New KeyValuePair(Of String, Byte())("", m.ToArray)
         Catch ex As Exception

@@ -491,6 +491,59 @@ Public Class UtilityWindowTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Starts a server on 127.0.0.1 that answers each request with reply after delay ms and counts
+    ''' the requests in count; the caller closes it.
+    ''' </summary>
+    Private Shared Function Serve(reply As String, delay As Integer, count As Action) As Net.HttpListener
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        Dim server As New Net.HttpListener()
+        server.Prefixes.Add("http://127.0.0.1:" & port & "/")
+        server.Start()
+        Dim handle As AsyncCallback = Nothing
+        handle = Sub(ar)
+                     Try
+                         Dim c = server.EndGetContext(ar)
+                         server.BeginGetContext(handle, Nothing)
+                         count()
+                         Threading.Thread.Sleep(delay)
+                         Dim b = Text.Encoding.UTF8.GetBytes(reply)
+                         c.Response.OutputStream.Write(b, 0, b.Length)
+                         c.Response.Close()
+                     Catch ex As Exception
+                     End Try
+                 End Sub
+        server.BeginGetContext(handle, Nothing)
+        Return server
+    End Function
+
+    ' ---------- 网络调试: repeated HTTP requests, each answered with an empty body ----------
+    <Fact>
+    Public Sub NetworkRepeatsHttpGetWithEmptyReplies()
+        Dim n = 0
+        Dim server = Serve("", 0, Sub() Threading.Interlocked.Increment(n))
+        Dim f = Cmd.Open(Of Global.plugin.FormWeb)(Cmd.Main().ToolStripMenuItem_web)
+        Try
+            ' GET, 1000ms, five tries, results appended.
+            f.ComboBox_Method.SelectedIndex = 0
+            f.ComboBox_time.SelectedIndex = 4
+            f.ComboBox_tryNum.SelectedIndex = 1
+            f.CheckBox_append.Checked = True
+            f.RichTextBox_input.Text = ""
+            f.ComboBox_links.Text = server.Prefixes.First
+            f.Button_run.PerformClick()
+            Assert.True(WaitFor(Function() f.Label_disp.Text = "结束执行"))
+            Assert.Equal(5, n)
+            Assert.Equal(5, f.RichTextBox_res.Text.Split({"成功"}, StringSplitOptions.None).Length - 1)
+        Finally
+            f.Close()
+            server.Close()
+        End Try
+    End Sub
+
     ' ---------- 关于程序: the update check through a proxy typed with its scheme ----------
     <Fact>
     Public Sub UpdateCheckTakesProxyWithScheme()
