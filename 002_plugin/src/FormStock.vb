@@ -68,9 +68,9 @@ Public Class FormStock
         Dim updateDay As Integer = NumericUpDown_updateDayNum.Value
         Dim dtToday As DateTime = Now()
         ' Data sources are tried in order; the next one is used only if the previous one returns
-        ' False.
-        If st.GetAllStockRealTimeData(GetStockDataType_E.XinLang1_E) = False Then
-            If st.GetAllStockRealTimeData(GetStockDataType_E.XinLang2_E) = False Then
+        ' False and stop has not been asked for.
+        If st.GetAllStockRealTimeData(GetStockDataType_E.XinLang1_E) = False AndAlso IsStop() = False Then
+            If st.GetAllStockRealTimeData(GetStockDataType_E.XinLang2_E) = False AndAlso IsStop() = False Then
                 If st.GetDataBySouHu(dtToday, dtToday) = False Then
                     SetProBarHide()
                     SetStop(False)

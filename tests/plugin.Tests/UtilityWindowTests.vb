@@ -544,6 +544,27 @@ Public Class UtilityWindowTests
         End Try
     End Sub
 
+    ' ---------- 股票观察: stop while the first data source is fetched ----------
+    <Fact>
+    Public Sub StockUpdateStopsBeforeTheNextSource()
+        ' Every source answers empty, after 300 ms: without stop each one is tried in turn.
+        Dim n = 0
+        Dim server = Serve("", 300, Sub() Threading.Interlocked.Increment(n))
+        Global.plugin.My.Settings.StockServer = server.Prefixes.First
+        Dim f = Cmd.Open(Of Global.plugin.FormStock)(Cmd.Main().ToolStripMenuItem16)
+        Try
+            f.TabControl_Stock.SelectedTab = f.TabPage2
+            f.Button_updateStart.PerformClick()
+            f.Button_updateStop.PerformClick()
+            Assert.True(WaitFor(Function() Not f.IsRun()))
+            Assert.Equal(1, n)
+        Finally
+            f.Close()
+            Global.plugin.My.Settings.StockServer = ""
+            server.Close()
+        End Try
+    End Sub
+
     ' ---------- 关于程序: the update check through a proxy typed with its scheme ----------
     <Fact>
     Public Sub UpdateCheckTakesProxyWithScheme()
