@@ -491,6 +491,140 @@ Public Class UtilityWindowTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Starts a server on 127.0.0.1 that answers each request with reply after delay ms and counts
+    ''' the requests in count; the caller closes it.
+    ''' </summary>
+    Private Shared Function Serve(reply As String, delay As Integer, count As Action) As Net.HttpListener
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        Dim server As New Net.HttpListener()
+        server.Prefixes.Add("http://127.0.0.1:" & port & "/")
+        server.Start()
+        Dim handle As AsyncCallback = Nothing
+        handle = Sub(ar)
+                     Try
+                         Dim c = server.EndGetContext(ar)
+                         server.BeginGetContext(handle, Nothing)
+                         count()
+                         Threading.Thread.Sleep(delay)
+                         Dim b = Text.Encoding.UTF8.GetBytes(reply)
+                         c.Response.OutputStream.Write(b, 0, b.Length)
+                         c.Response.Close()
+                     Catch ex As Exception
+                     End Try
+                 End Sub
+        server.BeginGetContext(handle, Nothing)
+        Return server
+    End Function
+
+    ' ---------- 网络调试: repeated HTTP requests, each answered with an empty body ----------
+    <Fact>
+    Public Sub NetworkRepeatsHttpGetWithEmptyReplies()
+        Dim n = 0
+        Dim server = Serve("", 0, Sub() Threading.Interlocked.Increment(n))
+        Dim f = Cmd.Open(Of Global.plugin.FormWeb)(Cmd.Main().ToolStripMenuItem_web)
+        Try
+            ' GET, 1000ms, five tries, results appended.
+            f.ComboBox_Method.SelectedIndex = 0
+            f.ComboBox_time.SelectedIndex = 4
+            f.ComboBox_tryNum.SelectedIndex = 1
+            f.CheckBox_append.Checked = True
+            f.RichTextBox_input.Text = ""
+            f.ComboBox_links.Text = server.Prefixes.First
+            f.Button_run.PerformClick()
+            Assert.True(WaitFor(Function() f.Label_disp.Text = "结束执行"))
+            Assert.Equal(5, n)
+            Assert.Equal(5, f.RichTextBox_res.Text.Split({"成功"}, StringSplitOptions.None).Length - 1)
+        Finally
+            f.Close()
+            server.Close()
+        End Try
+    End Sub
+
+    ' ---------- 股票观察: stop while the first data source is fetched ----------
+    <Fact>
+    Public Sub StockUpdateStopsBeforeTheNextSource()
+        ' Every source answers empty, after 300 ms: without stop each one is tried in turn.
+        Dim n = 0
+        Dim server = Serve("", 300, Sub() Threading.Interlocked.Increment(n))
+        Global.plugin.My.Settings.StockServer = server.Prefixes.First
+        Dim f = Cmd.Open(Of Global.plugin.FormStock)(Cmd.Main().ToolStripMenuItem16)
+        Try
+            f.TabControl_Stock.SelectedTab = f.TabPage2
+            f.Button_updateStart.PerformClick()
+            f.Button_updateStop.PerformClick()
+            Assert.True(WaitFor(Function() Not f.IsRun()))
+            Assert.Equal(1, n)
+        Finally
+            f.Close()
+            Global.plugin.My.Settings.StockServer = ""
+            server.Close()
+        End Try
+    End Sub
+
+    ' ---------- 关于程序: the update check through a proxy typed with its scheme ----------
+    <Fact>
+    Public Sub UpdateCheckTakesProxyWithScheme()
+        ' The proxy is a peer on loopback that answers every request with a page that lists no
+        ' newer version.
+        Dim proxy As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        proxy.Start()
+        Dim port = CType(proxy.LocalEndpoint, Net.IPEndPoint).Port
+        Dim peer = Threading.Tasks.Task.Run(Sub()
+                                                Try
+                                                    While True
+                                                        Using c = proxy.AcceptTcpClient()
+                                                            Dim s = c.GetStream
+                                                            Dim req As New Text.StringBuilder
+                                                            Dim b(4095) As Byte
+                                                            Do
+                                                                Dim k = s.Read(b, 0, b.Length)
+                                                                If k <= 0 Then Exit Do
+                                                                req.Append(Text.Encoding.ASCII.GetString(b, 0, k))
+                                                            Loop Until req.ToString.Contains(vbCrLf & vbCrLf)
+                                                            Dim body = "<html>no download</html>"
+                                                            Dim r = Text.Encoding.ASCII.GetBytes("HTTP/1.1 200 OK" & vbCrLf & "Content-Length: " & body.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf & body)
+                                                            s.Write(r, 0, r.Length)
+                                                        End Using
+                                                    End While
+                                                Catch ex As Exception
+                                                End Try
+                                            End Sub)
+        Dim ini = Cmd.Main().ApplicationDirectoryName & "proxy.ini"
+        Dim kept = If(File.Exists(ini), File.ReadAllText(ini), Nothing)
+        File.Delete(ini)
+        Dim f = Cmd.Open(Of Global.plugin.FormDescription)(Cmd.Main().关于程序ToolStripMenuItem)
+        Try
+            ' Set a proxy: yes; then the proxy, typed with its scheme.
+            Dim typed = Answer("http://127.0.0.1:" & port)
+            Dim answers = Function(w As Form) As Boolean
+                              Dim yes = w.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
+                              If yes Is Nothing Then Return typed(w)
+                              yes.PerformClick()
+                              Return True
+                          End Function
+            Using dl As New Dialogs(answers)
+                Raise(f.LinkLabel3, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(f.LinkLabel3.Links(0)))
+                Assert.Contains("当前已经是最新版本", dl.Texts.Last)
+            End Using
+            Assert.Equal("http://127.0.0.1:" & port, File.ReadAllText(ini))
+            ' Once saved, the proxy is read back from proxy.ini.
+            Using dl As New Dialogs()
+                Raise(f.LinkLabel3, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(f.LinkLabel3.Links(0)))
+                Assert.Contains("当前已经是最新版本", dl.Texts.Last)
+            End Using
+        Finally
+            f.Close()
+            proxy.Stop()
+            peer.Wait(2000)
+            File.Delete(ini)
+            If kept IsNot Nothing Then File.WriteAllText(ini, kept)
+        End Try
+    End Sub
+
     ' ---------- 文本查找替换: find and replace in the text box ----------
     <Fact>
     Public Sub FindAndReplaceInText()
