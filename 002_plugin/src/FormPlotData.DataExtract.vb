@@ -355,7 +355,8 @@ label_mouse:
     Private Sub 获取ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles 获取ToolStripMenuItem.Click
         Me.PictureBox_obj.Image.Dispose()
         GC.Collect()
-        Me.PictureBox_obj.Image = New Bitmap(Me.BitTemp2)
+        Me.BitTemp = New Bitmap(Me.BitTemp2)
+        Me.PictureBox_obj.Image = Me.BitTemp
 
         ' The local names are crossed: Saturation_Weight0 holds the hue weight and Hue_Weight0 the
         ' saturation weight. The restore at the end maps each back to its own field, so edit both

@@ -302,6 +302,12 @@ Public Class StatisticsDataWindowTests
                 f.导入数据ToolStripMenuItem.PerformClick()
             End Using
             Assert.Equal({"1,4", "2,5", "3,6"}, f.ListView_data.Items.Cast(Of ListViewItem).Skip(n).Select(Function(it) it.SubItems(1).Text & "," & it.SubItems(2).Text))
+            ' After 获取, the origin-based export writes each y up from the image's bottom edge.
+            IO.File.Delete(path & ".txt")
+            Using d As New Dialogs(pick)
+                f.ToolStripMenuItem15.PerformClick()
+            End Using
+            Assert.Contains("y = [ " & String.Join(",", f.ListView_data.Items.Cast(Of ListViewItem).Select(Function(it) 100 - CInt(it.SubItems(2).Text))) & " ];", IO.File.ReadAllText(path & ".txt"))
         Finally
             f.Close()
             IO.File.Delete(path)
