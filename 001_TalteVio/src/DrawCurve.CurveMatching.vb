@@ -30,11 +30,12 @@ Partial Public Class DrawCurve
         End If
         Dim j, NxLength, NyLength As Integer
         Dim NewY As Double
-        ' Single-element x arrays mean both curves use Lines(0).x, so y is copied index for index.
-        If l.x.Length = 1 And l2.x.Length = 1 Then
+        ' Empty or single-element x arrays mean both curves use Lines(0).x, so y is copied index
+        ' for index.
+        If l.x.Length <= 1 And l2.x.Length <= 1 Then
             Dim l1 As ClassLine = Lines(0)
             ' When TimeAddLong is nonzero, only the first TimeAddIndex points are processed.
-            If TimeAddLong = 0 Then NxLength = l2.x.Length - 1 Else NxLength = TimeAddIndex - 1
+            If TimeAddLong = 0 Then NxLength = l1.x.Length - 1 Else NxLength = TimeAddIndex - 1
             For Index = 0 To NxLength
                 If l1.x(Index) >= Min And l1.x(Index) <= Max Then l2.y(Index) = l.y(Index)
             Next

@@ -353,6 +353,27 @@ Public Class StatisticsDataWindowTests
     End Sub
 
     <Fact>
+    Public Sub CurveMatchCopiesTheSelectionOfASharedXCurve()
+        ' ploty gives both curves the x of its first argument; matching 曲线2 to 曲线1 over the
+        ' selection x 1..3 copies the three y values there.
+        Cmd.Run("mx=[0,1,2,3,4]")
+        Cmd.Run("ma=[1,2,3,4,5]")
+        Cmd.Run("mb=[0,0,0,0,0]")
+        Cmd.Run("ploty(mx,ma,mb)")
+        Dim p = Application.OpenForms.OfType(Of Global.plugin.二维绘图).Last
+        Try
+            Dim d = p.DrawCurve1
+            Dim menu = CType(GetType(TalteVio.DrawCurve).GetProperty("曲线ToolStripMenuItem", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(d), ToolStripMenuItem)
+            Dim area = menu.DropDownItems.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = "曲线2").DropDownItems.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = "选区")
+            d.SelectArea = {Nothing, New TalteVio.ClassSelect With {.A = 3, .B = 1}}
+            area.DropDownItems.OfType(Of ToolStripMenuItem).SelectMany(Function(i) i.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(i) i.Text = "曲线1").PerformClick()
+            Assert.Equal({0.0, 2, 3, 4, 0}, d.Lines(2).y)
+        Finally
+            p.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SpecimenViewShowsCylinderAndPoints()
         Cmd.Run("cy=[0,0,0,1,2]")
         Cmd.Run("pts=[0,0,0;0.5,0,1;0,0.5,2]")
