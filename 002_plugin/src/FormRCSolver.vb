@@ -650,7 +650,7 @@ L1:
         ListBox_Tip.Hide()
         RichTextBox_code.Focus()
         RichTextBox_code.SelectionLength = 0
-        RichTextBox_code.SelectionStart = vPopi_ + vPopLen_
+        RichTextBox_code.SelectionStart = vPopi_ + CStr(ListBox_Tip.SelectedItem).Length
     End Sub
 
     Private Sub ListBox_Tip_KeyDown(sender As Object, e As KeyEventArgs) Handles ListBox_Tip.KeyDown

@@ -12,4 +12,28 @@ Public Class WindowTests
         f.Close()
     End Sub
 
+    <Fact>
+    Public Sub TipListPutsTheCaretAfterTheChosenWord()
+        ' "Re" typed in the code box of either window; "ReDim " picked from its tip list replaces
+        ' it, and the caret stands after that word and its space.
+        Dim check = Sub(f As Form, box As RichTextBox, tip As ListBox)
+                        Try
+                            box.Text = "Re"
+                            box.SelectionStart = 2
+                            f.GetType.GetMethod("Pop", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, Nothing)
+                            Dim word = tip.Items.Cast(Of String).First(Function(w) w.EndsWith(" "))
+                            tip.SelectedItem = word
+                            GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tip, {EventArgs.Empty})
+                            Assert.Equal(word, box.Text)
+                            Assert.Equal(word.Length, box.SelectionStart)
+                        Finally
+                            f.Close()
+                        End Try
+                    End Sub
+        Dim r = Cmd.Open(Of Global.plugin.FormRCSolver)(Cmd.Main().ToolStripButton_randSolver)
+        check(r, r.RichTextBox_code, r.ListBox_Tip)
+        Dim s = Cmd.Open(Of Global.plugin.FormSpecialFit)(Cmd.Main().ToolStripButton_SpecilFit)
+        check(s, s.RichTextBox_Code, s.ListBox_Tip)
+    End Sub
+
 End Class
