@@ -427,7 +427,7 @@ Indent:
         ListBox_Tip.Hide()
         RichTextBox_Code.Focus()
         RichTextBox_Code.SelectionLength = 0
-        RichTextBox_Code.SelectionStart = Pop_i + Pop_Len
+        RichTextBox_Code.SelectionStart = Pop_i + CStr(ListBox_Tip.SelectedItem).Length
     End Sub
     ''' <summary>
     ''' Enter, Right or Space accepts the item, and Up and Down wrap around the ends. Any other key
