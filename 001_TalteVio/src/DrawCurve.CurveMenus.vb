@@ -705,9 +705,9 @@ Partial Public Class DrawCurve
         ' other menus. Name now holds that key.
         For Each t3 As ToolStripMenuItem In 曲线ToolStripMenuItem.DropDownItems
             If t3.ToolTipText <> Name Then
-                ' In every other curve's menu, item 8's ninth sub-item lists the curves by the
+                ' In every other curve's menu, item 8's item 11 (匹配) lists the curves by the
                 ' same key. The curve's own menu is skipped.
-                For Each t4 As ToolStripMenuItem In CType(CType(t3.DropDownItems(8), ToolStripMenuItem).DropDownItems(9), ToolStripMenuItem).DropDownItems
+                For Each t4 As ToolStripMenuItem In CType(CType(t3.DropDownItems(8), ToolStripMenuItem).DropDownItems(11), ToolStripMenuItem).DropDownItems
                     If t4.ToolTipText = Name Then
                         t4.Text = Line.Name
                         Exit For

@@ -313,10 +313,10 @@ Public    Function Data_Is_Incremental(ByRef x As Double()) As Boolean
 
         For i = 0 To n
             f1 = 曲线ToolStripMenuItem.DropDownItems(i)
-            ' Menu items are reached by fixed positions (item 8, then its item 9). Reordering the
-            ' curve menu breaks this path.
+            ' Menu items are reached by fixed positions (item 8 选区, then its item 11 匹配).
+            ' Reordering the curve menu breaks this path.
             f1 = f1.DropDownItems(8)
-            f1 = f1.DropDownItems(9)
+            f1 = f1.DropDownItems(11)
             ' Each curve's submenu lists every other curve. With 3 curves, each one gets 2
             ' entries.
             For p = 0 To n

@@ -366,7 +366,7 @@ Public Class StatisticsDataWindowTests
             Dim menu = CType(GetType(TalteVio.DrawCurve).GetProperty("曲线ToolStripMenuItem", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(d), ToolStripMenuItem)
             Dim area = menu.DropDownItems.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = "曲线2").DropDownItems.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = "选区")
             d.SelectArea = {Nothing, New TalteVio.ClassSelect With {.A = 3, .B = 1}}
-            area.DropDownItems.OfType(Of ToolStripMenuItem).SelectMany(Function(i) i.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(i) i.Text = "曲线1").PerformClick()
+            area.DropDownItems.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = "匹配").DropDownItems.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = "曲线1").PerformClick()
             Assert.Equal({0.0, 2, 3, 4, 0}, d.Lines(2).y)
         Finally
             p.Close()
