@@ -302,6 +302,12 @@ Public Class StatisticsDataWindowTests
                 f.导入数据ToolStripMenuItem.PerformClick()
             End Using
             Assert.Equal({"1,4", "2,5", "3,6"}, f.ListView_data.Items.Cast(Of ListViewItem).Skip(n).Select(Function(it) it.SubItems(1).Text & "," & it.SubItems(2).Text))
+            ' After 获取, the origin-based export writes each y up from the image's bottom edge.
+            IO.File.Delete(path & ".txt")
+            Using d As New Dialogs(pick)
+                f.ToolStripMenuItem15.PerformClick()
+            End Using
+            Assert.Contains("y = [ " & String.Join(",", f.ListView_data.Items.Cast(Of ListViewItem).Select(Function(it) 100 - CInt(it.SubItems(2).Text))) & " ];", IO.File.ReadAllText(path & ".txt"))
         Finally
             f.Close()
             IO.File.Delete(path)
@@ -343,6 +349,27 @@ Public Class StatisticsDataWindowTests
             Assert.All(b.BarY_X_Witdh, Sub(w) Assert.Equal(0.008, w, 12))
         Finally
             b.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CurveMatchCopiesTheSelectionOfASharedXCurve()
+        ' ploty gives both curves the x of its first argument; matching 曲线2 to 曲线1 over the
+        ' selection x 1..3 copies the three y values there.
+        Cmd.Run("mx=[0,1,2,3,4]")
+        Cmd.Run("ma=[1,2,3,4,5]")
+        Cmd.Run("mb=[0,0,0,0,0]")
+        Cmd.Run("ploty(mx,ma,mb)")
+        Dim p = Application.OpenForms.OfType(Of Global.plugin.二维绘图).Last
+        Try
+            Dim d = p.DrawCurve1
+            Dim menu = CType(GetType(TalteVio.DrawCurve).GetProperty("曲线ToolStripMenuItem", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(d), ToolStripMenuItem)
+            Dim area = menu.DropDownItems.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = "曲线2").DropDownItems.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = "选区")
+            d.SelectArea = {Nothing, New TalteVio.ClassSelect With {.A = 3, .B = 1}}
+            area.DropDownItems.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = "匹配").DropDownItems.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = "曲线1").PerformClick()
+            Assert.Equal({0.0, 2, 3, 4, 0}, d.Lines(2).y)
+        Finally
+            p.Close()
         End Try
     End Sub
 
