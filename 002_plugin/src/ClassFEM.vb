@@ -207,6 +207,7 @@ Public Class ClassFEM
                 If StartIndex(j) = 1 Then
                     k = LIndex(j) - (j - 1)
                     P(j) -= L(k) * U(1)
+                    L(k) = 0
                 End If
             Next
         End If

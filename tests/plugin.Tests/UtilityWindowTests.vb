@@ -119,6 +119,19 @@ Public Class UtilityWindowTests
             For Each el In CType(Field(f, "Element"), Global.plugin.Class_FEM_Element())
                 Assert.Equal({0.001, 1, 1, 0.5}, {el.Strain_X, el.Stress_X, el.StressMisses, el.StressMaxShear}.Select(Function(v) Math.Round(v, 9)))
             Next
+            ' The same stretch given as displacements, ux = 0.001·x at every node (node 2 sits beside
+            ' the held node 1): node 1 stays held and the strain is the same.
+            File.WriteAllText(Path.Combine(d, "u.txt"), "1,1,0,0" & vbLf & "1,1,1,0" & vbLf & "1,4,0,0" & vbLf & "1,2,0,0.001" & vbLf & "1,5,0,0.001" & vbLf & "1,3,0,0.002" & vbLf & "1,6,0,0.002" & vbLf)
+            Using dl As New Dialogs(PickFile(Path.Combine(d, "u.txt")))
+                f.TabControl1.SelectedIndex = 0
+                f.Button_ImportLoad.PerformClick()
+                f.Button_Run.PerformClick()
+                Assert.Equal(1, dl.Texts.Count)
+            End Using
+            For Each n In CType(Field(f, "Node"), Global.plugin.Class_FEM_Node())
+                Assert.Equal(n.x * 0.001, n.Ux, 9)
+                Assert.Equal(-0.00025 * n.y, n.Uy, 9)
+            Next
             ' A thickness still being typed ("1e", which the filter keeps) is refused, not converted.
             Using dl As New Dialogs()
                 f.TabControl1.SelectedIndex = 0
