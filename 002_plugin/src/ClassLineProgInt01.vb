@@ -110,7 +110,7 @@ Public Class ClassLineProgInt01
     End Function
     ''' <summary>
     ''' Inserts into minFun_ kept in ascending weight order. FindBestValue and Adjust rely on this
-    ''' order.
+    ''' order; Solve's exhaustive search appends its terms of weight 0 after it.
     ''' </summary>
     Private Sub AddFun(ByRef f As LineProgInt01_Element_c, v As Double)
         If minFun_.Count = 0 Then
@@ -563,7 +563,7 @@ Public Class ClassLineProgInt01
     Private Function FindBestValue(startIndex As Integer, ByRef currentValue As Double) As Boolean
         Dim current As LineProgInt01_Element_c = minFun_(startIndex).Key
         Dim cv As Double = currentValue + minFun_(startIndex).Value
-        ' All weights are positive, so cost only grows with depth. A node already at or above the
+        ' No weight is negative, so cost never falls with depth. A node already at or above the
         ' best cannot lead to a better result.
         If cv >= bestMinY_ Then
             Return False
@@ -680,6 +680,11 @@ Public Class ClassLineProgInt01
         ' Fewer than 12 variables: exhaustive branch-and-bound. Otherwise: numeric optimiser
         ' followed by greedy tightening.
         If vecAllVar_.Count < 12 Then
+            ' A free variable outside the cost joins last, as a term of weight 0, so the search sets it
+            ' too, after the cost terms alone.
+            For Each it As LineProgInt01_Element_c In vecAllVar_
+                If Not it.fixed AndAlso Not minFun_.Exists(Function(kv) kv.Key Is it OrElse kv.Key Is it.pair) Then minFun_.Add(New KeyValuePair(Of LineProgInt01_Element_c, Double)(it, 0))
+            Next
             count_ = 0
             bestMinY_ = Double.MaxValue
             For i = 0 To minFun_.Count - 1

@@ -170,6 +170,22 @@ Public Class OptimisationWindowTests
     End Sub
 
     <Fact>
+    Public Sub ZeroOneProgramSetsVariablesOutsideTheCost()
+        ' Min x1 with x2 + x3 + x4 = 2 (and the sum of all four <= 4): x1 stays 0 and two of the
+        ' three variables that cost nothing are 1.
+        Cmd.Run("lpc=[1,0,0,0]")
+        Cmd.Run("lpal=[1,1,1,1]")
+        Cmd.Run("lpbl=[4]")
+        Cmd.Run("lpae=[0,1,1,1]")
+        Cmd.Run("lpbe=[2]")
+        Assert.DoesNotContain("当前约束下无解", Cmd.Run("[lpv,lpx]=lineprog01(lpc,lpal,lpbl,lpae,lpbe)"))
+        Assert.Equal(0.0, Cmd.Matrix("lpv")(0, 0))
+        Dim x = Global.plugin.ModuleFun.CopyArry2DTo1D(Cmd.Matrix("lpx"))
+        Assert.Equal(0.0, x(0))
+        Assert.Equal(2.0, x(1) + x(2) + x(3))
+    End Sub
+
+    <Fact>
     Public Sub RegularOptimiserFitsTypedData()
         Cmd.Run("sfxy=[0,1;1,3;2,5;3,7;4,9]")
         Dim f = Cmd.Open(Of Global.plugin.FormSpecialFit)(Cmd.Main().ToolStripButton_SpecilFit)
