@@ -120,14 +120,15 @@ Partial Public Class FormMesh
         Next
 
         ' Index 0 is the plain-solid entry added by RadioButton_DispElement_CheckedChanged, so no
-        ' variable lookup is done for it.
-        If RadioButton_DispElement.Checked AndAlso ComboBox_DispVar.SelectedIndex <> 0 Then
+        ' variable lookup is done for it. A slice is coloured by its elements' variable of the
+        ' chosen name in node mode too.
+        If ComboBox_DispVar.SelectedIndex <> 0 Then
             Element4DispVar = -1
             Element6DispVar = -1
             For Each odd1 In ListView_Set.SelectedItems
                 p = FindSetPartIndex(odd1.SubItems(1).Text)
 
-                If Abs(p.SetType) = 4 Then
+                If RadioButton_DispElement.Checked AndAlso Abs(p.SetType) = 4 Then
 
                     For k = 0 To Element4VarN - 1
                         If Element4VarName(k).ToLower = SetName Then
@@ -140,7 +141,7 @@ Partial Public Class FormMesh
                         MessageBox.Show("四面体集合【" + p.Name + "】没有【" + ComboBox_DispVar.SelectedItem + "】变量")
                         Exit Sub
                     End If
-                ElseIf Abs(p.SetType) = 6 Then
+                ElseIf RadioButton_DispElement.Checked AndAlso Abs(p.SetType) = 6 Then
                     For k = 0 To Element6VarN - 1
                         If Element6VarName(k).ToLower = SetName Then
                             Element6DispVar = k + 3
