@@ -1344,7 +1344,7 @@ Public Class ClassSparse
                 error_x = Math.Sqrt(error_x)
                 i = j + 1 : H(i, j) = error_x
                 If error_x <= 1.0E-16 Or j = m0 Then
-                    For C = 1 To m0 : H(i, C) = 0.0 : Next
+                    For C = i To m0 : H(i, C) = 0.0 : Next
                     Exit For
                 End If
                 For C = 0 To n

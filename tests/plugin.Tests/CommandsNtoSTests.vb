@@ -297,6 +297,15 @@ Public Class CommandsNtoSTests
     End Sub
 
     <Fact>
+    Public Sub SparseGmresRestartTakesTheBestPointOfItsKrylovSpace()
+        ' GMRES(2) from 0 on [[4,1,0],[2,5,1],[0,1,3]] x = [1;2;3]: one restart gives the x in
+        ' span{b, A·b} with the least residual, (25293/148054, 11448/74027, 140489/148054)
+        Cmd.Run("sgm=solvesparsegmres(sparsecreate([4,1,0;2,5,1;0,1,3]),[1;2;3],[0;0;0],2,1e-16,1)")
+        Dim x = Cmd.Matrix("sgm")
+        Assert.Equal(25293 / 148054, x(0, 0), 9) : Assert.Equal(11448 / 74027, x(1, 0), 9) : Assert.Equal(140489 / 148054, x(2, 0), 9)
+    End Sub
+
+    <Fact>
     Public Sub KdTreeRadiusPointShorterThanTheTree()
         Cmd.Run("krt=kdtreecreate([0,0;1,1;2,0])")
         Assert.Contains("第2个参数有误", Cmd.Run("kdtreesearchradius(krt,[1],2)"))
