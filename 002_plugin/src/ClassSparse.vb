@@ -1128,7 +1128,7 @@ Public Class ClassSparse
                     X1(i) = 1 : Dg(i) = -1
                 End If
             Else
-                AB = 0
+                AB = 0 : A = 0
                 Do While PM1 IsNot Nothing
                     If PM1.j = i Then
                         A = PM1.Value

@@ -306,6 +306,14 @@ Public Class CommandsNtoSTests
     End Sub
 
     <Fact>
+    Public Sub SparseSorSolvesARowWithoutADiagonal()
+        ' row 2 has no diagonal: x = (-0.25, 0.5, 0.5)
+        Cmd.Run("sso=solvesparsesor(sparsecreate([4,2,4;0,0,-2;-2,2,3]),[2;-1;3],[0;0;0],1000,1e-16,1)")
+        Dim x = Cmd.Matrix("sso")
+        Assert.Equal(-0.25, x(0, 0), 6) : Assert.Equal(0.5, x(1, 0), 6) : Assert.Equal(0.5, x(2, 0), 6)
+    End Sub
+
+    <Fact>
     Public Sub KdTreeRadiusPointShorterThanTheTree()
         Cmd.Run("krt=kdtreecreate([0,0;1,1;2,0])")
         Assert.Contains("第2个参数有误", Cmd.Run("kdtreesearchradius(krt,[1],2)"))
