@@ -1182,8 +1182,8 @@ Public Class ClassSparse
         Return 1
     End Function
     ''' <summary>
-    ''' Each pass moves X along r by Beta = ‖Aᵀr‖ / ‖A·Aᵀr‖. The residual is measured at the top of
-    ''' a pass, so the update made in the last pass is never measured or returned.
+    ''' Each pass moves X along Aᵀr by Beta = ‖Aᵀr‖² / ‖A·Aᵀr‖². The residual is measured at the top
+    ''' of a pass, so the update made in the last pass is never measured or returned.
     ''' </summary>
     Public Function SolveLineEquation_RNSD(ByRef B() As Double, ByRef X() As Double, ByRef LoopSuma As Integer, ByRef Error_ As Double, ByRef Findi As Integer) As Integer
         Dim Xsb(n) As Double, r(n) As Double, Q(n) As Double, P(n) As Double
@@ -1213,9 +1213,9 @@ Public Class ClassSparse
                 Beta = Beta + P(i) * P(i)
                 Error_xk = Error_xk + Q(i) * Q(i)
             Next
-            Beta = Math.Sqrt(Beta / Error_xk)
+            Beta = Beta / Error_xk
             For i = 0 To n
-                Xsb(i) += Beta * r(i)
+                Xsb(i) += Beta * P(i)
             Next
             index += 1
         Loop

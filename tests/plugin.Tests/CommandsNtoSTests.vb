@@ -314,6 +314,14 @@ Public Class CommandsNtoSTests
     End Sub
 
     <Fact>
+    Public Sub SparseRnsdSolvesANonSymmetricSystem()
+        ' A·Aᵀ = 5·I, so one step along Aᵀr reaches x = (-0.6, 0.8)
+        Cmd.Run("srn=solvesparsernsd(sparsecreate([1,2;-2,1]),[1;2])")
+        Dim x = Cmd.Matrix("srn")
+        Assert.Equal(-0.6, x(0, 0), 12) : Assert.Equal(0.8, x(1, 0), 12)
+    End Sub
+
+    <Fact>
     Public Sub KdTreeRadiusPointShorterThanTheTree()
         Cmd.Run("krt=kdtreecreate([0,0;1,1;2,0])")
         Assert.Contains("第2个参数有误", Cmd.Run("kdtreesearchradius(krt,[1],2)"))
