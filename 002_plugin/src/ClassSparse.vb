@@ -749,7 +749,7 @@ Public Class ClassSparse
             For i = 0 To n
                 RP(i) = Y(i)
             Next
-            NLoop = NLoop + 1
+            NLoop = NLoop + 1 : kesu = kesu + 1
         Loop
 
         ' X1 is free now and is reused for A·X.

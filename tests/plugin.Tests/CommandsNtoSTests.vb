@@ -322,6 +322,15 @@ Public Class CommandsNtoSTests
     End Sub
 
     <Fact>
+    Public Sub SparseGpbicgCountsItsPasses()
+        ' a 3x3 system needs more than the first pass; the answer is (0.22, 0.12, 0.96)
+        Dim r = Cmd.Run("sgp=solvesparsegpbicg(sparsecreate([4,1,0;2,5,1;0,1,3]),[1;2;3],[0;0;0],100,1e-16,0,1)")
+        Assert.Matches("迭代次数:[1-9] ", r)
+        Dim x = Cmd.Matrix("sgp")
+        Assert.Equal(0.22, x(0, 0), 12) : Assert.Equal(0.12, x(1, 0), 12) : Assert.Equal(0.96, x(2, 0), 12)
+    End Sub
+
+    <Fact>
     Public Sub KdTreeRadiusPointShorterThanTheTree()
         Cmd.Run("krt=kdtreecreate([0,0;1,1;2,0])")
         Assert.Contains("第2个参数有误", Cmd.Run("kdtreesearchradius(krt,[1],2)"))
