@@ -749,7 +749,7 @@ Public Class ClassSparse
             For i = 0 To n
                 RP(i) = Y(i)
             Next
-            NLoop = NLoop + 1
+            NLoop = NLoop + 1 : kesu = kesu + 1
         Loop
 
         ' X1 is free now and is reused for A·X.
@@ -1128,7 +1128,7 @@ Public Class ClassSparse
                     X1(i) = 1 : Dg(i) = -1
                 End If
             Else
-                AB = 0
+                AB = 0 : A = 0
                 Do While PM1 IsNot Nothing
                     If PM1.j = i Then
                         A = PM1.Value
@@ -1182,8 +1182,8 @@ Public Class ClassSparse
         Return 1
     End Function
     ''' <summary>
-    ''' Each pass moves X along r by Beta = ‖Aᵀr‖ / ‖A·Aᵀr‖. The residual is measured at the top of
-    ''' a pass, so the update made in the last pass is never measured or returned.
+    ''' Each pass moves X along Aᵀr by Beta = ‖Aᵀr‖² / ‖A·Aᵀr‖². The residual is measured at the top
+    ''' of a pass, so the update made in the last pass is never measured or returned.
     ''' </summary>
     Public Function SolveLineEquation_RNSD(ByRef B() As Double, ByRef X() As Double, ByRef LoopSuma As Integer, ByRef Error_ As Double, ByRef Findi As Integer) As Integer
         Dim Xsb(n) As Double, r(n) As Double, Q(n) As Double, P(n) As Double
@@ -1213,9 +1213,9 @@ Public Class ClassSparse
                 Beta = Beta + P(i) * P(i)
                 Error_xk = Error_xk + Q(i) * Q(i)
             Next
-            Beta = Math.Sqrt(Beta / Error_xk)
+            Beta = Beta / Error_xk
             For i = 0 To n
-                Xsb(i) += Beta * r(i)
+                Xsb(i) += Beta * P(i)
             Next
             index += 1
         Loop
@@ -1344,7 +1344,7 @@ Public Class ClassSparse
                 error_x = Math.Sqrt(error_x)
                 i = j + 1 : H(i, j) = error_x
                 If error_x <= 1.0E-16 Or j = m0 Then
-                    For C = 1 To m0 : H(i, C) = 0.0 : Next
+                    For C = i To m0 : H(i, C) = 0.0 : Next
                     Exit For
                 End If
                 For C = 0 To n

@@ -297,6 +297,40 @@ Public Class CommandsNtoSTests
     End Sub
 
     <Fact>
+    Public Sub SparseGmresRestartTakesTheBestPointOfItsKrylovSpace()
+        ' GMRES(2) from 0 on [[4,1,0],[2,5,1],[0,1,3]] x = [1;2;3]: one restart gives the x in
+        ' span{b, A·b} with the least residual, (25293/148054, 11448/74027, 140489/148054)
+        Cmd.Run("sgm=solvesparsegmres(sparsecreate([4,1,0;2,5,1;0,1,3]),[1;2;3],[0;0;0],2,1e-16,1)")
+        Dim x = Cmd.Matrix("sgm")
+        Assert.Equal(25293 / 148054, x(0, 0), 9) : Assert.Equal(11448 / 74027, x(1, 0), 9) : Assert.Equal(140489 / 148054, x(2, 0), 9)
+    End Sub
+
+    <Fact>
+    Public Sub SparseSorSolvesARowWithoutADiagonal()
+        ' row 2 has no diagonal: x = (-0.25, 0.5, 0.5)
+        Cmd.Run("sso=solvesparsesor(sparsecreate([4,2,4;0,0,-2;-2,2,3]),[2;-1;3],[0;0;0],1000,1e-16,1)")
+        Dim x = Cmd.Matrix("sso")
+        Assert.Equal(-0.25, x(0, 0), 6) : Assert.Equal(0.5, x(1, 0), 6) : Assert.Equal(0.5, x(2, 0), 6)
+    End Sub
+
+    <Fact>
+    Public Sub SparseRnsdSolvesANonSymmetricSystem()
+        ' A·Aᵀ = 5·I, so one step along Aᵀr reaches x = (-0.6, 0.8)
+        Cmd.Run("srn=solvesparsernsd(sparsecreate([1,2;-2,1]),[1;2])")
+        Dim x = Cmd.Matrix("srn")
+        Assert.Equal(-0.6, x(0, 0), 12) : Assert.Equal(0.8, x(1, 0), 12)
+    End Sub
+
+    <Fact>
+    Public Sub SparseGpbicgCountsItsPasses()
+        ' a 3x3 system needs more than the first pass; the answer is (0.22, 0.12, 0.96)
+        Dim r = Cmd.Run("sgp=solvesparsegpbicg(sparsecreate([4,1,0;2,5,1;0,1,3]),[1;2;3],[0;0;0],100,1e-16,0,1)")
+        Assert.Matches("迭代次数:[1-9] ", r)
+        Dim x = Cmd.Matrix("sgp")
+        Assert.Equal(0.22, x(0, 0), 12) : Assert.Equal(0.12, x(1, 0), 12) : Assert.Equal(0.96, x(2, 0), 12)
+    End Sub
+
+    <Fact>
     Public Sub KdTreeRadiusPointShorterThanTheTree()
         Cmd.Run("krt=kdtreecreate([0,0;1,1;2,0])")
         Assert.Contains("第2个参数有误", Cmd.Run("kdtreesearchradius(krt,[1],2)"))
