@@ -9,6 +9,7 @@ Public Class ClassSymInit
     Public xCount As Integer = 0
 
     Private regPower As New System.Text.RegularExpressions.Regex("[a-z\d\._#]+\^[a-z\d\._#]+")
+    Private regMod As New System.Text.RegularExpressions.Regex("^[^%]+%[^\*%]+")
     ''' <summary>
     ''' Checks only the shape of the formula. Numbers and names become "0" and every operator
     ''' becomes "+", and the text must then collapse to a single "0". An empty string returns False.
@@ -453,8 +454,8 @@ Public Class ClassSymInit
     End Function
 
     ''' <summary>
-    ''' Builds one term without "+": powers first, then the "*"-separated factors, with the
-    ''' "/"-marked ones as divisors.
+    ''' Builds one term without "+": powers first, then remainders, then the "*"-separated
+    ''' factors, with the "/"-marked ones as divisors.
     ''' </summary>
     Public Function getValue2(ByRef s As String) As ClassSymVar '不带额外函数的分析
 
@@ -462,6 +463,9 @@ Public Class ClassSymInit
         ' because the groups are already reduced.
         Do While regPower.IsMatch(s)
             s = regPower.Replace(s, AddressOf rep2)
+        Loop
+        Do While regMod.IsMatch(s)
+            s = regMod.Replace(s, AddressOf rep3)
         Loop
 
         Dim m(0) As Boolean
@@ -561,6 +565,26 @@ Public Class ClassSymInit
         v4.x(1) = getV(k2)
         v4.Norm()
         Return AddVar(v4)
+    End Function
+
+    ''' <summary>
+    ''' Splits at the first "%" into dividend and divisor. "%" binds as "*" and "/" do, from the
+    ''' left, so the dividend is all the text before it: "a*b%c" gives (a*b)%c.
+    ''' </summary>
+    Public Function rep3(ByVal m As System.Text.RegularExpressions.Match) As String
+        Dim s As String = m.Value
+        Dim pos As Integer = s.IndexOf("%")
+        Dim k As String = Mid(s, 1, pos)
+        Dim k2 As String = Mid(s, pos + 2, m.Length - (pos + 1))
+
+        Dim v6 As New ClassSymVar
+        v6.d = 1
+        v6.type = 6
+        ReDim v6.x(1)
+        v6.x(0) = getValue2(k)
+        v6.x(1) = getV(k2)
+        v6.Norm()
+        Return AddVar(v6)
     End Function
     ''' <summary>
     ''' e and pi become numbers, and a placeholder name returns its stored tree. Any other token

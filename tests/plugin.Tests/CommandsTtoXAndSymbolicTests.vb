@@ -339,6 +339,21 @@ Public Class CommandsTtoXAndSymbolicTests
         Assert.Contains("SymMatrixReplace仅接收1+2n个变量", Cmd.Run("symmatrixreplace(""x"",""x"")"))
     End Sub
 
+    ''' <summary>The tree of the formula f with x set to x0: its value.</summary>
+    Private Shared Function SymTreeAt(f As Global.plugin.ClassSymVar, x0 As Double) As Double
+        f.ReplaceDouble("x", x0)
+        Assert.Equal(CByte(0), f.type)
+        Return f.d
+    End Function
+
+    <Fact>
+    Public Sub SymbolicTreeTakesRemainders()
+        ' "%" as "*" and "/", from the left: 2*4%3+1 = 3, 10%4*3 = 6
+        Assert.Equal(3.0, SymTreeAt(New Global.plugin.ClassSymInit().getValue("x*2%3+1"), 4))
+        Assert.Equal(6.0, SymTreeAt(New Global.plugin.ClassSymInit().getValue("10%4*x"), 3))
+        Assert.Equal("x%3", New Global.plugin.ClassSymInit().getValue("x%3").express)
+    End Sub
+
     <Fact>
     Public Sub RationalFunctionFitted()
         ' y = (1 + 2x)/(1 + 0.5x) at x = 1..6.
