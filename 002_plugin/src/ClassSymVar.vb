@@ -2860,16 +2860,20 @@ Fine:
         End If
     End Function
     Sub expressType6()
+        ' Both operands are printed with their own coefficients, as a function's argument is, so
+        ' (2*a)%3 and a%3 get different keys.
+        Dim y As String = getVarStr(Me.x(1))
+        If Me.x(1).type <> 0 And Me.x(1).d <> 1 Then y = "(" & Me.x(1).express & ")"
         If Me.x(0).type = 0 Then
             If Me.x(0).d >= 0 Then
-                Me.expressoNOd = Me.x(0).express & "%" & getVarStr(Me.x(1))
+                Me.expressoNOd = Me.x(0).express & "%" & y
             Else
-                Me.expressoNOd = "(" & Me.x(0).express & ")%" & getVarStr(Me.x(1))
+                Me.expressoNOd = "(" & Me.x(0).express & ")%" & y
             End If
-        ElseIf (Me.x(0).type = 2 Or Me.x(0).type = 3 Or Me.x(0).type = 4 Or Me.x(0).type = 5 Or Me.x(0).type = 6) Then
-            Me.expressoNOd = "(" & Me.x(0).expressoNOd & ")%" & getVarStr(Me.x(1))
+        ElseIf (Me.x(0).type = 2 Or Me.x(0).type = 3 Or Me.x(0).type = 4 Or Me.x(0).type = 5 Or Me.x(0).type = 6) Or Me.x(0).d <> 1 Then
+            Me.expressoNOd = "(" & Me.x(0).express & ")%" & y
         Else
-            Me.expressoNOd = Me.x(0).expressoNOd & "%" & getVarStr(Me.x(1))
+            Me.expressoNOd = Me.x(0).expressoNOd & "%" & y
         End If
         Me.getExpress()
         ' For a remainder, expressoNOd includes the coefficient.

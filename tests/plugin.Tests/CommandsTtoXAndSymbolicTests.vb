@@ -352,6 +352,8 @@ Public Class CommandsTtoXAndSymbolicTests
         Assert.Equal(3.0, SymTreeAt(New Global.plugin.ClassSymInit().getValue("x*2%3+1"), 4))
         Assert.Equal(6.0, SymTreeAt(New Global.plugin.ClassSymInit().getValue("10%4*x"), 3))
         Assert.Equal("x%3", New Global.plugin.ClassSymInit().getValue("x%3").express)
+        ' (2*x)%3 and x%3 are no like terms: 4%3+2%3 = 3
+        Assert.Equal(3.0, SymTreeAt(New Global.plugin.ClassSymInit().getValue("2*x%3+x%3"), 2))
     End Sub
 
     <Fact>
