@@ -2334,7 +2334,7 @@ Fine:
                 u.x(1) = Me.x(0).Copy
                 u.Norm()
                 Return u
-            Case 20 'sign
+            Case 19, 20 'round&sign
                 Return Me.Zero
             Case 21 'sin
                 u = New ClassSymVar
@@ -2380,7 +2380,7 @@ Fine:
                 u.x(0) = Me.One
                 u.x(1) = l
                 u.Norm()
-            Case 25 'tanh  1-tanh(x)^2
+            Case 25, 41 'tanh&coth  1-tanh(x)^2, 1-coth(x)^2
                 l = New ClassSymVar
                 l.type = 5
                 l.d = -1
@@ -2634,6 +2634,109 @@ Fine:
                 u.x(1) = p
                 u.Norm()
                 Return u
+            Case 37 'asech  -1/(x*sqrt(1 - x^2))
+                p = New ClassSymVar
+                p.type = 2
+                p.d = 1
+                ReDim p.x(1)
+                p.x(0) = Me.One
+                p.x(1) = Me.Square(-1)
+                p.Norm()
+
+                l = New ClassSymVar
+                l.d = 1
+                l.type = 23
+                l.x(0) = p
+                l.Norm()
+
+                p = New ClassSymVar
+                p.d = 1
+                p.type = 3
+                ReDim p.x(1)
+                p.x(0) = Me.x(0).Copy
+                p.x(1) = l
+                p.Norm()
+
+                u = New ClassSymVar
+                u.d = -Me.d
+                u.type = 4
+                ReDim u.x(1)
+                u.x(0) = z
+                u.x(1) = p
+                u.Norm()
+                Return u
+            Case 38 'acsch  -1/(x^2*sqrt(1 + x^(-2)))
+                p = New ClassSymVar
+                p.d = 1
+                p.type = 2
+                ReDim p.x(1)
+                p.x(0) = Me.One
+                Dim p16 As New ClassSymVar
+                p16.d = 1
+                p16.type = 4
+                ReDim p16.x(1)
+                p16.x(0) = Me.One
+                p16.x(1) = Me.Square(1)
+                p16.Norm()
+                p.x(1) = p16
+                p.Norm()
+
+                l = New ClassSymVar
+                l.d = 1
+                l.type = 23
+                l.x(0) = p
+                l.Norm()
+
+                p = New ClassSymVar
+                p.d = 1
+                p.type = 3
+                ReDim p.x(1)
+                p.x(0) = Me.Square(1)
+                p.x(1) = l
+                p.Norm()
+
+                u = New ClassSymVar
+                u.d = -Me.d
+                u.type = 4
+                ReDim u.x(1)
+                u.x(0) = z
+                u.x(1) = p
+                u.Norm()
+                Return u
+            Case 39 'sech
+                'd/dx sech(x) = -tanh(x)/cosh(x)
+                u = New ClassSymVar
+                u.type = 4
+                u.d = -1
+                ReDim u.x(1)
+                u.x(0) = New ClassSymVar
+                u.x(0).x(0) = Me.x(0).Copy
+                u.x(0).d = 1
+                u.x(0).type = 25
+                u.x(0).Norm()
+                u.x(1) = New ClassSymVar
+                u.x(1).x(0) = Me.x(0).Copy
+                u.x(1).d = 1
+                u.x(1).type = 15
+                u.x(1).Norm()
+                u.Norm()
+            Case 40 'csch
+                'd/dx csch(x) = -coth(x)/sinh(x)
+                u = New ClassSymVar
+                u.type = 4
+                u.d = -1
+                ReDim u.x(1)
+                u.x(0) = New ClassSymVar
+                u.x(0).x(0) = Me.x(0).Copy
+                u.x(0).d = 1
+                u.x(0).type = 41
+                u.x(0).Norm()
+                u.x(1) = New ClassSymVar
+                u.x(1).x(0) = Me.x(0).Copy
+                u.x(1).d = 1
+                u.x(1).type = 22
+                u.x(1).Norm()
+                u.Norm()
             Case 51 'erf
                 'erf'=2/sqrt(pi)*exp(-x^2)
                 u = New ClassSymVar

@@ -356,6 +356,27 @@ Public Class CommandsTtoXAndSymbolicTests
         Assert.Equal(3.0, SymTreeAt(New Global.plugin.ClassSymInit().getValue("2*x%3+x%3"), 2))
     End Sub
 
+    ''' <summary>The derivative by x of the function of type code t at u = 2*x, at x = x0.</summary>
+    Private Shared Function SymTreeDiffAt(t As Byte, x0 As Double) As Double
+        Dim f As New Global.plugin.ClassSymVar With {.type = t, .d = 1}
+        f.x(0) = New Global.plugin.ClassSymInit().getValue("2*x")
+        f.Norm()
+        Return SymTreeAt(f.Diff("x"), x0)
+    End Function
+
+    <Fact>
+    Public Sub SymbolicTreeDerivativesOfHyperbolicFunctions()
+        ' u = 2*x, du/dx = 2; at x = 0.3, u = 0.6, and acsch also at x = -0.3
+        Dim u = 0.6
+        Assert.Equal(-2 / Math.Sinh(u) ^ 2, SymTreeDiffAt(41, 0.3), 10) ' coth
+        Assert.Equal(-2 * Math.Tanh(u) / Math.Cosh(u), SymTreeDiffAt(39, 0.3), 10) ' sech
+        Assert.Equal(-2 * Math.Cosh(u) / Math.Sinh(u) ^ 2, SymTreeDiffAt(40, 0.3), 10) ' csch
+        Assert.Equal(-2 / (u * Math.Sqrt(1 - u * u)), SymTreeDiffAt(37, 0.3), 10) ' asech
+        Assert.Equal(-2 / (u * Math.Sqrt(1 + u * u)), SymTreeDiffAt(38, 0.3), 10) ' acsch
+        Assert.Equal(-2 / (u * Math.Sqrt(1 + u * u)), SymTreeDiffAt(38, -0.3), 10)
+        Assert.Equal(0.0, SymTreeDiffAt(19, 0.3)) ' round
+    End Sub
+
     <Fact>
     Public Sub RationalFunctionFitted()
         ' y = (1 + 2x)/(1 + 0.5x) at x = 1..6.
