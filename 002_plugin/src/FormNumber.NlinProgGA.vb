@@ -226,7 +226,7 @@ Partial Public Class FormNumber
         End Try
         ' Non-strict and strict comparisons are folded together. Without this, ">=" would be split
         ' at ">" and the right side would start with "=".
-        Limit = Limit.Replace(">=", ">")
+        Limit = Limit.ToLower.Replace(">=", ">")
 
         Limit = Limit.Replace("=>", ">")
         Limit = Limit.Replace("<=", "<")

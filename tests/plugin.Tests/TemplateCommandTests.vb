@@ -81,6 +81,10 @@ Public Class TemplateCommandTests
         Assert.Equal(before, Application.OpenForms.Count)
         Assert.Equal(1.999, Cmd.Matrix("sx")(0, 0), 3) : Assert.Equal(0.998, Cmd.Matrix("sv")(0, 0), 3)
         Assert.Contains("第2个参数有误", Cmd.Run("nlinprogga(""x^2"",""x>"",""x"")"))
+        ' the first search with the names in capitals everywhere: the same point
+        Cmd.Run("[gv2,gx2]=nlinprogga(""(X-1)^2+(Y-2)^2"",""X+Y<1,X>0.5"",""X,Y"",0,60,200)")
+        Assert.Equal(2.4935, Cmd.Matrix("gv2")(0, 0), 2)
+        Assert.Equal(0.499, Cmd.Matrix("gx2")(0, 0), 2) : Assert.Equal(0.5025, Cmd.Matrix("gx2")(0, 1), 2)
     End Sub
 
     <Fact>
