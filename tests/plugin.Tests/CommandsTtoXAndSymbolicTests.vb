@@ -339,6 +339,44 @@ Public Class CommandsTtoXAndSymbolicTests
         Assert.Contains("SymMatrixReplace仅接收1+2n个变量", Cmd.Run("symmatrixreplace(""x"",""x"")"))
     End Sub
 
+    ''' <summary>The tree of the formula f with x set to x0: its value.</summary>
+    Private Shared Function SymTreeAt(f As Global.plugin.ClassSymVar, x0 As Double) As Double
+        f.ReplaceDouble("x", x0)
+        Assert.Equal(CByte(0), f.type)
+        Return f.d
+    End Function
+
+    <Fact>
+    Public Sub SymbolicTreeTakesRemainders()
+        ' "%" as "*" and "/", from the left: 2*4%3+1 = 3, 10%4*3 = 6
+        Assert.Equal(3.0, SymTreeAt(New Global.plugin.ClassSymInit().getValue("x*2%3+1"), 4))
+        Assert.Equal(6.0, SymTreeAt(New Global.plugin.ClassSymInit().getValue("10%4*x"), 3))
+        Assert.Equal("x%3", New Global.plugin.ClassSymInit().getValue("x%3").express)
+        ' (2*x)%3 and x%3 are no like terms: 4%3+2%3 = 3
+        Assert.Equal(3.0, SymTreeAt(New Global.plugin.ClassSymInit().getValue("2*x%3+x%3"), 2))
+    End Sub
+
+    ''' <summary>The derivative by x of the function of type code t at u = 2*x, at x = x0.</summary>
+    Private Shared Function SymTreeDiffAt(t As Byte, x0 As Double) As Double
+        Dim f As New Global.plugin.ClassSymVar With {.type = t, .d = 1}
+        f.x(0) = New Global.plugin.ClassSymInit().getValue("2*x")
+        f.Norm()
+        Return SymTreeAt(f.Diff("x"), x0)
+    End Function
+
+    <Fact>
+    Public Sub SymbolicTreeDerivativesOfHyperbolicFunctions()
+        ' u = 2*x, du/dx = 2; at x = 0.3, u = 0.6, and acsch also at x = -0.3
+        Dim u = 0.6
+        Assert.Equal(-2 / Math.Sinh(u) ^ 2, SymTreeDiffAt(41, 0.3), 10) ' coth
+        Assert.Equal(-2 * Math.Tanh(u) / Math.Cosh(u), SymTreeDiffAt(39, 0.3), 10) ' sech
+        Assert.Equal(-2 * Math.Cosh(u) / Math.Sinh(u) ^ 2, SymTreeDiffAt(40, 0.3), 10) ' csch
+        Assert.Equal(-2 / (u * Math.Sqrt(1 - u * u)), SymTreeDiffAt(37, 0.3), 10) ' asech
+        Assert.Equal(-2 / (u * Math.Sqrt(1 + u * u)), SymTreeDiffAt(38, 0.3), 10) ' acsch
+        Assert.Equal(-2 / (u * Math.Sqrt(1 + u * u)), SymTreeDiffAt(38, -0.3), 10)
+        Assert.Equal(0.0, SymTreeDiffAt(19, 0.3)) ' round
+    End Sub
+
     <Fact>
     Public Sub RationalFunctionFitted()
         ' y = (1 + 2x)/(1 + 0.5x) at x = 1..6.
