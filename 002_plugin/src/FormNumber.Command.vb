@@ -316,7 +316,8 @@ Partial Public Class FormNumber
 
         tempRet = Run_Function.DataIntersection(Math1(i).K1, Math1(indx).K1, Err, IsInv)
 
-        ' The result is shown only when IsInv is set. Otherwise a message is shown instead.
+        ' DataIntersection sets IsInv to whether any value was found: the result is shown only then,
+        ' and otherwise a message.
         If IsInv Then ShowMatrix(tempRet) Else DispContant("没有任何数据返回")
     End Sub
 
