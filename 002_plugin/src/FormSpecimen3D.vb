@@ -46,11 +46,17 @@ Public Class FormSpecimen3D
         ' The flag is cleared before the image is handed over, so a handler fired during the swap
         ' can start the next render.
         vIsSet_ = False
-        If Me.InvokeRequired Then
-            Me.Invoke(vDrawA_Act, vBit)
-        Else
-            vDrawA_Act.Invoke(vBit)
-        End If
+        ' A render that ends after the form is closed has no window to hand its image to.
+        If IsDisposed Then Return
+        Try
+            If Me.InvokeRequired Then
+                Me.Invoke(vDrawA_Act, vBit)
+            Else
+                vDrawA_Act.Invoke(vBit)
+            End If
+        Catch ex As ObjectDisposedException
+        Catch ex As InvalidOperationException
+        End Try
 
     End Sub
 

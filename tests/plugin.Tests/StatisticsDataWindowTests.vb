@@ -409,6 +409,23 @@ Public Class StatisticsDataWindowTests
     End Sub
 
     <Fact>
+    Public Sub SpecimenViewClosedWhileRenderingStaysUp()
+        ' A render that finishes after the view is closed hands its image to no one and ends
+        ' quietly; on the render thread a throw would end the program.
+        Cmd.Run("plotcylindpoints([0,0,0,1,2],[0,0,0;0.5,0,1;0,0.5,2])")
+        Dim f = Application.OpenForms.OfType(Of Global.plugin.FormSpecimen3D).Last
+        Dim sw = Stopwatch.StartNew()
+        Do While f.PictureBox1.Image Is Nothing AndAlso sw.ElapsedMilliseconds < 30000
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        f.Close()
+        Dim render = GetType(Global.plugin.FormSpecimen3D).GetMethod("DrawThread", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Dim t = Threading.Tasks.Task.Run(Sub() render.Invoke(f, Nothing))
+        Assert.True(t.Wait(30000))
+    End Sub
+
+    <Fact>
     Public Sub DetrendRemovesTheLeastSquaresPolynomial()
         ' A line leaves zeros; order 1 of 2,7,1,8,2,8 leaves the residuals of its fitted line
         ' (the first -23/21), order 0 the deviations from the mean 14/3.
