@@ -755,8 +755,11 @@ label:
     '颜色是否相似
     Private Function ColorIsSimilarity(ByRef Brightness As Single, ByRef Hue As Single, ByRef Saturation As Single, ByRef c As Color) As Boolean
         ' Weighted squared distance in brightness, hue and saturation; a pixel matches when the
-        ' distance is at most Color_MaxValue.
-        If CSng(((Brightness - c.GetBrightness()) ^ 2) * (Brightness_Weight) + ((Hue - c.GetHue()) ^ 2) * Hue_Weight + ((Saturation - c.GetSaturation()) ^ 2) * (Saturation_Weight)) <= Me.Color_MaxValue Then
+        ' distance is at most Color_MaxValue. Hue is taken the short way round the circle, so 359
+        ' and 1 degrees are 2 apart.
+        Dim dh As Single = Math.Abs(Hue - c.GetHue())
+        If dh > 180 Then dh = 360 - dh
+        If CSng(((Brightness - c.GetBrightness()) ^ 2) * (Brightness_Weight) + (dh ^ 2) * Hue_Weight + ((Saturation - c.GetSaturation()) ^ 2) * (Saturation_Weight)) <= Me.Color_MaxValue Then
             Return True
         End If
         Return False

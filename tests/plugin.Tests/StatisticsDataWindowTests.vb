@@ -316,6 +316,35 @@ Public Class StatisticsDataWindowTests
     End Sub
 
     <Fact>
+    Public Sub DataPointsOfARedCurveAcrossHueZero()
+        ' The curve is drawn in RGB 255,0,4 (hue 359.1 degrees) and the picked colour is 255,4,0
+        ' (hue 0.9): 1.9 degrees apart around the colour circle, so the curve is found.
+        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "plotdata_red.png")
+        Using bmp As New Bitmap(120, 100)
+            Using g = Graphics.FromImage(bmp)
+                g.Clear(Color.White)
+                g.DrawLine(New Pen(Color.FromArgb(255, 0, 4), 2), 10, 50, 110, 50)
+            End Using
+            bmp.Save(path)
+        End Using
+        Dim f = Cmd.Open(Of Global.plugin.FormPlotData)(Cmd.Main().ToolStripButton_提取数据)
+        Try
+            Dim drop = GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            drop.Invoke(f, {New DragEventArgs(New DataObject(DataFormats.FileDrop, {path}), 0, 0, 0, DragDropEffects.All, DragDropEffects.None)})
+            f.Label_Color.BackColor = Color.FromArgb(255, 4, 0)
+            Using d As New Dialogs()
+                f.获取ToolStripMenuItem.PerformClick()
+                Application.DoEvents()
+                Assert.Contains(d.Texts, Function(t) t.Contains("数据已经在左边的列表框里"))
+            End Using
+            Assert.All(f.ListView_data.Items.Cast(Of ListViewItem), Sub(it) Assert.InRange(CInt(it.SubItems(2).Text), 49, 51))
+        Finally
+            f.Close()
+            IO.File.Delete(path)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PlotDrawsDataInTheTwoDimensionalWindows()
         Cmd.Run("px=[0,1,2,3]")
         Cmd.Run("py=[0,1,4,9]")
