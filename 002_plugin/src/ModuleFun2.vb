@@ -1301,8 +1301,10 @@ Public Module ModuleFun2
 
         Dim p() As String = address.Split(":")
 
+        ' The client is closed on every way out, which also closes its stream and socket.
+        Dim tcp As System.Net.Sockets.TcpClient = Nothing
         Try
-            Dim tcp As New System.Net.Sockets.TcpClient
+            tcp = New System.Net.Sockets.TcpClient
             ' These timeouts bound Write and Read only. Connect is not limited by them.
             tcp.ReceiveTimeout = t
             tcp.SendTimeout = t
@@ -1333,6 +1335,8 @@ Public Module ModuleFun2
             End If
         Catch ex As Exception
             Return New KeyValuePair(Of String, Byte())(ex.Message, Nothing)
+        Finally
+            If tcp IsNot Nothing Then tcp.Close()
         End Try
     End Function
     ''' <summary>

@@ -491,6 +491,45 @@ Public Class UtilityWindowTests
         End Try
     End Sub
 
+    ' ---------- 网络调试: the TCP connection is closed once the reply is read ----------
+    <Fact>
+    Public Sub NetworkClosesTcpConnectionAfterReply()
+        Dim server As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        server.Start()
+        Dim port = CType(server.LocalEndpoint, Net.IPEndPoint).Port
+        ' The peer answers, then waits up to 10 s for the program to close its end (Read gives 0).
+        Dim closed = Threading.Tasks.Task.Run(Function()
+                                                  Try
+                                                      Using c = server.AcceptTcpClient()
+                                                          Dim s = c.GetStream
+                                                          Dim b(63) As Byte
+                                                          s.Read(b, 0, b.Length)
+                                                          s.Write(New Byte() {7}, 0, 1)
+                                                          s.ReadTimeout = 10000
+                                                          Return s.Read(b, 0, b.Length) = 0
+                                                      End Using
+                                                  Catch ex As Exception
+                                                      Return False
+                                                  End Try
+                                              End Function)
+        Dim f = Cmd.Open(Of Global.plugin.FormWeb)(Cmd.Main().ToolStripMenuItem_web)
+        Try
+            f.ComboBox_Method.SelectedIndex = 2
+            f.ComboBox_time.SelectedIndex = 4
+            f.RadioButton16.Checked = True
+            f.CheckBox_res16.Checked = True
+            f.RichTextBox_input.Text = "01"
+            f.ComboBox_links.Text = "127.0.0.1:" & port
+            f.Button_run.PerformClick()
+            Assert.True(WaitFor(Function() f.Label_disp.Text = "结束执行"))
+            Assert.Contains("成功", f.RichTextBox_res.Text)
+            Assert.True(closed.Wait(15000) AndAlso closed.Result)
+        Finally
+            f.Close()
+            server.Stop()
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Starts a server on 127.0.0.1 that answers each request with reply after delay ms and counts
     ''' the requests in count; the caller closes it.
