@@ -1632,11 +1632,12 @@ Public Module ModuleFun2
     ''' <summary>
     ''' Cancels the popup and loads its target in the same browser. The target is taken from
     ''' StatusText, the link shown in the status bar at that moment. If that text is empty or not an
-    ''' absolute URI, New Uri throws.
+    ''' absolute URI, the popup is dropped and the page stays.
     ''' </summary>
     Private Sub WebNewWindow(web As WebBrowser, e As System.ComponentModel.CancelEventArgs)
         e.Cancel = True
-        web.Url = New Uri(web.StatusText)
+        Dim u As Uri = Nothing
+        If Uri.TryCreate(web.StatusText, UriKind.Absolute, u) Then web.Url = u
     End Sub
     ''' <summary>
     ''' Returns the singular values of p as a column matrix with one row per value, or Nothing when

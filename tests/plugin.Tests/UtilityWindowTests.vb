@@ -530,6 +530,19 @@ Public Class UtilityWindowTests
         End Try
     End Sub
 
+    ' ---------- 网络调试, Web: a popup while the status bar holds no link ----------
+    <Fact>
+    Public Sub NetworkWebPopupWithoutLinkIsDropped()
+        ' The browser window that the Web method opens sends a page's popup to the link shown in its
+        ' status bar; with none shown (an empty status text) the popup is cancelled and the page stays.
+        Using web As New WebBrowser
+            Dim e As New ComponentModel.CancelEventArgs
+            GetType(Global.plugin.ModuleFun2).GetMethod("WebNewWindow", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {web, e})
+            Assert.True(e.Cancel)
+            Assert.Null(web.Url)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' Starts a server on 127.0.0.1 that answers each request with reply after delay ms and counts
     ''' the requests in count; the caller closes it.
