@@ -181,7 +181,8 @@ Public Class ClassDownFile
             resStream = res.GetResponseStream
             fw = New Filestream(Me.saveFile, FileMode.Create)
 
-            ' Any exception is swallowed and the UI is left as it was.
+            ' Any exception closes the streams and, while mainForm is open, shows 失败 in place of the
+            ' percentage.
             DownFile()
         Catch ex As Exception
             If resStream IsNot Nothing Then resStream.Close()
@@ -189,6 +190,8 @@ Public Class ClassDownFile
             resStream = Nothing
             If fw IsNot Nothing Then fw.Close()
             fw = Nothing
+            label2Text = "失败"
+            If Not mainForm.IsDisposed Then mainForm.BeginInvoke(New VoidDelegate(AddressOf UpdateInfo))
         End Try
     End Sub
 

@@ -543,6 +543,33 @@ Public Class UtilityWindowTests
         End Using
     End Sub
 
+    ' ---------- download row: a request that fails ----------
+    <Fact>
+    Public Sub DownloadShowsFailureOfTheRequest()
+        ' Nothing listens on the port, so the request is refused; the row's percentage gives way
+        ' to 失败.
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        Dim f As New Form
+        Dim p As New Panel With {.Dock = DockStyle.Fill}
+        f.Controls.Add(p)
+        f.Show()
+        Try
+            Dim d As New Global.plugin.ClassDownFile With {.mainForm = f, .mainPanel = p, .x = 10, .y = 10,
+                .downLink = "http://127.0.0.1:" & port & "/a.bin", .saveFile = Path.Combine(Path.GetTempPath(), "down_a.bin")}
+            d.Load()
+            Assert.Equal("  0%", d.label2.Text)
+            Dim t As New Threading.Thread(AddressOf d.run)
+            t.Start()
+            Assert.True(WaitFor(Function() d.label2.Text = "失败", 10), d.label2.Text)
+            t.Join()
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Starts a server on 127.0.0.1 that answers each request with reply after delay ms and counts
     ''' the requests in count; the caller closes it.
