@@ -1301,8 +1301,10 @@ Public Module ModuleFun2
 
         Dim p() As String = address.Split(":")
 
+        ' The client is closed on every way out, which also closes its stream and socket.
+        Dim tcp As System.Net.Sockets.TcpClient = Nothing
         Try
-            Dim tcp As New System.Net.Sockets.TcpClient
+            tcp = New System.Net.Sockets.TcpClient
             ' These timeouts bound Write and Read only. Connect is not limited by them.
             tcp.ReceiveTimeout = t
             tcp.SendTimeout = t
@@ -1333,6 +1335,8 @@ Public Module ModuleFun2
             End If
         Catch ex As Exception
             Return New KeyValuePair(Of String, Byte())(ex.Message, Nothing)
+        Finally
+            If tcp IsNot Nothing Then tcp.Close()
         End Try
     End Function
     ''' <summary>
@@ -1628,11 +1632,12 @@ Public Module ModuleFun2
     ''' <summary>
     ''' Cancels the popup and loads its target in the same browser. The target is taken from
     ''' StatusText, the link shown in the status bar at that moment. If that text is empty or not an
-    ''' absolute URI, New Uri throws.
+    ''' absolute URI, the popup is dropped and the page stays.
     ''' </summary>
     Private Sub WebNewWindow(web As WebBrowser, e As System.ComponentModel.CancelEventArgs)
         e.Cancel = True
-        web.Url = New Uri(web.StatusText)
+        Dim u As Uri = Nothing
+        If Uri.TryCreate(web.StatusText, UriKind.Absolute, u) Then web.Url = u
     End Sub
     ''' <summary>
     ''' Returns the singular values of p as a column matrix with one row per value, or Nothing when

@@ -504,6 +504,85 @@ Public Class UtilityWindowTests
         End Try
     End Sub
 
+    ' ---------- 网络调试: the TCP connection is closed once the reply is read ----------
+    <Fact>
+    Public Sub NetworkClosesTcpConnectionAfterReply()
+        Dim server As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        server.Start()
+        Dim port = CType(server.LocalEndpoint, Net.IPEndPoint).Port
+        ' The peer answers, then waits up to 10 s for the program to close its end (Read gives 0).
+        Dim closed = Threading.Tasks.Task.Run(Function()
+                                                  Try
+                                                      Using c = server.AcceptTcpClient()
+                                                          Dim s = c.GetStream
+                                                          Dim b(63) As Byte
+                                                          s.Read(b, 0, b.Length)
+                                                          s.Write(New Byte() {7}, 0, 1)
+                                                          s.ReadTimeout = 10000
+                                                          Return s.Read(b, 0, b.Length) = 0
+                                                      End Using
+                                                  Catch ex As Exception
+                                                      Return False
+                                                  End Try
+                                              End Function)
+        Dim f = Cmd.Open(Of Global.plugin.FormWeb)(Cmd.Main().ToolStripMenuItem_web)
+        Try
+            f.ComboBox_Method.SelectedIndex = 2
+            f.ComboBox_time.SelectedIndex = 4
+            f.RadioButton16.Checked = True
+            f.CheckBox_res16.Checked = True
+            f.RichTextBox_input.Text = "01"
+            f.ComboBox_links.Text = "127.0.0.1:" & port
+            f.Button_run.PerformClick()
+            Assert.True(WaitFor(Function() f.Label_disp.Text = "结束执行"))
+            Assert.Contains("成功", f.RichTextBox_res.Text)
+            Assert.True(closed.Wait(15000) AndAlso closed.Result)
+        Finally
+            f.Close()
+            server.Stop()
+        End Try
+    End Sub
+
+    ' ---------- 网络调试, Web: a popup while the status bar holds no link ----------
+    <Fact>
+    Public Sub NetworkWebPopupWithoutLinkIsDropped()
+        ' The browser window that the Web method opens sends a page's popup to the link shown in its
+        ' status bar; with none shown (an empty status text) the popup is cancelled and the page stays.
+        Using web As New WebBrowser
+            Dim e As New ComponentModel.CancelEventArgs
+            GetType(Global.plugin.ModuleFun2).GetMethod("WebNewWindow", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {web, e})
+            Assert.True(e.Cancel)
+            Assert.Null(web.Url)
+        End Using
+    End Sub
+
+    ' ---------- download row: a request that fails ----------
+    <Fact>
+    Public Sub DownloadShowsFailureOfTheRequest()
+        ' Nothing listens on the port, so the request is refused; the row's percentage gives way
+        ' to 失败.
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        Dim f As New Form
+        Dim p As New Panel With {.Dock = DockStyle.Fill}
+        f.Controls.Add(p)
+        f.Show()
+        Try
+            Dim d As New Global.plugin.ClassDownFile With {.mainForm = f, .mainPanel = p, .x = 10, .y = 10,
+                .downLink = "http://127.0.0.1:" & port & "/a.bin", .saveFile = Path.Combine(Path.GetTempPath(), "down_a.bin")}
+            d.Load()
+            Assert.Equal("  0%", d.label2.Text)
+            Dim t As New Threading.Thread(AddressOf d.run)
+            t.Start()
+            Assert.True(WaitFor(Function() d.label2.Text = "失败", 10), d.label2.Text)
+            t.Join()
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Starts a server on 127.0.0.1 that answers each request with reply after delay ms and counts
     ''' the requests in count; the caller closes it.
