@@ -1,5 +1,5 @@
 /* Stand-in for the Windows-only calls the program reaches:
- *  - user32 mouse_event: a real fake mouse input through the X server's XTest extension
+ *  - user32 mouse_event, SetCursorPos: a real fake mouse input through the X server's XTest extension
  *    (libX11/libXtst loaded with dlopen, so neither is needed to build); without them it does
  *    nothing.
  *  - winmm mciSendStringA: a plain stand-in for the MCI media player (a whole playback device).
@@ -77,6 +77,15 @@ void mouse_event(int dwFlags, int dx, int dy, int dwData, int dwExtraInfo)
         }
     }
     xFlush(dpy);
+}
+
+/* Screen coordinates in pixels; nonzero when the pointer was moved. */
+int SetCursorPos(int x, int y)
+{
+    if (!x_init()) return 0;
+    fakeMotion(dpy, -1, x, y, 0);
+    xFlush(dpy);
+    return 1;
 }
 
 /* ---------- mciSendStringA stand-in ---------- */
