@@ -1,4 +1,4 @@
-Partial Public Class FormNumber
+﻿Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
 
     Private Sub GeometryLine(par1 As String, par2 As String, par3 As String, par4 As String, IsType As Integer, name_ As String)
@@ -672,10 +672,10 @@ L2:
 
         ' Assigning a Double to an Integer rounds to nearest, with ties to even, so i can land
         ' above t; this brings it down to the floor. Example with sorted values 1..10: np 0.25
-        ' gives t 2.5 and i 2, so the result is (m_(2)+m_(1))/2 = 2.5; np 0.5 gives t 5 and the
-        ' result is m_(5) = 6.
+        ' gives t 2.5 and i 2, so the result is m_(2) = 3; np 0.5 gives t 5 and the result is
+        ' (m_(5)+m_(4))/2 = 5.5.
         If i > t Then i -= 1
-        If i * 1.0 = t Then
+        If i * 1.0 <> t Then
             t = m_(i)
         Else
             If i > 0 Then

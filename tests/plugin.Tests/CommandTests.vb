@@ -36,6 +36,9 @@ Public Class CommandTests
         Assert.Contains("0.66136223", Cmd.Run("dataskewness([1,2,3,10])"))
         Assert.Contains("4.0000", Cmd.Run("datamean([1,2,3,10])"))
         Assert.Contains("2.5000", Cmd.Run("datamedian([1,2,3,10])"))
+        ' n·p whole: the mean of the two values about it; else the value above it
+        Assert.Contains("5.5000", Cmd.Run("dataquan([1,2,3,4,5,6,7,8,9,10])"))
+        Assert.Contains("3.0000", Cmd.Run("dataquan(0.25,[1,2,3,4,5,6,7,8,9,10])"))
     End Sub
 
     <Fact>
