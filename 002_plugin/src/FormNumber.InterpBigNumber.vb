@@ -270,7 +270,7 @@ Partial Public Class FormNumber
                             rowNo -= 1 : colNo -= 1
                             Dim R As Integer = KSS.rowNum - 1, C As Integer = KSS.colNum - 1
                             If rowNo >= 0 And rowNo <= R AndAlso colNo >= 0 And colNo <= C Then '参数符合要求.
-                                Dim obj = KSS.Clone
+                                Dim obj = KSS.GetRowCol(rowNo, 1).GetRowCol(colNo, 0)
                                 ShowObject(obj, 0)
                                 Return True
                             End If

@@ -202,6 +202,19 @@ Public Class CommandTests
     End Sub
 
     <Fact>
+    Public Sub ElementOfASymbolicMatrix()
+        Dim f = Cmd.Main()
+        Cmd.Run("so=symmatrixaxisso3(""t"",""x"")")
+        ' so(2,3): the element lookup that 命令2补充 falls back on when no command takes the name
+        Dim lookup = GetType(Global.plugin.FormNumber).GetMethod("GetArryData", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        f.Names = {"sel"}
+        Assert.True(CBool(lookup.Invoke(f, New Object() {"so", "2,3", "sel"})))
+        f.RichTextBox_math1.Clear()
+        Assert.Contains("ans = -sin(t)", Cmd.Run("symmatrixtostring(sel)"))
+        f.RichTextBox_math1.Clear()
+    End Sub
+
+    <Fact>
     Public Sub IntegralShownUnderTheGivenName()
         Dim f = Cmd.Main()
         Cmd.Run("ix=[0,1,2]") : Cmd.Run("iy=[0,2,2]")
