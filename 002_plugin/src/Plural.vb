@@ -1481,7 +1481,7 @@ Public Class Plural
         Return re
     End Function
     ''' <summary>
-    ''' li(z) = Ei(log z).
+    ''' li(z) = Ei(log z); li(0) = 0, where log z has no value.
     ''' </summary>
     Public Function PluralLogarithmicIntegral(x As Plural) As Plural
         If (x.isBad) Then
@@ -1491,6 +1491,7 @@ Public Class Plural
         End If
         Dim y As Plural
         y = PluralLog(x)
+        If y Is Nothing Then Return New Plural
         y = PluralEi(y)
         Return y
     End Function

@@ -80,6 +80,12 @@ Public Class ComplexFunctionTests
     End Sub
 
     <Fact>
+    Public Sub RunL_LogarithmicIntegral()
+        AssertValue("li(2)", 1.04516378011749)
+        AssertValue("li(0)", 0)
+    End Sub
+
+    <Fact>
     Public Sub RunR_RiemannSiegelThetaPastPi()
         AssertValue("riemannsiegeltheta(20)", 1.18689480844448)
     End Sub
