@@ -4560,6 +4560,7 @@ line1:
     ''' <summary>
     ''' Li_s(z) = z·(½ + ∫…) + Γ(1 − s, −log z)/(−log z)^(1 − s). The integral runs over u in (0, 1)
     ''' with t = 1/u − 1, using n panels of two Gauss points. Dividing by u² is the Jacobian.
+    ''' Li_s(0) = 0, where log z has no value.
     ''' </summary>
     Public Function PluralPolylogarithmLi(ByRef s As Plural, ByRef z As Plural, ByRef n As Integer) As Plural
         If (s.isBad Or z.isBad) Then
@@ -4578,6 +4579,7 @@ line1:
         ' w0 is both the accumulator and the object on which PluralLog, PluralSin, PluralAtan and
         ' PluralGammaUpper are called. None of these reads Me, so the sum is not disturbed.
         w1 = w0.PluralLog(z)
+        If w1 Is Nothing Then Return New Plural
         w2 = s / 2.0#
         While i > 0
             t = m + no + error2

@@ -93,6 +93,7 @@ Public Class ComplexFunctionTests
     <Fact>
     Public Sub RunP_Polylogarithm()
         AssertValue("polylogarithmli(2,0.5)", 0.582240526465012)
+        AssertValue("polylogarithmli(2,0)", 0)
     End Sub
 
     <Fact>
