@@ -1843,12 +1843,12 @@ Public Class Plural
         Return a
     End Function
     ''' <summary>
-    ''' Hyperfactorial, the product of k^k for k = 1 … n, using only the real part rounded by CInt.
-    ''' n &lt; 1 gives Nothing, and n &gt; 22 gives +∞. Example n = 3: 1·4·27 = 108.
+    ''' Hyperfactorial, the product of k^k for k = 1 … n, using only the real part rounded half to
+    ''' even. n &lt; 1 gives Nothing, and n &gt; 22 gives +∞. Example n = 3: 1·4·27 = 108.
     ''' </summary>
     Public Function PluralHyperFactorial(n As Plural) As Plural
         Dim ir, parma As Double
-        parma = CInt(n.Real)
+        parma = Math.Round(n.Real)
         Dim ret As New Plural
         If n.isBad Then
             ret.SetBad()

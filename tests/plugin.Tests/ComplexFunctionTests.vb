@@ -75,6 +75,14 @@ Public Class ComplexFunctionTests
     End Sub
 
     <Fact>
+    Public Sub RunH_HyperFactorialOfABadOrHugeArgument()
+        AssertValue("hyperfactorial(3)", 108)
+        Assert.Equal("ans = inf", Express("hyperfactorial(3e9)"))
+        ' a NaN argument comes back bad, shown as any NaN answer is
+        Assert.Equal("计算出现非数字的情况,请注意检查表达式是否出现除0的情形", Express("hyperfactorial(0/0)"))
+    End Sub
+
+    <Fact>
     Public Sub RunJ_JacobiSn()
         AssertValue("jacobisn(0.5,0.3)", 0.474215622711821)
     End Sub
