@@ -1481,7 +1481,7 @@ Public Class Plural
         Return re
     End Function
     ''' <summary>
-    ''' li(z) = Ei(log z).
+    ''' li(z) = Ei(log z); li(0) = 0, where log z has no value.
     ''' </summary>
     Public Function PluralLogarithmicIntegral(x As Plural) As Plural
         If (x.isBad) Then
@@ -1491,6 +1491,7 @@ Public Class Plural
         End If
         Dim y As Plural
         y = PluralLog(x)
+        If y Is Nothing Then Return New Plural
         y = PluralEi(y)
         Return y
     End Function
@@ -1842,12 +1843,12 @@ Public Class Plural
         Return a
     End Function
     ''' <summary>
-    ''' Hyperfactorial, the product of k^k for k = 1 … n, using only the real part rounded by CInt.
-    ''' n &lt; 1 gives Nothing, and n &gt; 22 gives +∞. Example n = 3: 1·4·27 = 108.
+    ''' Hyperfactorial, the product of k^k for k = 1 … n, using only the real part rounded half to
+    ''' even. n &lt; 1 gives Nothing, and n &gt; 22 gives +∞. Example n = 3: 1·4·27 = 108.
     ''' </summary>
     Public Function PluralHyperFactorial(n As Plural) As Plural
         Dim ir, parma As Double
-        parma = CInt(n.Real)
+        parma = Math.Round(n.Real)
         Dim ret As New Plural
         If n.isBad Then
             ret.SetBad()
@@ -4559,6 +4560,7 @@ line1:
     ''' <summary>
     ''' Li_s(z) = z·(½ + ∫…) + Γ(1 − s, −log z)/(−log z)^(1 − s). The integral runs over u in (0, 1)
     ''' with t = 1/u − 1, using n panels of two Gauss points. Dividing by u² is the Jacobian.
+    ''' Li_s(0) = 0, where log z has no value.
     ''' </summary>
     Public Function PluralPolylogarithmLi(ByRef s As Plural, ByRef z As Plural, ByRef n As Integer) As Plural
         If (s.isBad Or z.isBad) Then
@@ -4577,6 +4579,7 @@ line1:
         ' w0 is both the accumulator and the object on which PluralLog, PluralSin, PluralAtan and
         ' PluralGammaUpper are called. None of these reads Me, so the sum is not disturbed.
         w1 = w0.PluralLog(z)
+        If w1 Is Nothing Then Return New Plural
         w2 = s / 2.0#
         While i > 0
             t = m + no + error2

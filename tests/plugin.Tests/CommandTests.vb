@@ -36,6 +36,9 @@ Public Class CommandTests
         Assert.Contains("0.66136223", Cmd.Run("dataskewness([1,2,3,10])"))
         Assert.Contains("4.0000", Cmd.Run("datamean([1,2,3,10])"))
         Assert.Contains("2.5000", Cmd.Run("datamedian([1,2,3,10])"))
+        ' n·p whole: the mean of the two values about it; else the value above it
+        Assert.Contains("5.5000", Cmd.Run("dataquan([1,2,3,4,5,6,7,8,9,10])"))
+        Assert.Contains("3.0000", Cmd.Run("dataquan(0.25,[1,2,3,4,5,6,7,8,9,10])"))
     End Sub
 
     <Fact>
@@ -196,6 +199,19 @@ Public Class CommandTests
         Assert.Equal(Color.Yellow.ToArgb, f.RichTextBox_Note.BackColor.ToArgb)
         f.RichTextBox_Note.BackColor = given
         f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ElementOfASymbolicMatrix()
+        Dim f = Cmd.Main()
+        Cmd.Run("so=symmatrixaxisso3(""t"",""x"")")
+        ' so(2,3): the element lookup that 命令2补充 falls back on when no command takes the name
+        Dim lookup = GetType(Global.plugin.FormNumber).GetMethod("GetArryData", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        f.Names = {"sel"}
+        Assert.True(CBool(lookup.Invoke(f, New Object() {"so", "2,3", "sel"})))
+        f.RichTextBox_math1.Clear()
+        Assert.Contains("ans = -sin(t)", Cmd.Run("symmatrixtostring(sel)"))
+        f.RichTextBox_math1.Clear()
     End Sub
 
     <Fact>

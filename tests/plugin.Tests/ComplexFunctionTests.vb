@@ -75,8 +75,22 @@ Public Class ComplexFunctionTests
     End Sub
 
     <Fact>
+    Public Sub RunH_HyperFactorialOfABadOrHugeArgument()
+        AssertValue("hyperfactorial(3)", 108)
+        Assert.Equal("ans = inf", Express("hyperfactorial(3e9)"))
+        ' a NaN argument comes back bad, shown as any NaN answer is
+        Assert.Equal("计算出现非数字的情况,请注意检查表达式是否出现除0的情形", Express("hyperfactorial(0/0)"))
+    End Sub
+
+    <Fact>
     Public Sub RunJ_JacobiSn()
         AssertValue("jacobisn(0.5,0.3)", 0.474215622711821)
+    End Sub
+
+    <Fact>
+    Public Sub RunL_LogarithmicIntegral()
+        AssertValue("li(2)", 1.04516378011749)
+        AssertValue("li(0)", 0)
     End Sub
 
     <Fact>
@@ -87,6 +101,7 @@ Public Class ComplexFunctionTests
     <Fact>
     Public Sub RunP_Polylogarithm()
         AssertValue("polylogarithmli(2,0.5)", 0.582240526465012)
+        AssertValue("polylogarithmli(2,0)", 0)
     End Sub
 
     <Fact>
