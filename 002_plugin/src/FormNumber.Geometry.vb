@@ -1,4 +1,4 @@
-﻿Partial Public Class FormNumber
+Partial Public Class FormNumber
     Inherits System.Windows.Forms.Form
 
     Private Sub GeometryLine(par1 As String, par2 As String, par3 As String, par4 As String, IsType As Integer, name_ As String)
