@@ -192,7 +192,7 @@ Partial Public Class FormNumber
         If mc.Success AndAlso Balanced(mc.Groups(2).Value) Then
             Dim fname As String = mc.Groups(1).Value
             Dim args As String = mc.Groups(2).Value
-            If GetMathIndex(fname) = -1 AndAlso GetSymIndex(fname) = -1 AndAlso GetObjIndex(fname) = -1 AndAlso Not IsBuiltinFunction(fname) Then
+            If GetMathIndex(fname) = -1 AndAlso Not IsBuiltinFunction(fname) Then
                 Dim plain As String = PlainArguments(args)
                 If plain IsNot Nothing Then
                     ' one matrix argument: the decompositions and matrix commands of Run_Call_OneVar

@@ -206,9 +206,7 @@ Public Class CommandTests
         Dim f = Cmd.Main()
         Cmd.Run("so=symmatrixaxisso3(""t"",""x"")")
         ' so(2,3): the element lookup that 命令2补充 falls back on when no command takes the name
-        Dim lookup = GetType(Global.plugin.FormNumber).GetMethod("GetArryData", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-        f.Names = {"sel"}
-        Assert.True(CBool(lookup.Invoke(f, New Object() {"so", "2,3", "sel"})))
+        Assert.Contains("sel = <ClassSymMatrix>", Cmd.Run("sel=so(2,3)"))
         f.RichTextBox_math1.Clear()
         Assert.Contains("ans = -sin(t)", Cmd.Run("symmatrixtostring(sel)"))
         f.RichTextBox_math1.Clear()
