@@ -3097,10 +3097,10 @@ line0:
         cnt = 1
         asd.Real = 1
         While cnt <= nmax
-            asd_a = (a.Real + cnt - 1) / (cnt * (b.Real + cnt - 1))
-            w.Real = asd.Real * asd_a
-            w.Imag = asd.Imag * asd_a
-            asd = w * z
+            asd_a = (a.Real + cnt - 1) / cnt
+            w.Real = b.Real + cnt - 1
+            w.Imag = b.Imag
+            asd = asd * asd_a * z / w
             result0.Real += asd.Real
             result0.Imag += asd.Imag
             cnt += 1

@@ -94,6 +94,11 @@ Public Class ComplexFunctionTests
     End Sub
 
     <Fact>
+    Public Sub RunH_HypergeometricMPolynomialWithComplexB()
+        AssertValue("hypergeometricm(-2,1+i,0.5)", 0.525, 0.425)
+    End Sub
+
+    <Fact>
     Public Sub RunR_RiemannSiegelThetaPastPi()
         AssertValue("riemannsiegeltheta(20)", 1.18689480844448)
     End Sub
