@@ -1032,6 +1032,13 @@ Public Class Plural
         Dim v, parma, b, c, h, ser As New Plural
         Dim j As Integer
         Dim cof As Double() = {76.18009172947146, -86.50532032941678, 24.01409824083091, -1.231739572450155, 1.208650973866179E-03, -5.395239384953E-06}
+        If value.Real < 0 And Not (value.Imag = 0 And value.Real = Math.Floor(value.Real)) Then
+            ' The series holds for Re z > 0; left of it, log Γ(z) = log(π/sin(πz)) − log Γ(1 − z).
+            ' The poles at the negative integers stay with the series, which gives ∞ there.
+            v.Real = 1 - value.Real
+            v.Imag = -value.Imag
+            Return PluralLog(Math.PI / PluralSin(Math.PI * value)) - PluralGammln(v)
+        End If
         v.Real = value.Real
         v.Imag = value.Imag
         b.Real = value.Real + 5.5

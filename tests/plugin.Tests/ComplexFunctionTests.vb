@@ -94,6 +94,13 @@ Public Class ComplexFunctionTests
     End Sub
 
     <Fact>
+    Public Sub RunL_LogGammaLeftOfZero()
+        ' z + 5.5 = 0 took the log of 0; below Re z = 0 the series alone is off
+        AssertValue("lngamma(-5.5)", -4.51783217400774)
+        AssertValue("lngamma(-4.5)", -2.81308408176932, Math.PI)
+    End Sub
+
+    <Fact>
     Public Sub RunH_HypergeometricMPolynomialWithComplexB()
         AssertValue("hypergeometricm(-2,1+i,0.5)", 0.525, 0.425)
     End Sub
